@@ -1,0 +1,43 @@
+using Obtaza.PrideLia.SageLink;
+using DevExpress.XtraEditors.Popup;
+using System;
+
+namespace Obtaza.PrideLia.UI.LookUps
+{
+    public class SageCustomersLookUp : LookUpBase
+    {
+        #region Public Methods
+        public void DataBind()
+        {
+            // The account reference is both the stored EditValue and the displayed text, so
+            // callers read back the reference string.
+            Properties.ValueMember = "AccountReference";
+            Properties.DisplayMember = "AccountReference";
+            Properties.AutoSearchColumnIndex = 0;
+            DataBind(SageService.LoadCustomers());
+        }
+        #endregion
+
+        #region Protected Methods
+        protected override PopupBaseForm CreatePopupForm()
+        {
+            PopupBaseForm frm = base.CreatePopupForm();
+
+            try
+            {
+                // This runs each time the popup form is built. Any error in column setup is
+                // swallowed and the popup still opens.
+                HideAllColumns();
+
+                ShowColumn("AccountReference", "A/C Ref.", 70);
+                ShowColumn("AccountName", "A/C Name", 120);
+            }
+            catch (Exception ex)
+            {
+            }
+
+            return frm;
+        } 
+        #endregion
+    }
+}

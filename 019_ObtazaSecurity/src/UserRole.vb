@@ -1,0 +1,5 @@
+Imports Obtaza.Data.Core
+
+Public Class UserRole
+    Inherits PersistentSysUserRole
+End Class
