@@ -2,6 +2,8 @@ using Obtaza.Resources.v2.Properties;
 
 namespace Obtaza.Resources.v2
 {
+   using Resources = Obtaza.Resources.v2.Properties.Resources;
+
    public class Files
    {
       #region FILES

@@ -3,6 +3,8 @@ using System.Drawing;
 
 namespace Obtaza.Resources.v2
 {
+   using Resources = Obtaza.Resources.v2.Properties.Resources;
+
    public class Icons
    {
       #region ICONS
