@@ -3,3 +3,8 @@
 # Source it (". stubs/start-services.sh") so that the settings it exports stay in the shell.
 OBTAZA_ROOT="$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)"
 export OBTAZA_ROOT
+
+# MAPI32.DLL stand-in: writes each mail it is handed to a file in $MAPI_OUTBOX.
+[ -f "$OBTAZA_ROOT/stubs/Mapi/libMAPI32.DLL.so" ] || gcc -shared -fPIC -O2 -o "$OBTAZA_ROOT/stubs/Mapi/libMAPI32.DLL.so" "$OBTAZA_ROOT/stubs/Mapi/mapi32.c"
+export LD_LIBRARY_PATH="$OBTAZA_ROOT/stubs/Mapi${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"
+export MAPI_OUTBOX="${MAPI_OUTBOX:-/tmp/mapi-outbox}"

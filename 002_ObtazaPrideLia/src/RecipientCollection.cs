@@ -84,7 +84,7 @@ namespace Obtaza.PrideLia
 
                 // loop over each item in the outer collection and copy the data into the
                 // unmanged memory
-                int current = (int)_handle;
+                long current = (long)_handle;
 
                 // Entries are laid out back to back. With 3 recipients of size S, the block is 3*S
                 // bytes and entry i starts at handle + i*S.
@@ -119,7 +119,7 @@ namespace Obtaza.PrideLia
                     int size = Marshal.SizeOf(type);
 
                     // Marshal handle to int so pointer addition can be performed easily.
-                    int current = (int)_handle;
+                    long current = (long)_handle;
 
                     // Walk through memory buffer destroying structs as we go since we allocated
                     // the memory, we are responsible for cleaning it up.
