@@ -8,3 +8,10 @@ export OBTAZA_ROOT
 [ -f "$OBTAZA_ROOT/stubs/Mapi/libMAPI32.DLL.so" ] || gcc -shared -fPIC -O2 -o "$OBTAZA_ROOT/stubs/Mapi/libMAPI32.DLL.so" "$OBTAZA_ROOT/stubs/Mapi/mapi32.c"
 export LD_LIBRARY_PATH="$OBTAZA_ROOT/stubs/Mapi${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"
 export MAPI_OUTBOX="${MAPI_OUTBOX:-/tmp/mapi-outbox}"
+
+# SMTP: Debian's aiosmtpd on 127.0.0.1, keeping each mail in the Maildir $SMTP_MAILBOX.
+export SMTP_PORT="${SMTP_PORT:-8025}" SMTP_MAILBOX="${SMTP_MAILBOX:-/tmp/obtaza-mailbox}"
+if ! (exec 3<>"/dev/tcp/127.0.0.1/$SMTP_PORT") 2>/dev/null; then
+  /usr/bin/python3 -m aiosmtpd -n -l "127.0.0.1:$SMTP_PORT" -c aiosmtpd.handlers.Mailbox "$SMTP_MAILBOX" >/tmp/obtaza-smtp.log 2>&1 &
+  sleep 1
+fi
