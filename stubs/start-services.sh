@@ -15,3 +15,7 @@ if ! (exec 3<>"/dev/tcp/127.0.0.1/$SMTP_PORT") 2>/dev/null; then
   /usr/bin/python3 -m aiosmtpd -n -l "127.0.0.1:$SMTP_PORT" -c aiosmtpd.handlers.Mailbox "$SMTP_MAILBOX" >/tmp/obtaza-smtp.log 2>&1 &
   sleep 1
 fi
+
+# Sage 50 company data: a private PostgreSQL reached through psqlODBC as "Sage Line 50 v28".
+sage_env="$("$OBTAZA_ROOT/stubs/Sage/start-company.sh")"
+eval "$sage_env"
