@@ -44,6 +44,16 @@ Public Enum TransactionTypeEnum
     Payment
     OpeningBalanceInvoice
     OpeningBalanceCreditNote
+    ''' <summary>
+    ''' Other names the callers use for the same posting types.
+    ''' </summary>
+    Credit = CreditNote
+    SalesInvoice = Invoice
+    SalesCreditNote = CreditNote
+    SalesOpInvoice = OpeningBalanceInvoice
+    SalesOpCredit = OpeningBalanceCreditNote
+    SalesPayment = Payment
+    SalesReceipt = Receipt
 End Enum
 
 ''' <summary>
