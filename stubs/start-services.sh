@@ -19,3 +19,12 @@ fi
 # Sage 50 company data: a private PostgreSQL reached through psqlODBC as "Sage Line 50 v28".
 sage_env="$("$OBTAZA_ROOT/stubs/Sage/start-company.sh")"
 eval "$sage_env"
+
+# SQL Server for the VB libraries: stubs/SqlServer (TDS 7.4 over SQLite), database made anew from 019's scripts.
+export SQLSERVER_PORT="${SQLSERVER_PORT:-14330}" SQLSERVER_DB="${SQLSERVER_DB:-/tmp/obtaza-security.db}"
+if ! (exec 3<>"/dev/tcp/127.0.0.1/$SQLSERVER_PORT") 2>/dev/null; then
+  rm -f "$SQLSERVER_DB" "$SQLSERVER_DB-wal" "$SQLSERVER_DB-shm"
+  mono "$OBTAZA_ROOT/stubs/SqlServer/bin/Debug/SqlServer.exe" --port "$SQLSERVER_PORT" --db "$SQLSERVER_DB" >/tmp/obtaza-sqlserver.log 2>&1 &
+  for i in $(seq 1 50); do (exec 3<>"/dev/tcp/127.0.0.1/$SQLSERVER_PORT") 2>/dev/null && break; sleep 0.2; done
+fi
+export OBTAZA_SECURITY_CONNECTION="Data Source=127.0.0.1,$SQLSERVER_PORT;Initial Catalog=ObtazaSecurity;User ID=sa;Password=stand-in;"
