@@ -4,7 +4,7 @@ Public Class LogFileExplorerForm
     Private _logPath As String
 
     Public Function InitializeForm(ByVal logPath As String) As Boolean
-        InitializeForm(False)
+        MyBase.InitializeForm(False)
         _logPath = logPath
         InitializeGridControl()
         Return True

@@ -25,7 +25,7 @@ Public Class MailServerTestForm
     End Sub
 
     Private Sub btnClose_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        If Utility.MyMessageBox.IsConfirmed("Would you like to keep this settings?") Then
+        If MyMessageBox.IsConfirmed("Would you like to keep this settings?") Then
             ' Setting DialogResult closes the dialog when shown modally; OK tells the caller to
             ' keep the settings.
             Me.DialogResult = DialogResult.OK

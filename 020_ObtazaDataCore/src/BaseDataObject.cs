@@ -61,6 +61,13 @@ namespace Obtaza.Data.Core
 		/// <summary>Writes the object as its row state says and marks it Unchanged.</summary>
 		public abstract void Update();
 
+		/// <summary>Opens a transaction on the object's server, or nests into the one open.</summary>
+		protected void BeginTran() { _serverConnection.BeginTransaction(); }
+
+		protected void CommitTran() { _serverConnection.Commit(); }
+
+		protected void RollBackTran() { _serverConnection.Rollback(); }
+
 		internal void PopulateFromReader(SqlDataReader reader)
 		{
 			Populate(reader);
