@@ -1,6 +1,6 @@
 using Obtaza.Windows.Forms;
 using ObtazaMailUtility;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 using System;
 using System.IO;
 using Obtaza.PrideLia.Properties;
@@ -72,7 +72,7 @@ namespace Obtaza.PrideLia
             try
             {
                 // Overwrites any existing mail settings file with the demo settings.
-                File.WriteAllText(Settings.FileName, Resources.DemoMailSettings);
+                File.WriteAllText(Settings.FileName, Properties.Resources.DemoMailSettings);
             }
             catch (Exception ex)
             {

@@ -8,7 +8,7 @@ using System.Drawing;
 using System.Windows.Forms;
 using PelreRex.Services;
 using ObtazaMailUtility;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 
 namespace Obtaza.PrideLia
 {
@@ -26,7 +26,7 @@ namespace Obtaza.PrideLia
         {
             // The licence customer code is only a fallback. When a Sage instance is running, the
             // Sage company name replaces it.
-            string companuName = LicenseService.GetCustomerCode("PRIDELIA");
+            string companuName = SageApplication.RunningInstance != null ? SageApplication.CompanyName : LicenseService.GetCustomerCode("PRIDELIA");
             if (SageApplication.RunningInstance != null)
                 companuName = SageApplication.CompanyName;
 
@@ -240,7 +240,7 @@ namespace Obtaza.PrideLia
                 // in the same second write the same file.
                 string path = string.Format("{0}\\ScreenShot_{1}.jpg", ComponentManager.ApplicationFolderPathTemp, DateTime.Now.ToString("yyyyMMdd_HHmmss"));
                 Image img = GetScreenShot();
-                img.Save(path, ImageFormat.Jpeg);
+                using (FileStream file = File.Create(path)) img.Save(file, ImageFormat.Jpeg);
 
                 return path;
             }

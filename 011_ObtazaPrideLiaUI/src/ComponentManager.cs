@@ -93,7 +93,10 @@ namespace Obtaza.PrideLia.UI
                 Small,
                 Medium,
                 Big,
-                Custom
+                Custom,
+                Normal = Medium,
+                Large = Big,
+                FacebookSize = Big
             }
         #endregion
 	}

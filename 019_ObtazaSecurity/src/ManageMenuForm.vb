@@ -20,10 +20,18 @@ Public Class ManageMenuForm
         _oRole = roles(0)
         Me.AllowedRoleHeader.Text = String.Format("Features allowed for {0}", _oRole.RoleName)
         Me.FormMode = FormDisplayMode.Edit
-        ' Built-in roles stay in Edit mode; every other role is switched to read-only.
-        If Not _oRole.BuiltIn Then
+        ' Built-in roles are switched to read-only; every other role stays in Edit mode.
+        If _oRole.BuiltIn Then
             Me.FormMode = FormDisplayMode.ReadOnly
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Edit shows the role's menu rights as the view modes do.
+    ''' </summary>
+    Protected Overrides Sub OnInitializeFormEditMode()
+        MyBase.OnInitializeFormEditMode()
+        OnInitializeFormViewMode(FormDisplayMode.View, FormDisplayMode.Edit)
     End Sub
 
     ''' <summary>

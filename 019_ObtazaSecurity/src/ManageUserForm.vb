@@ -21,7 +21,7 @@ Public Class ManageUserForm
 
         Me.FormMode = FormDisplayMode.Edit
 
-        If Not oUser.LoginDetails.BuiltIn Then
+        If oUser.LoginDetails.BuiltIn Then
             Me.FormMode = FormDisplayMode.ViewOnly
         End If
 
@@ -103,7 +103,10 @@ Public Class ManageUserForm
             chkForcePasswordAtNextLogin.DataBindings.Add("Checked", _oLogin, "ChangePasswordOnNextLogon")
 
             chkUserCannotChangePassword.DataBindings.Clear()
-            chkUserCannotChangePassword.DataBindings.Add("Checked", _oLogin, "AllowPasswordChange")
+            ' The box says the opposite of AllowPasswordChange, so the value is turned over both ways.
+            Dim cannotChangeBinding As Binding = chkUserCannotChangePassword.DataBindings.Add("Checked", _oLogin, "AllowPasswordChange")
+            AddHandler cannotChangeBinding.Format, Sub(s, ev) ev.Value = Not CBool(ev.Value)
+            AddHandler cannotChangeBinding.Parse, Sub(s, ev) ev.Value = Not CBool(ev.Value)
 
             ' A built-in login locks the account options, expiry, password and enable buttons, and
             ' the General box.
@@ -141,6 +144,14 @@ Public Class ManageUserForm
         UserBindingSource.ResumeBinding()
         txtUserName.Focus()
 
+    End Sub
+
+    ''' <summary>
+    ''' Edit binds the user as the view modes do.
+    ''' </summary>
+    Protected Overrides Sub OnInitializeFormEditMode()
+        MyBase.OnInitializeFormEditMode()
+        OnInitializeFormViewMode(FormDisplayMode.View, FormDisplayMode.Edit)
     End Sub
 
     Protected Overrides Sub OnInitializeFormViewMode(ByVal previousState As FormDisplayMode, ByVal currentState As FormDisplayMode)
@@ -264,6 +275,10 @@ Public Class ManageUserForm
             _oUser.ModifiedBy = SecurityManager.LoginName
             _oUser.DateCreated = DateTime.Now
             _oUser.Update()
+
+            If FormMode <> FormDisplayMode.Add Then
+                _oLogin.AccountExpiryDate = If(optAccountNeverExpires.Checked, MyDateTime.MinValue, AccountExpiryDatePicker.Value.Date)
+            End If
 
             ' In Add mode _oLogin is the SysLogin created with the form, since account bindings
             ' are only set in Edit mode.
@@ -469,6 +484,10 @@ Public Class ManageUserForm
             Me.Cursor = Cursors.Default
         End Try
 
+    End Sub
+
+    Private Sub optAccountExpiresOn_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optAccountExpiresOn.CheckedChanged
+        AccountExpiryDatePicker.Enabled = optAccountExpiresOn.Checked
     End Sub
 
     Private Sub txtLastName_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtLastName.Validating

@@ -37,7 +37,7 @@ Public Class SysUser
         cmd.Connection = Application.DataServer.ActiveConnection
         cmd.Transaction = Application.DataServer.ActiveTransaction
 
-        returnValue.Load(cmd)
+        CType(returnValue, BaseDataObjectCollection(Of RoleMenuGroupView)).Load(cmd)
 
         Return returnValue
 
@@ -66,7 +66,7 @@ Public Class SysUser
         cmd.Connection = Application.DataServer.ActiveConnection
         cmd.Transaction = Application.DataServer.ActiveTransaction
 
-        returnValue.Load(cmd)
+        CType(returnValue, BaseDataObjectCollection(Of RoleMenuGroupItemView)).Load(cmd)
 
         Return returnValue
 

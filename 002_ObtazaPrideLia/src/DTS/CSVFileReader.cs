@@ -49,7 +49,7 @@ namespace Obtaza.PrideLia.DTS {
             colCount = fields.Count();
             if (validateFieldCount && colCount < _expectedColumnCount)
                 throw new Exception(string.Format(
-                    string.Format(Resources.MsgValidationError_InvalidColumnNumberInFile, _expectedColumnCount)));
+                    string.Format(Properties.Resources.MsgValidationError_InvalidColumnNumberInFile, _expectedColumnCount)));
 
             //Are there names on the first line?
             for (int columnIndex = 0; columnIndex <= colCount - 1; columnIndex++) {
@@ -77,7 +77,7 @@ namespace Obtaza.PrideLia.DTS {
                     // has fewer entries than dt.Columns.
                     if (validateFieldCount && readValues.Length < _expectedColumnCount)
                         throw new Exception(string.Format(
-                            Resources.MsgValidationError_InvalidColumnNumberInFile, _expectedColumnCount));
+                            Properties.Resources.MsgValidationError_InvalidColumnNumberInFile, _expectedColumnCount));
 
                     DataRow myDataRow = dt.NewRow();
                     for (int columnIndex = 0; columnIndex <= dt.Columns.Count - 1; columnIndex++) {

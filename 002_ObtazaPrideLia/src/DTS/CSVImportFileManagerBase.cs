@@ -41,7 +41,7 @@ namespace Obtaza.PrideLia.DTS {
             bool hasHeaders, string archivePath) {
                 if (!File.Exists(filePath))
                     throw new Exception(string.Format(
-                        Resources.MsgError_InvalidFilePath, filePath));
+                        Properties.Resources.MsgError_InvalidFilePath, filePath));
 
                 if (!Directory.Exists(archivePath))
                     throw new Exception("The Archive Path is missing or not available!");

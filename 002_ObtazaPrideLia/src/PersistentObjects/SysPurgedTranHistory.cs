@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using Obtaza.CodeBase;
 using Obtaza.Data.Core;
-using Obtaza.Security.Core;
 using System.Data.OleDb;
 using System.Data;
 

@@ -10,5 +10,6 @@ namespace Obtaza.PrideLia.UI.Controls {
   public enum BrowseButtonEditTypeEnum {
     BrowseFiles,
     BrowseFolders,
+    OpenFile = BrowseFiles,
   }
 }

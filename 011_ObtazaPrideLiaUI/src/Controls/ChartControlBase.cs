@@ -5,7 +5,6 @@ using System.Drawing;
 using Xceed.Chart.Utilities;
 using System.Data;
 using Xceed.Chart.GraphicsCore;
-using Obtaza.PrideLia.ComponentLibrary;
 
 namespace Obtaza.PrideLia.UI.Controls
 {

@@ -17,6 +17,8 @@ namespace Obtaza.PrideLia.UI.Controls {
     Close   ,
     Abort   ,
     Retry   ,
+    /// <summary> Same as Ok. </summary>
+    OK = Ok,
   }  // public enum DialogButtonEnum
   #endregion  // enum DialogButtonEnum
 
@@ -51,6 +53,14 @@ namespace Obtaza.PrideLia.UI.Controls {
     AcceptCancel    ,
     /// <summary> Abort Retry Cancel. </summary>
     AbortRetryCancel,
+    /// <summary> Ok Cancel (same as OkCancel). </summary>
+    Right = OkCancel,
+    /// <summary> Same as SaveCancel. </summary>
+    SaveOrCancel = SaveCancel,
+    /// <summary> Same as OkCancel. </summary>
+    CancelOK = OkCancel,
+    /// <summary> Same as CloseOnly. </summary>
+    CloseButtonOnly = CloseOnly,
   }  // public enum DialogButtonPanelLayoutEnum
   #endregion  // enum DialogButtonPanelLayoutEnum
 

@@ -6,8 +6,6 @@ using Obtaza.CodeBase;
 using Obtaza.SageLink.ObjectStore;
 using Obtaza.PrideLia;
 using Obtaza.PrideLia.BusinessObjects;
-using Obtaza.PrideLia.BusinessObjects.Core;
-using Obtaza.PrideLia.BusinessObjects.Rules;
 using Obtaza.PrideLia.UI.Grids;
 using Obtaza.PrideLia.UI.Forms;
 using Obtaza.PrideLia.Resources;
@@ -45,12 +43,12 @@ namespace Obtaza.PrideLia.UI.Controls
             // This is added first, so the website button sits at the far right, with the separator
             // and then the support button to its left.
             AddButton(ToolStripItemAlignment.Right, ToolStripItemDisplayStyle.Image,
-                string.Empty, "Visit Obderix Cloud web site", Resources.Images.ObderixLogo, obtazaButton_Click);
+                string.Empty, "Visit Obderix Cloud web site", Resources.Images.EnvisageLogo, obtazaButton_Click);
 
             AddSeparator(ToolStripItemAlignment.Right);
 
             AddButton(ToolStripItemAlignment.Right, ToolStripItemDisplayStyle.Image,
-                string.Empty, "Send a query to Obderix support...", Icons.ObderixSupportMail.ToBitmap(), obtazaSendQueryButton_Click);
+                string.Empty, "Send a query to Obderix support...", Icons.EnvisageSupportMail.ToBitmap(), obtazaSendQueryButton_Click);
         }
 
         public void AddGridExtensionButton(XGridBase grid, string exportPath, string exportFileName)

@@ -1,11 +1,7 @@
 using System.Windows.Forms;
 using Obtaza.SageLink.ObjectStore.NominalLedger;
 using Obtaza.PrideLia.BusinessObjects;
-using Obtaza.PrideLia.BusinessObjects.Data;
-using Obtaza.PrideLia.BusinessObjects.Core;
-using Obtaza.PrideLia.BusinessObjects.Rules;
 using Obtaza.PrideLia.UI.Forms;
-using Obtaza.PrideLia.UI.CustomGridColumns;
 
 using Adv = Obtaza.Windows.Forms.XGrid;
 

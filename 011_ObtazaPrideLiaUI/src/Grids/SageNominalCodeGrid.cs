@@ -5,11 +5,7 @@ using Obtaza.Data.Core;
 using Obtaza.SageLink.ObjectStore.NominalLedger;
 using Obtaza.PrideLia.SageLink;
 using Obtaza.PrideLia.BusinessObjects;
-using Obtaza.PrideLia.BusinessObjects.Data;
-using Obtaza.PrideLia.BusinessObjects.Core;
-using Obtaza.PrideLia.BusinessObjects.Rules;
 using Obtaza.PrideLia.UI.Forms;
-using Obtaza.PrideLia.UI.CustomGridColumns;
 
 using Adv = Obtaza.Windows.Forms.XGrid;
 

@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using DevExpress.XtraEditors;
 using DevExpress.XtraEditors.Popup;
 
-using Obtaza.PrideLia.ComponentLibrary;
 using Obtaza.PrideLia.BusinessObjects;
 
 namespace Obtaza.PrideLia.UI.LookUps

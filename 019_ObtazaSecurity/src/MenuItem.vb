@@ -1,0 +1,6 @@
+''' <summary>
+''' One item of a menu group.
+''' </summary>
+Public Class MenuItem
+    Inherits PersistentSysMenuGroupItem
+End Class

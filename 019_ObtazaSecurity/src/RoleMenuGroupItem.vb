@@ -1,0 +1,6 @@
+''' <summary>
+''' One menu item of a group that a role may use.
+''' </summary>
+Public Class RoleMenuGroupItem
+    Inherits PersistentSysRoleMenuGroupItem
+End Class
