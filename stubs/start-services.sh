@@ -28,3 +28,7 @@ if ! (exec 3<>"/dev/tcp/127.0.0.1/$SQLSERVER_PORT") 2>/dev/null; then
   for i in $(seq 1 50); do (exec 3<>"/dev/tcp/127.0.0.1/$SQLSERVER_PORT") 2>/dev/null && break; sleep 0.2; done
 fi
 export OBTAZA_SECURITY_CONNECTION="Data Source=127.0.0.1,$SQLSERVER_PORT;Initial Catalog=ObtazaSecurity;User ID=sa;Password=stand-in;"
+
+# Windows programs the add-on starts (EXCEL.EXE, explorer.exe, opening a file or page): stand-in
+# scripts that record what they were asked to open in $OBTAZA_OPENED.
+export PATH="$OBTAZA_ROOT/stubs/Programs:$PATH" OBTAZA_OPENED="${OBTAZA_OPENED:-/tmp/obtaza-opened.log}"

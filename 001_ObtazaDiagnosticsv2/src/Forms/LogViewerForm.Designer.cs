@@ -87,7 +87,7 @@ namespace Obtaza.Diagnostics.v2.Forms {
             this.buttonEdit1.DialogFilter = "All Files (*.*)|*.*";
             this.buttonEdit1.DialogRootFolder = System.Environment.SpecialFolder.Desktop;
             this.buttonEdit1.DialogShowNewFolderButton = true;
-            this.buttonEdit1.DialogType = Obtaza.Windows.Forms.v2.Controls.BrowseButtonEditTypeEnum.Folder;
+            this.buttonEdit1.DialogType = Obtaza.Windows.Forms.v2.Controls.BrowseButtonEditTypeEnum.BrowseFolder;
             this.buttonEdit1.Location = new System.Drawing.Point(75, 12);
             this.buttonEdit1.Name = "buttonEdit1";
             this.buttonEdit1.Properties.Buttons.AddRange(new DevExpress.XtraEditors.Controls.EditorButton[] {

@@ -4,6 +4,7 @@ using System.Text;
 using Obtaza.Diagnostics.v2.Properties;
 
 namespace Obtaza.Diagnostics.v2.LogFile {
+    using Resources = Obtaza.Diagnostics.v2.Properties.Resources;
     /// <summary>
     /// Builds a page from the HTMLHeader and HTMLFooter resource templates, with each entry written
     /// as a table row between them.

@@ -100,6 +100,8 @@ namespace Obtaza.Windows.Forms.v2.Controls
         {
             InitializeComponent();
 
+            // The layout engine then keeps the 54 pixels as well, instead of undoing each resize.
+            MinimumSize = MaximumSize = new Size(0, 54);
             Resize += FileInfoPanel_Resize;
             fileNameLabel.Click += fileNameLabel_Click;
             fileLocationLabel.Click += fileLocationLabel_Click;

@@ -1,7 +1,7 @@
 using System;
 using System.Drawing;
 using System.Windows.Forms;
-using Obtaza.Windows.Forms.v2.XGrid;
+using Obtaza.Windows.Forms.XGrid;
 using Obtaza.CodeBase.Extensions;
 using Obtaza.Resources.v2;
 using Obtaza.CodeBase;

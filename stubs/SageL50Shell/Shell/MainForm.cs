@@ -1,6 +1,10 @@
 // Stand-in for the Sage 50 Accounts shell: its main window, with a menu per module of the add-on.
 using System;
 using System.Windows.Forms;
+using Obtaza.PrideLia;
+using Obtaza.PrideLia.BusinessObjects;
+using Obtaza.PrideLia.UI.Grids;
+using SageL50Shell.Core;
 
 namespace SageL50Shell
 {
@@ -10,7 +14,7 @@ namespace SageL50Shell
 
         public MainForm()
         {
-            Text = "Sage 50 Accounts";
+            Text = string.Format("Sage 50 Accounts - {0} - {1}", Component.SageApplication.CompanyName, ComponentManager.APP_NAME);
             Width = 1024;
             Height = 700;
             IsMdiContainer = true;
@@ -23,6 +27,25 @@ namespace SageL50Shell
             AddMenu("Re&ports");
             AddMenu("&Tools");
             Controls.Add(_menu);
+
+            AddEntry("Tools", "Send a Query to Support...", () => Obtaza.PrideLia.UI.ComponentManager.SendObtazaQuery());
+            AddEntry("Tools", "Online Help", ComponentManager.OpenOnLineHelp);
+            AddEntry("Tools", "Log Viewer", () => Obtaza.Diagnostics.v2.LogFileServices.OpenLogFileViewer(Obtaza.Diagnostics.v2.LogFileTypeEnum.HTMLFormat, ComponentManager.ApplicationFolderPathLog));
+            AddEntry("Tools", "Purged Transactions History", () =>
+            {
+                var grid = new PurgedTranHistoryGrid();
+                grid.InitializeGrid();
+                var history = new SysPurgedTranHistorys();
+                history.Load();
+                grid.RefreshGrid(history);
+                ShowChild("Purged Transactions History", grid);
+            });
+            AddEntry("Tools", "Sage Nominal Codes", () =>
+            {
+                var grid = new SageNominalCodeGrid();
+                grid.InitializeGrid();
+                ShowChild("Sage Nominal Codes", grid);
+            });
         }
 
         private ToolStripMenuItem AddMenu(string text)
@@ -32,7 +55,16 @@ namespace SageL50Shell
             return item;
         }
 
-        /// <summary>Adds an entry point of the add-on to a module's menu; errors are shown, not thrown.</summary>
+        /// <summary>Shows a control of the add-on in a window of its own inside the shell.</summary>
+        private void ShowChild(string title, Control control)
+        {
+            Form child = new Form { Text = title, MdiParent = this, Width = 800, Height = 500 };
+            control.Dock = DockStyle.Fill;
+            child.Controls.Add(control);
+            child.Show();
+        }
+
+        /// <summary>Adds an entry point of the add-on to a module's menu; an error is shown in the advanced error form.</summary>
         internal void AddEntry(string menu, string text, Action open)
         {
             foreach (ToolStripMenuItem item in _menu.Items)
@@ -40,7 +72,12 @@ namespace SageL50Shell
                     item.DropDownItems.Add(text, null, (s, e) =>
                     {
                         try { open(); }
-                        catch (Exception ex) { MessageBox.Show(this, ex.ToString(), text, MessageBoxButtons.OK, MessageBoxIcon.Error); }
+                        catch (Exception ex)
+                        {
+                            var errorForm = new Obtaza.Windows.Forms.v2.Forms.AdvancedErrorDisplayForm();
+                            errorForm.InitializeForm(ex, text);
+                            errorForm.Show(this);
+                        }
                     });
         }
     }

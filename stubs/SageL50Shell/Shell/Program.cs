@@ -1,5 +1,6 @@
-// Stand-in for the Sage 50 Accounts shell (its maker's host program, which is not to be had): it starts
-// the add-on and opens each of its entry points from a menu.
+// Stand-in for the Sage 50 Accounts shell (its maker's host program, which is not to be had): it opens
+// the add-on's database and the Sage company, starts the add-on and opens each of its entry points
+// from a menu.
 using System;
 using System.Windows.Forms;
 
@@ -12,7 +13,17 @@ namespace SageL50Shell
         {
             Application.EnableVisualStyles();
             Application.SetCompatibleTextRenderingDefault(false);
+            try
+            {
+                AddIn.Start();
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(ex.ToString(), "The add-on could not be started", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                return;
+            }
             Application.Run(new MainForm());
+            AddIn.Stop();
         }
     }
 }
