@@ -28,10 +28,12 @@ namespace Obtaza.Tests.Core
             string outbox = Environment.GetEnvironmentVariable("MAPI_OUTBOX") ?? "/tmp/mapi-outbox";
             MapiMailMessage message = new MapiMailMessage(query, "Body");
             message.Recipients.Add(new Recipient(EMailService.MAIL_OBTAZA_SUPPORT, MapiMailMessage.RecipientType.To));
-            message.Files.Add(EMailService.SaveScreenShot());
+            string attachment = Path.Combine(_folder, "Query.txt");
+            File.WriteAllText(attachment, query);
+            message.Files.Add(attachment);
             message.ShowDialog();
             string sent = Directory.GetFiles(outbox).Select(File.ReadAllText).Single(m => m.Contains(query));
-            Assert.Contains("ScreenShot_", sent);
+            Assert.Contains("Attachment: " + attachment, sent);
         }
     }
 }
