@@ -283,6 +283,7 @@ namespace Obtaza.PrideLia.SageLink
 			SDOHelper.Write(_transactionPost.Header, "POSTED_DATE", dataRecord.TransactionDate);
 			SDOHelper.Write(_transactionPost.Header, "INV_REF", dataRecord.TransactionReference);
 			SDOHelper.Write(_transactionPost.Header, "DETAILS", dataRecord.SecondReference);
+			SDOHelper.Write(_transactionPost.Header, "TYPE", dataRecord.TransactionType == TransactionTypeEnum.SalesInvoice || dataRecord.TransactionType == TransactionTypeEnum.SalesOpInvoice ? "SI" : "SC");
 
             // With no analysis lines, one split is made from the header fields. Otherwise there is
             // one split per analysis line.
@@ -388,6 +389,7 @@ namespace Obtaza.PrideLia.SageLink
 			// added.
 			MySage.GetBank(dataRecord.BankReference);
 			SDOHelper.Write(_transactionPost.Header, "BANK_CODE", dataRecord.BankReference.ToUpper());
+			SDOHelper.Write(_transactionPost.Header, "TYPE", dataRecord.TransactionType == TransactionTypeEnum.SalesReceipt ? "SR" : "SP");
 
 			CreateSalesPaymentReceiptSplitRecord(dataRecord);
 

@@ -58,7 +58,7 @@ namespace SageDataObject280
     public class TransactionPost
     {
         #region Fields
-        private static readonly string[] _customerTypes = { "SI", "SC", "SR", "SA" };
+        private static readonly string[] _customerTypes = { "SI", "SC", "SR", "SA", "SP" };
         private static readonly string[] _supplierTypes = { "PI", "PC", "PP", "PA" };
         private readonly WorkSpace _workSpace;
         private readonly HeaderData _header = new HeaderData();
@@ -102,7 +102,7 @@ namespace SageDataObject280
                 string type = header.Text("TYPE").ToUpper();
                 bool isCustomer = Array.IndexOf(_customerTypes, type) >= 0;
                 if (!isCustomer && Array.IndexOf(_supplierTypes, type) < 0)
-                    throw new Exception(string.Format("Transaction TYPE '{0}' is not SI, SC, SR, SA, PI, PC, PP or PA.", type));
+                    throw new Exception(string.Format("Transaction TYPE '{0}' is not SI, SC, SR, SA, SP, PI, PC, PP or PA.", type));
                 string account = header.Text("ACCOUNT_REF").ToUpper();
                 if (Lookup(isCustomer ? "sales_ledger" : "purchase_ledger", "account_ref", account, "name") == null)
                     throw new Exception(string.Format("Account reference '{0}' does not exist.", account));
