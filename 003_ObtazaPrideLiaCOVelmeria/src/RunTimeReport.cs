@@ -162,7 +162,7 @@ namespace Obtaza.PrideLia.COVelmeria
                         {
                             // Only Period and Quarter columns are summed, so other column types,
                             // including the YTD column itself, add nothing to the total.
-                            if (column.PeriodType == PeriodTypeEnumX.Period || column.PeriodType == PeriodTypeEnumX.Quarter)
+                            if (column.PeriodType == PeriodTypeEnumX.Month || column.PeriodType == PeriodTypeEnumX.Quarter)
                             {
 
                                 total = (total ?? 0m) + Convert.ToDecimal(row[column.Title]);
@@ -242,7 +242,7 @@ namespace Obtaza.PrideLia.COVelmeria
             {
                 if (group.Items.Count > 0)
                 {
-                    if (group.Items.First.ItemType == ReportGroupItemTypeEnum.Sales)
+                    if (group.Items.First.ItemType == ReportItemType.RevenueAssets)
                     {
                         salesGroup = group;
                         break;
@@ -259,7 +259,7 @@ namespace Obtaza.PrideLia.COVelmeria
                 if (row["SourceObject"] != null && row["SourceObject"].GetType() == typeof(NLReportGroupItem))
                 {
                     NLReportGroupItem item = (NLReportGroupItem)row["SourceObject"];
-                    if (item.ReportGroupID == salesGroup.ReportGroupID && item.ItemType == ReportGroupItemTypeEnum.Sales)
+                    if (item.ReportGroupID == salesGroup.ReportGroupID && item.ItemType == ReportItemType.RevenueAssets)
                     {
                         // Assumes the cell is not DBNull; Convert.ToDecimal throws on DBNull.
                         result += (Convert.ToDecimal(row[column.Title]));

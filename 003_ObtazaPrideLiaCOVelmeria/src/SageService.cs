@@ -4,7 +4,7 @@ using System.Data.Odbc;
 using System.Text;
 using System.Windows.Forms;
 using Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects;
-using Obtaza.SageLine50.MySage;
+using static Obtaza.SageLine50.MySage;
 using Obtaza.Windows.Forms;
 
 namespace Obtaza.PrideLia.COVelmeria

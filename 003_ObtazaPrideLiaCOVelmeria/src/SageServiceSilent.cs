@@ -1,7 +1,7 @@
 using System;
 using Obtaza.Data.Core;
 using Obtaza.PrideLia.SageLink;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 using System.Data;
 using SageDataObject280;
 using Obtaza.CodeBase;
@@ -129,7 +129,7 @@ namespace Obtaza.PrideLia.COVelmeria
                 LogEntry("P&L Report Data Gathering Started...");
                 // The check runs before _isRunning is set, so a failure here reports an error
                 // through the finally block while IsRunning never becomes true.
-                if (!SageService.IsDepartmentAndNominalBudgetSet() && ComponentManager.ParameterInfo.ReportingDataSourceID == 0)
+                if (!Obtaza.PrideLia.SageLink.SageService.IsDepartmentAndNominalBudgetSet() && ComponentManager.ParameterInfo.ReportingDataSourceID == 0)
                 {
                     throw new Exception("The departmental budgeting in Sage is not set but the report settings are set to get data from Budgeting info, please enable the departmental budgeting in Sage or change the settings in PrideLiaions!");
                 }

@@ -193,7 +193,7 @@ namespace Obtaza.PrideLia.Retail
             _month = month;
             _transactionDate = day;
             _shopDays = new ShopDayTranStatusInfos();
-            foreach (SysShop shop in ComponentManager.Shops)
+            foreach (SysShop shop in Obtaza.PrideLia.ComponentManager.Shops)
             {
                 ShopDayTranStatusInfo infoShopDay = new ShopDayTranStatusInfo(shop, day, month);
                 DataView dv = new DataView(dataSource);

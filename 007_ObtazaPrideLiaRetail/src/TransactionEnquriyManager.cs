@@ -142,7 +142,7 @@ namespace Obtaza.PrideLia.Retail
             if (dateTo < shopDateTo)
                 shopDateTo = dateTo;
             _theTable = CreateDataTable(type);
-            foreach (SysShop shop in ComponentManager.Shops)
+            foreach (SysShop shop in Obtaza.PrideLia.ComponentManager.Shops)
             {
                 if (shopID == 0 || shopID == shop.ShopID)
                 {
@@ -273,7 +273,7 @@ namespace Obtaza.PrideLia.Retail
             strSQL.AppendLine(String.Format("where     {0} = {1} ", "TransactionTypeLinkID", tranTypeLink.TransactionTypeLinkID));
             strSQL.AppendLine(String.Format("and       {0} between #{1}# and #{2}#", "TransactionDate", tranDate.ToString("MM/dd/yyyy"), tranDate2.ToString("MM/dd/yyyy")));
             strSQL.AppendLine(String.Format("and       {0} = {1}", "ShopID", shopID));
-            return ComponentManager.ExecuteScalarAsDouble(ComponentManager.PrepareSPCommand(strSQL.ToString()));
+            return Obtaza.PrideLia.ComponentManager.ExecuteScalarAsDouble(Obtaza.PrideLia.ComponentManager.PrepareSPCommand(strSQL.ToString()));
         }
         /// <summary>
         /// Posted rows carry no link ID, so they are matched by TransactionTypeID together with
@@ -287,7 +287,7 @@ namespace Obtaza.PrideLia.Retail
             strSQL.AppendLine(String.Format("where     {0} = {2} and {1} = '{3}'", "TransactionTypeID", "IntegrationCode", tranTypeLink.TransactionTypeID, EscapeSqlText(tranTypeLink.IntegrationCode)));
             strSQL.AppendLine(String.Format("and       {0} between #{1}# and #{2}#", "TransactionDate", tranDate.ToString("MM/dd/yyyy"), tranDate2.ToString("MM/dd/yyyy")));
             strSQL.AppendLine(String.Format("and       {0} = {1}", "ShopID", shopID));
-            return ComponentManager.ExecuteScalarAsDouble(ComponentManager.PrepareSPCommand(strSQL.ToString()));
+            return Obtaza.PrideLia.ComponentManager.ExecuteScalarAsDouble(Obtaza.PrideLia.ComponentManager.PrepareSPCommand(strSQL.ToString()));
         }
         private static String EscapeSqlText(Object value)
         {

@@ -7,7 +7,7 @@ namespace Obtaza.PrideLia.Retail
     using Obtaza.PrideLia;
     using Obtaza.PrideLia.Retail.BusinessObjects;
     using SageL50Shell.Core;
-    using SageL50Shell.Core.Component;
+    using static SageL50Shell.Core.Component;
 
     /// <summary>
     /// Reads, summarises, posts and deletes the shop till transactions held in the

@@ -8,6 +8,12 @@ namespace Obtaza.PrideLia.Retail
     {
         None = 0,
         Sales = 1,
-        Receipt = 3
+        Receipt = 3,
+        // The names the screens use: Any applies no type filter, Credit is a sales link (credited
+        // to a nominal), Lodgement and ForeignSoftwareCurrency are receipt links (to a bank).
+        Any = None,
+        Credit = Sales,
+        Lodgement = Receipt,
+        ForeignSoftwareCurrency = Receipt
     }
 }

@@ -1,6 +1,5 @@
 using Obtaza.PrideLia;
 using Obtaza.PrideLia.Retail.PersistentObjects;
-using Obtaza.PrideLia.Retail.OfflineServices;
 
 namespace Obtaza.PrideLia.Retail.SageLink
 {

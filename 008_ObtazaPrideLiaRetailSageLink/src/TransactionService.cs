@@ -16,6 +16,8 @@ using Obtaza.SageLink.ObjectStore.SalesLedger;
 
 namespace Obtaza.PrideLia.Retail.SageLink
 {
+    using TransactionTypeEnum = global::Obtaza.SageLink.TransactionTypeEnum;
+
     public class TransactionService
     {
         #region Private Fields
@@ -394,7 +396,7 @@ namespace Obtaza.PrideLia.Retail.SageLink
             credit.CustomerAccountNumber = Retail.ComponentManager.ParameterInfo.CustomerAccountNumber;
             credit.TransactionReference = "Shops (Credits)";
             credit.TransactionDate = transactionDate;
-            credit.TransactionType = TransactionTypeEnum.Credit;
+            credit.TransactionType = TransactionTypeEnum.CreditNote;
 
             DataTable creditDetails = TransactionManager.SelectPostingData_CreditDetails(shopID, transactionDate);
             if (creditDetails.Rows.Count == 0)
@@ -504,7 +506,7 @@ namespace Obtaza.PrideLia.Retail.SageLink
             till.TransactionDate = transactionDate;
             if (isCredit)
             {
-                till.TransactionType = TransactionTypeEnum.Credit;
+                till.TransactionType = TransactionTypeEnum.CreditNote;
             }
             else
             {

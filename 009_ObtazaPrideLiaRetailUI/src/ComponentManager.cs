@@ -1,7 +1,6 @@
 using Obtaza.PrideLia.Retail;
 using System.Windows.Forms;
 using DevExpress.XtraEditors.Popup;
-using Obtaza.PrideLia.Security;
 using Obtaza.PrideLia.Retail.PersistentObjects;
 using Obtaza.PrideLia.Retail.BusinessObjects;
 

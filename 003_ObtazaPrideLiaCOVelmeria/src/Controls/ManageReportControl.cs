@@ -4,8 +4,6 @@ using System.Windows.Forms;
 using Obtaza.PrideLia.COVelmeria.Grids;
 using Obtaza.Data.Core;
 using Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects;
-using Obtaza.PrideLia.COVelmeria.ObjectStore.SqlClient;
-using Obtaza.PrideLia.DataAccess;
 
 
 namespace Obtaza.PrideLia.COVelmeria.Controls

@@ -1,6 +1,7 @@
 using System;
 using Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects;
 using DevExpress.XtraEditors.Popup;
+using Obtaza.PrideLia.UI.LookUps;
 
 namespace Obtaza.PrideLia.COVelmeria.Controls
 {

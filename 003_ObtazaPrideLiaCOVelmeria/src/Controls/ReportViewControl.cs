@@ -7,7 +7,6 @@ using Obtaza.PrideLia.UI.Grids;
 using System.Drawing;
 using System.Data;
 using Obtaza.PrideLia.UI.Forms;
-using Obtaza.PrideLia.UI.Utilities;
 using Xceed.Grid;
 using Obtaza.Windows.Forms.XGrid;
 using Obtaza.PrideLia.COVelmeria.Forms;
@@ -148,7 +147,7 @@ namespace Obtaza.PrideLia.COVelmeria.Controls
         }
 
         
-        public XGridBase TheGrid
+        public Obtaza.PrideLia.UI.Grids.XGridBase TheGrid
         {
             get
             {

@@ -1,5 +1,6 @@
 using System;
 using DevExpress.XtraEditors.Popup;
+using Obtaza.PrideLia.UI.LookUps;
 
 namespace Obtaza.PrideLia.COVelmeria.Controls
 {

@@ -3,7 +3,6 @@ using Obtaza.PrideLia.SageLink;
 using System.Text;
 using SageDataObject280;
 using System.Data;
-using Obtaza.PrideLia.SageLink.ObjectStore.Records;
 
 namespace Obtaza.PrideLia.COVelmeria.Report
 {

@@ -1,7 +1,7 @@
 using System;
 using System.Data;
 using Obtaza.Data.Core;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 
 namespace Obtaza.PrideLia.Retail.BusinessObjects
 {

@@ -1,6 +1,6 @@
 using System;
 using Obtaza.PrideLia.BusinessObjects;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 
 
 namespace Obtaza.PrideLia.Retail.BusinessObjects

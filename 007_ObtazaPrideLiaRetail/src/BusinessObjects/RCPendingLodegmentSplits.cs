@@ -3,7 +3,7 @@ using System.Linq;
 using System.Text;
 using Obtaza.PrideLia.Retail.PersistentObjects;
 using Obtaza.Data.Core;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 
 namespace Obtaza.PrideLia.Retail.BusinessObjects
 {

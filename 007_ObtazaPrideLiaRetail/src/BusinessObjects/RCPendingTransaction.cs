@@ -2,7 +2,7 @@ using System;
 using Obtaza.PrideLia.BusinessObjects;
 using Obtaza.PrideLia;
 using Obtaza.Data.Core;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 
 namespace Obtaza.PrideLia.Retail.BusinessObjects
 {

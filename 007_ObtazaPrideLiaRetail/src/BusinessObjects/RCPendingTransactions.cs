@@ -1,10 +1,9 @@
 using System;
 using System.Linq;
 using System.Text;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 using Obtaza.Data.Core;
 using System.Data;
-using SageL50Shell.Core.Entity;
 using System.Data.OleDb;
 
 namespace Obtaza.PrideLia.Retail.BusinessObjects
@@ -75,10 +74,10 @@ namespace Obtaza.PrideLia.Retail.BusinessObjects
             if (shopID > 0)
                 sql = string.Format("{0} and {1}={2}", sql, RCPendingTransaction.FIELD_ShopID, shopID);
 
-            var command = ComponentManager.PrepareSPCommand(sql);
+            var command = Obtaza.PrideLia.ComponentManager.PrepareSPCommand(sql);
             command.Parameters.Add(new OleDbParameter("TransactionDate", date));
 
-            return ComponentManager.ExecuteScalarAsInt(command);
+            return Obtaza.PrideLia.ComponentManager.ExecuteScalarAsInt(command);
         }
 
         /// <summary>
@@ -91,7 +90,7 @@ namespace Obtaza.PrideLia.Retail.BusinessObjects
                 sql = string.Format("{0} where {1}={2}", sql, RCPendingTransaction.FIELD_ShopID, shopID);
 
 
-            return ComponentManager.ExecuteScalarAsDateTime(ComponentManager.PrepareSPCommand(sql));
+            return Obtaza.PrideLia.ComponentManager.ExecuteScalarAsDateTime(Obtaza.PrideLia.ComponentManager.PrepareSPCommand(sql));
         }
 
         /// <summary>
@@ -104,7 +103,7 @@ namespace Obtaza.PrideLia.Retail.BusinessObjects
                 sql = string.Format("{0} where {1}={2}", sql, RCPendingTransaction.FIELD_ShopID, shopID);
 
 
-            return ComponentManager.ExecuteScalarAsDateTime(ComponentManager.PrepareSPCommand(sql));
+            return Obtaza.PrideLia.ComponentManager.ExecuteScalarAsDateTime(Obtaza.PrideLia.ComponentManager.PrepareSPCommand(sql));
         }
         #endregion
     }

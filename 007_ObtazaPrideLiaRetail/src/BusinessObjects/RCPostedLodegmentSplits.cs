@@ -1,6 +1,6 @@
 using System;
 using System.Linq;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 using Obtaza.Data.Core;
 using System.Data;
 using System.Data.OleDb;

@@ -7,7 +7,7 @@ using Obtaza.PrideLia.Retail.PersistentObjects;
 using Obtaza.PrideLia.Resources;
 using Obtaza.PrideLia.SageLink;
 using Obtaza.SageLine50;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 
 namespace Obtaza.PrideLia.Retail.BusinessObjects
 {
@@ -485,14 +485,14 @@ namespace Obtaza.PrideLia.Retail.BusinessObjects
         /// </summary>
         public void ValidateForDelete()
         {
-            int count = ComponentManager.ExecuteScalarAsInt(ComponentManager.PrepareSPCommand(
+            int count = Obtaza.PrideLia.ComponentManager.ExecuteScalarAsInt(Obtaza.PrideLia.ComponentManager.PrepareSPCommand(
                 string.Format("select count (*) from {0} where {1}={2}",
                 "[RCPendingTransaction]",FIELD_TRANSACTIONTYPELINKID,TransactionTypeLinkID.ToString())));
             if(count>0)
             {
                 throw new Exception(string.Format("This entry cannot be deleted as it is in use on {0} pending transactions!", count.ToString()));
             }
-            count = ComponentManager.ExecuteScalarAsInt(ComponentManager.PrepareSPCommand(
+            count = Obtaza.PrideLia.ComponentManager.ExecuteScalarAsInt(Obtaza.PrideLia.ComponentManager.PrepareSPCommand(
                 string.Format("select count (*) from {0} where {1}='{2}' and (SalesNetValue+SalesTaxValue+ReceiptValue)<>0",
                 "[RCPostedTransaction]", FIELD_INTEGRATIONCODE, IntegrationCode == null ? null : IntegrationCode.Replace("'", "''"))));
             if (count > 0)

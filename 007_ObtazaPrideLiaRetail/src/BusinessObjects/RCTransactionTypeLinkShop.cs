@@ -4,7 +4,7 @@ using Obtaza.PrideLia.BusinessObjects;
 using Obtaza.PrideLia.Retail.BusinessObjects;
 using Obtaza.PrideLia.Retail.PersistentObjects;
 using Obtaza.PrideLia.SageLink;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 
 namespace Obtaza.PrideLia.Retail.BusinessObjects
 {

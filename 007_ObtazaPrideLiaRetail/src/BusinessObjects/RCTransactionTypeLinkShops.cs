@@ -1,7 +1,7 @@
 using System.Data;
 using Obtaza.Data.Core;
 using Obtaza.PrideLia.Retail.PersistentObjects;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 
 namespace Obtaza.PrideLia.Retail.BusinessObjects
 {

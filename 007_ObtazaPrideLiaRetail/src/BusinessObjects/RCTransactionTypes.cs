@@ -1,5 +1,5 @@
 using Obtaza.PrideLia.Retail.PersistentObjects;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 using Obtaza.Data.Core;
 using System.Data;
 

@@ -6,7 +6,6 @@ using System.Reflection;
 using Obtaza.Data.Core;
 using Obtaza.PrideLia.Resources;
 using Obtaza.PrideLia;
-using Obtaza.PrideLia.Data;
 using Obtaza.PrideLia.DTS;
 using Obtaza.PrideLia.BusinessObjects;
 using Obtaza.PrideLia.Retail;
@@ -70,7 +69,7 @@ namespace Obtaza.PrideLia.Retail.DTS
             }
             catch (Exception ex)
             {
-                ComponentManager.HandleErrorOfLastResort("Obtaza.PrideLia.Retail.DTS.AutoImportService.StartDownaloadTherad", ex);
+                Obtaza.PrideLia.ComponentManager.HandleErrorOfLastResort("Obtaza.PrideLia.Retail.DTS.AutoImportService.StartDownaloadTherad", ex);
             }
         }
 
@@ -147,7 +146,7 @@ namespace Obtaza.PrideLia.Retail.DTS
                 shop,
                 fromDate,
                 toDate,
-                Component.DataServer);
+                null);
         }
 
         private static SalesImportFileManager CreateImportManager(string salesFilePath, string cashFilePath, SysShop shop, DateTime fromDate, DateTime toDate, OleDbServerConnection connection)

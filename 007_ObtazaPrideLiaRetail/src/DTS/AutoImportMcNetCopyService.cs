@@ -5,7 +5,6 @@ using System.IO;
 using System.Linq;
 using System.Threading;
 using Obtaza.Common;
-using Obtaza.Common.Resources;
 using Obtaza.Data.Core;
 using Obtaza.PrideLia.BusinessObjects;
 using Obtaza.PrideLia.DTS;
@@ -144,7 +143,7 @@ namespace Obtaza.PrideLia.Retail.DTS
 				_status = AutoImportServiceStatusEnum.UnexpectedError;
 				_initializationError = ex;
 
-				ComponentManager.HandleErrorOfLastResort("Obtaza.PrideLia.Retail.DTS.SalesImportService.StartDownaload", ex);
+				Obtaza.PrideLia.ComponentManager.HandleErrorOfLastResort("Obtaza.PrideLia.Retail.DTS.SalesImportService.StartDownaload", ex);
 			}
 			finally
 			{
@@ -214,7 +213,7 @@ namespace Obtaza.PrideLia.Retail.DTS
 					}
 					catch (Exception ex)
 					{
-						ComponentManager.HandleErrorOfLastResort("Obtaza.PrideLia.Retail.DTS.SalesImportService.StartDownload", ex);
+						Obtaza.PrideLia.ComponentManager.HandleErrorOfLastResort("Obtaza.PrideLia.Retail.DTS.SalesImportService.StartDownload", ex);
 						if (file != null)
 						{
 							file.Status = AutoImportLogStatusEnum.Failure;
@@ -392,15 +391,15 @@ namespace Obtaza.PrideLia.Retail.DTS
 		{
 			string fileName = string.Empty;
 
-			if (ComponentManager.ParameterInfo.IsDemo)
+			if (Obtaza.PrideLia.ComponentManager.ParameterInfo.IsDemo)
 			{
 				// The delay in demo mode stands in for the time a network copy would take.
 				Thread.Sleep(1000);
-				fileName = string.Format(@"{0}\{1}\{2}", DemoHelper.GetDemoAutoImportPath(), shop.ShopCode, shop.McDVPNSalesFileName);
+				fileName = string.Format(@"{0}\{1}\{2}", Obtaza.PrideLia.DemoHelper.GetDemoAutoImportPath(), shop.ShopCode, shop.McDVPNSalesFileName);
 			}
 			else
 			{
-				fileName = string.Format(@"{0}\{1}\{2}", shop.GetIPAddress(_parameterInfo.McDVPNIPAddress), shop.McDVPNDataFolder, shop.McDVPNSalesFileName);
+				fileName = AutoImportMcNetworking.GetLocalPath(string.Format(@"{0}\{1}\{2}", shop.GetIPAddress(_parameterInfo.McDVPNIPAddress), shop.McDVPNDataFolder, shop.McDVPNSalesFileName));
 			}
 
 			return fileName;
@@ -410,14 +409,14 @@ namespace Obtaza.PrideLia.Retail.DTS
 		{
 			string fileName = string.Empty;
 
-			if (ComponentManager.ParameterInfo.IsDemo)
+			if (Obtaza.PrideLia.ComponentManager.ParameterInfo.IsDemo)
 			{
 				Thread.Sleep(1000);
-				fileName = string.Format(@"{0}\{1}\{2}", DemoHelper.GetDemoAutoImportPath(), shop.ShopCode, shop.McDVPNCashFileName);
+				fileName = string.Format(@"{0}\{1}\{2}", Obtaza.PrideLia.DemoHelper.GetDemoAutoImportPath(), shop.ShopCode, shop.McDVPNCashFileName);
 			}
 			else
 			{
-				fileName = string.Format(@"{0}\{1}\{2}", shop.GetIPAddress(_parameterInfo.McDVPNIPAddress), shop.McDVPNDataFolder, shop.McDVPNCashFileName);
+				fileName = AutoImportMcNetworking.GetLocalPath(string.Format(@"{0}\{1}\{2}", shop.GetIPAddress(_parameterInfo.McDVPNIPAddress), shop.McDVPNDataFolder, shop.McDVPNCashFileName));
 			}
 
 			return fileName;

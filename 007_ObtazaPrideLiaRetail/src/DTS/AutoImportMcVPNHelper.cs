@@ -10,7 +10,7 @@ namespace Obtaza.PrideLia.Retail.DTS
         {
             // In demo mode no network connection is made; the call only checks that the local demo
             // folder exists and throws if it does not.
-            if (ComponentManager.ParameterInfo.IsDemo)
+            if (Obtaza.PrideLia.ComponentManager.ParameterInfo.IsDemo)
             {
                 AutoImportMcVPNHelper.GetDemoAutoImportPath();
                 return;
@@ -30,12 +30,12 @@ namespace Obtaza.PrideLia.Retail.DTS
         public static string GetDemoAutoImportPath()
         {
             // Guards the demo path so live data is never replaced by local demo files.
-            if (!ComponentManager.ParameterInfo.IsDemo)
+            if (!Obtaza.PrideLia.ComponentManager.ParameterInfo.IsDemo)
             {
                 throw new Exception("This database is not set as demo database!");
             };
 
-            string demoPath = DemoHelper.GetDemoAutoImportPath();
+            string demoPath = Obtaza.PrideLia.DemoHelper.GetDemoAutoImportPath();
             if (System.IO.Directory.Exists(demoPath) == false)
             {
                 throw new Exception($"Demo Auto Import Path:{Environment.NewLine}{demoPath}{Environment.NewLine}{Environment.NewLine}Not found on local computer!");

@@ -4,8 +4,7 @@ using System.Timers;
 using Obtaza.Data.Core;
 using Obtaza.PrideLia.BusinessObjects;
 using Obtaza.PrideLia.Retail.BusinessObjects;
-using Obtaza.PrideLia.Retail.Factories;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 
 namespace Obtaza.PrideLia.Retail.DTS
 {
@@ -27,9 +26,20 @@ namespace Obtaza.PrideLia.Retail.DTS
         None = 0,
         Running = 1,
         Success = 2,
+        Complete = Success,
         Failure = 3,
         InitFailure = 4,
         UnexpectedError = 9
+    }
+
+    /// <summary>
+    /// Kind of a day line under a shop log: the imported day count, an error or a warning.
+    /// </summary>
+    public enum AutoImportLogShopDayType
+    {
+        Success = 1,
+        Error = 2,
+        Warning = 3
     }
 
     public delegate void ProcessStartedEventHandler(object sender, EventArgs e);

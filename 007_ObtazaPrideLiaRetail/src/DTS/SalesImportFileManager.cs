@@ -251,7 +251,7 @@ namespace Obtaza.PrideLia.Retail.DTS
             // error. Row numbers are the table index plus 1.
             if (!transactionDate.HasValue)
             {
-                this._errors.Add(new ProcessError(this._fileContent.Rows.IndexOf(row) + 1, String.Format("Invalid Date [{0}]", row["ICADAY"].ToString().Trim())));
+                this._errors.Add(new ProcessError(this._fileContent.Rows.IndexOf(row) + 1, String.Format("Invalid Date [{0}]", row["ICADAY"].ToString().Trim()), null));
                 return false;
             }
           
@@ -272,7 +272,7 @@ namespace Obtaza.PrideLia.Retail.DTS
             }
 
             // Demo Evening restaurant
-            if (ComponentManager.ParameterInfo.IsDemo)
+            if (Obtaza.PrideLia.ComponentManager.ParameterInfo.IsDemo)
             {
                 if (row["ICAOFR"] == null)
                 {
@@ -466,7 +466,7 @@ namespace Obtaza.PrideLia.Retail.DTS
             {
                 if (this._fileContent.Columns[tranLink.IntegrationCode] == null)
                 {
-                    this._errors.Add(new ProcessError(0, String.Format("No Column found on source line for [{0}] {1}", tranLink.IntegrationCode, tranLink.Description)));
+                    this._errors.Add(new ProcessError(0, String.Format("No Column found on source line for [{0}] {1}", tranLink.IntegrationCode, tranLink.Description), null));
                     return false;
                 }
 
@@ -474,7 +474,7 @@ namespace Obtaza.PrideLia.Retail.DTS
                 {
                     if (this._fileContent.Columns[tranLink.IntegrationCodeTax] == null)
                     {
-                        this._errors.Add(new ProcessError(0, String.Format("No Tax Column found on source line for [{0}] {1}", tranLink.IntegrationCodeTax, tranLink.Description)));
+                        this._errors.Add(new ProcessError(0, String.Format("No Tax Column found on source line for [{0}] {1}", tranLink.IntegrationCodeTax, tranLink.Description), null));
                         return false;
                     }
                 }
@@ -485,7 +485,7 @@ namespace Obtaza.PrideLia.Retail.DTS
             {
                 if (this._fileContent.Columns[tranLink.IntegrationCode] == null)
                 {
-                    this._errors.Add(new ProcessError(0, String.Format("No Column found on source line for [{0}] {1}", tranLink.IntegrationCode, tranLink.Description)));
+                    this._errors.Add(new ProcessError(0, String.Format("No Column found on source line for [{0}] {1}", tranLink.IntegrationCode, tranLink.Description), null));
                     return false;
                 }
 

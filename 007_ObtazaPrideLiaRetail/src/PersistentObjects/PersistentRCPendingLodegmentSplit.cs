@@ -24,6 +24,8 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
 		public const string FIELD_MODIFIEDBY = "ModifiedBy";
 		public const string FIELD_LOGINNAME = "LoginName";
 		public const string FIELD_RECORDTIMESTAMP = "RecordTimeStamp";
+		// The name the business objects read.
+		public const string FIELD_IsValueModified = FIELD_ISVALUEMODIFIED;
 	
 		/// <summary>
 		/// Only the ID is created with the third argument set to true. SetDefaults later sets

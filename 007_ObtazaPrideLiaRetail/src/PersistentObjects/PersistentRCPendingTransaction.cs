@@ -42,6 +42,9 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
         public const string FIELD_MODIFIEDBY = "ModifiedBy";
         public const string FIELD_LOGINNAME = "LoginName";
         public const string FIELD_RECORDTIMESTAMP = "RecordTimeStamp";
+        // The names the business objects read: TABLE_Name is the bare table name.
+        public const string TABLE_Name = "RCPendingTransaction";
+        public const string FIELD_ShopID = FIELD_SHOPID, FIELD_TransactionDate = FIELD_TRANSACTIONDATE, FIELD_TransactionTypeLinkID = FIELD_TRANSACTIONTYPELINKID;
     
         #region Private datafields
 

@@ -46,6 +46,9 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
 		public const string FIELD_MODIFIEDBY			= "ModifiedBy";
 		public const string FIELD_LOGINNAME			= "LoginName";
 		public const string FIELD_RECORDTIMESTAMP		= "RecordTimeStamp";
+		// The names the business objects read: TABLE_Name is the bare table name.
+		public const string TABLE_Name = "RCPostedTransaction";
+		public const string FIELD_ShopID = FIELD_SHOPID, FIELD_TransactionDate = FIELD_TRANSACTIONDATE;
         #endregion
 
         #region Definition of Data Object (Definition of DataField's)

@@ -8,9 +8,7 @@ using System.Windows.Forms;
 using Obtaza.PrideLia.UI.Controls;
 using Obtaza.PrideLia.Retail.BusinessObjects;
 using Obtaza.PrideLia.Retail.PersistentObjects;
-using Obtaza.PrideLia.Retail.PersistentObjects.Collections;
 using Obtaza.Windows.Forms;
-using Obtaza.PrideLia.Retail.Exceptions;
 using Obtaza.PrideLia.UI;
 using Obtaza.PrideLia.Retail;
 using Obtaza.PrideLia.Retail.UI.Grids;
@@ -21,6 +19,8 @@ using Obtaza.PrideLia.UI.LookUps;
 
 namespace Obtaza.PrideLia.Retail.UI.Controls
 {
+    using ComponentManager = Obtaza.PrideLia.Retail.ComponentManager;
+
     public class ManageTransactionTypeLinkControl : UserControlBase
     {
         private bool _mappingHasBeenReset = false;

@@ -5,21 +5,17 @@ using System.Data;
 using System.Windows.Forms;
 using Obtaza.PrideLia.UI;
 using Obtaza.PrideLia.UI.Forms;
-using Obtaza.PrideLia.UI.Builders;
 using Obtaza.PrideLia.UI.Grids;
 
 using Obtaza.Windows.Forms;
 using Obtaza.PrideLia.Resources;
-using Obtaza.PrideLia.DataTypes;
 using Obtaza.PrideLia.Retail.BusinessObjects;
-using Obtaza.PrideLia.Retail.DataExchange;
 using Obtaza.PrideLia.Retail.SageLink;
 using Obtaza.PrideLia.Retail.UI;
 using Obtaza.PrideLia.Retail.UI.Grids;
 using Obtaza.PrideLia.Retail.PersistentObjects;
-using Obtaza.PrideLia.Retail.DataTypes;
 using Obtaza.PrideLia.Retail.DTS;
-using Obtaza.PrideLia.Retail.DTS.AutoImport;
+using static Obtaza.PrideLia.Retail.DTS.AutoImport;
 
 
 namespace Obtaza.PrideLia.Retail.UI.Forms
@@ -44,7 +40,7 @@ namespace Obtaza.PrideLia.Retail.UI.Forms
 		public void InitializeForm()
 		{
 			Text = "Automated Sales Import History";
-			Size = ComponentManager.GetScreenSize(ComponentManager.ScreenSizeEnum.Small);
+			Size = Obtaza.PrideLia.UI.ComponentManager.GetScreenSize(Obtaza.PrideLia.UI.ComponentManager.ScreenSizeEnum.Small);
 
             this.rcAutoImportLogGrid1.InitializeGrid();
 

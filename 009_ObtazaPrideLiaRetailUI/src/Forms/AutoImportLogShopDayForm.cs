@@ -3,7 +3,7 @@ using System.Drawing;
 using System.Windows.Forms;
 
 using Xceed.Grid;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 
 using Obtaza.PrideLia.UI;
 using Obtaza.PrideLia.Retail.BusinessObjects;

@@ -56,7 +56,7 @@ namespace Obtaza.PrideLia.Retail.UI.Forms
 			// Months run up to yesterday's demo date and are inserted at index 0, so the newest
 			// month comes first. For example, an earliest date of 15 Mar with yesterday in May
 			// gives May, Apr, Mar.
-			while (test <= DemoHelper.GetDemoTodayDate().AddDays(-1))
+			while (test <= Obtaza.PrideLia.DemoHelper.GetDemoTodayDate().AddDays(-1))
 			{
 				this.comboBoxEdit1.Properties.Items.Insert(0, test.ToString("MMM - yyyy"));
 				test = test.AddMonths(1);

@@ -8,7 +8,6 @@ using Xceed.Grid.Editors;
 using Obtaza.PrideLia;
 using Obtaza.PrideLia.Resources;
 using Obtaza.PrideLia.UI;
-using Obtaza.PrideLia.UI.Data;
 using Obtaza.PrideLia.UI.Forms;
 using Obtaza.PrideLia.UI.Grids;
 using Obtaza.PrideLia.Retail;

@@ -5,11 +5,9 @@ using System.Windows.Forms;
 using Obtaza.PrideLia;
 using Obtaza.PrideLia.Retail;
 using Obtaza.PrideLia.Retail.BusinessObjects;
-using Obtaza.PrideLia.Retail.Reports;
 using Obtaza.PrideLia.Retail.SageLink;
 using Obtaza.PrideLia.Retail.UI.Controls;
 using Obtaza.PrideLia.Retail.UI.Grids;
-using Obtaza.PrideLia.Retail.UI.Reports;
 using Obtaza.PrideLia.Resources;
 using Obtaza.PrideLia.UI.Forms;
 using Obtaza.PrideLia.UI.Grids;
@@ -20,6 +18,8 @@ using Xceed.Grid;
 
 namespace Obtaza.PrideLia.Retail.UI.Forms
 {
+    using ComponentManager = Obtaza.PrideLia.ComponentManager;
+
     /// <summary>
     /// Transaction Form for Sage Related Operations
     /// </summary>
@@ -45,7 +45,7 @@ namespace Obtaza.PrideLia.Retail.UI.Forms
             transactionFilterControl1.InitializeControl();
             transactionSummaryGrid1.InitializeGrid();
 
-            toolBar.AddGridExtensionButton(transactionSummaryGrid1, ComponentManager.ParameterInfo.ExportPath, "RCSageTransactions");
+            toolBar.AddGridExtensionButton(transactionSummaryGrid1, Retail.ComponentManager.ParameterInfo.ExportPath, "RCSageTransactions");
             transactionSummaryGrid1.SubscribeToCellDoubleClickEvent(GridDoubleClick);
             transactionFilterControl1.RefreshClick += transactionFilterControl1_RefreshClick;
         }
@@ -128,7 +128,7 @@ namespace Obtaza.PrideLia.Retail.UI.Forms
                 toolBar.AddButton("Split Lodgement", Icons.Splits.ToBitmap(), SplitLodgement);
 
                 // The extra button appears only when the SplitCashLodgement parameter is on.
-                if (ComponentManager.ParameterInfo.SplitCashLodgement)
+                if (Retail.ComponentManager.ParameterInfo.SplitCashLodgement)
                 {
                     toolBar.AddSeparator();
                     toolBar.AddButton("Edit Lodgement Split References", Icons.SplitsEdit.ToBitmap(), EditLodgementSplitReferences);
@@ -158,7 +158,7 @@ namespace Obtaza.PrideLia.Retail.UI.Forms
                 toolBar.AddSeparator();
                 toolBar.AddButton("Split Lodgement", Icons.Splits.ToBitmap(), SplitLodgement);
 
-                if (ComponentManager.ParameterInfo.SplitCashLodgement)
+                if (Retail.ComponentManager.ParameterInfo.SplitCashLodgement)
                 {
                     toolBar.AddSeparator();
                     toolBar.AddButton("Edit Lodgement Split References", Icons.SplitsEdit.ToBitmap(), EditLodgementSplitReferences);

@@ -6,8 +6,6 @@ using Obtaza.PrideLia.Retail.BusinessObjects;
 
 using Obtaza.PrideLia.BusinessObjects;
 
-using ComponentManager = Obtaza.PrideLia.Retail.ComponentManager;
-
 using SageComponentManager = SageL50Shell.Core.Component;
 using SageService = Obtaza.PrideLia.SageLink.SageService;
 
@@ -18,6 +16,8 @@ using Obtaza.PrideLia.Resources;
 
 namespace Obtaza.PrideLia.Retail.UI.Forms
 {
+    using ComponentManager = Obtaza.PrideLia.Retail.ComponentManager;
+
     /// <summary>
     /// Settings window with pages for import parameters, transaction type mappings and the shops to
     /// import. A save writes all three in one database transaction.

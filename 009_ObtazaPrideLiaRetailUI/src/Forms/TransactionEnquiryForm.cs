@@ -4,9 +4,7 @@ using System.Drawing;
 using System.Windows.Forms;
 using Obtaza.Windows.Forms.XGrid;
 using Obtaza.Windows.Forms.XGrid.Builder;
-using Obtaza.PrideLia.DataTypes;
 using Obtaza.PrideLia.UI;
-using Obtaza.PrideLia.UI.Builders;
 using Obtaza.PrideLia.UI.Forms;
 using Obtaza.PrideLia.UI.Controls;
 using Obtaza.PrideLia.UI.Grids;
@@ -14,17 +12,14 @@ using Obtaza.Windows.Forms;
 using Obtaza.PrideLia.Resources;
 
 using Obtaza.PrideLia.Retail.PersistentObjects;
-using Obtaza.PrideLia.Retail.DataTypes;
 using Obtaza.PrideLia.Retail.BusinessObjects;
 using Obtaza.PrideLia.Retail.SageLink;
 using Obtaza.PrideLia.Retail.UI.Grids;
 using Obtaza.PrideLia.Retail.UI.Controls;
-using Obtaza.PrideLia.Retail.DataExchange;
 
 using Obtaza.SageL50v28;
 using SEConsts = Obtaza.SageL50v28.Consts;
 using SageL50Shell.Core;
-using SageL50Shell.Core.Sage;
 using Xceed.Grid;
 
 
@@ -52,9 +47,9 @@ namespace Obtaza.PrideLia.Retail.UI.Forms
 		public void InitializeForm()
 		{
 			Text = "Transactions extended summary enquiry";
-            this.Size = ComponentManager.GetScreenSize(ComponentManager.ScreenSizeEnum.Normal);
+            this.Size = Obtaza.PrideLia.UI.ComponentManager.GetScreenSize(Obtaza.PrideLia.UI.ComponentManager.ScreenSizeEnum.Normal);
 
-            toolBar.AddGridExtensionButton(this.transactionEnquriyGrid1, ComponentManager.ParameterInfo.ExportPath, "SalesTranSummary");
+            toolBar.AddGridExtensionButton(this.transactionEnquriyGrid1, Retail.ComponentManager.ParameterInfo.ExportPath, "SalesTranSummary");
             
 			this._showDetailed = this.toolBar.AddButton("Run Report By Day", Icons.DrillDown.ToBitmap(),
 				new EventHandler(this._toolBar_showDetailed_Click));
@@ -69,7 +64,7 @@ namespace Obtaza.PrideLia.Retail.UI.Forms
 			this.transactionFilterControl1.RefreshClick +=
 				new Obtaza.PrideLia.Retail.UI.Controls.RefreshClickEventHandler(transactionFilterControl1_RefreshClick);
 
-			DateTime nowDate = DemoHelper.GetDemoTodayDate ();
+			DateTime nowDate = Obtaza.PrideLia.DemoHelper.GetDemoTodayDate ();
 			//set the default to give them the previous calendar month instead
 			DateTime defFromDate = new DateTime(nowDate.AddMonths(-1).Year, nowDate.AddMonths(-1).Month, 1);
 			// One day before the first of the following month, so always that month's last day:

@@ -17,6 +17,8 @@ using Xceed.Grid;
 
 namespace Obtaza.PrideLia.Retail.UI.Forms
 {
+    using ComponentManager = Obtaza.PrideLia.Retail.ComponentManager;
+
     /// <summary>
     /// Provides functionalities for editing transaction records
     /// </summary>

@@ -83,7 +83,7 @@ namespace Obtaza.PrideLia.Retail.UI.Grids {
                 bool isRecordLocked = false;
                 // isRecordLocked is filled in by the call, along with the result saying whether
                 // splits exist.
-                bool hasSplits = TransactionManager.TransactionHasSplits(_transactionID, ref isRecordLocked);
+                bool hasSplits = TransactionManager.TransactionHasSplits(_transactionID, out isRecordLocked);
 
                 if (hasSplits) {
                     // Four cases give four icons: splits with or without a lock, and a lock

@@ -12,6 +12,8 @@ using Obtaza.PrideLia.UI;
 
 namespace Obtaza.PrideLia.Retail.UI.Grids	
 {
+	using ComponentManager = Obtaza.PrideLia.Retail.ComponentManager;
+
 	public class TransactionTypeLinkGrid : XGridBase
 	{
 		private TransactionTypeLookUp _transactionTypeLookUp;

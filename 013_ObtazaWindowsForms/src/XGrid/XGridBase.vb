@@ -20,6 +20,11 @@ Namespace XGrid
         ''' </summary>
         Protected _fillColumnName As String = String.Empty
 
+        ''' <summary>
+        ''' Set by a grid that sizes its columns itself: the fill column is then left alone.
+        ''' </summary>
+        Protected _disableAutoResize As Boolean
+
 #Region " Properties "
 
         ''' <summary>
@@ -57,15 +62,18 @@ Namespace XGrid
 #Region " Building "
 
         ''' <summary>
-        ''' Binds the grid to a (possibly empty) collection whose columns all start hidden.
+        ''' Binds the grid to a (possibly empty) collection whose columns all start hidden and
+        ''' take IsReadOnly, so a grid can open single columns for editing afterwards.
         ''' </summary>
         Public Sub InitializeGrid(ByVal dataSource As Object, ByVal fillColumnName As String)
             Me.BeginInit()
             Me.AutoCreateColumns = True
             Me.SetDataBinding(dataSource, String.Empty)
-            Me.ReadOnly = _isReadOnly
             Me.EndInit()
             HideAllColumns()
+            For Each col As Column In Me.Columns
+                col.ReadOnly = _isReadOnly
+            Next
             ApplyVisualStyleSheet1()
             _fillColumnName = fillColumnName
         End Sub
@@ -127,7 +135,7 @@ Namespace XGrid
             End If
 
             Me.DataSource = dataSource
-            FillColumn(Me, _fillColumnName)
+            If Not _disableAutoResize Then FillColumn(Me, _fillColumnName)
 
             If Me.DataRows.Count = 0 Then Exit Sub
             Me.CurrentRow = Me.DataRows(0)
@@ -142,7 +150,7 @@ Namespace XGrid
 
         Protected Overrides Sub OnResize(ByVal e As EventArgs)
             MyBase.OnResize(e)
-            FillColumn(Me, _fillColumnName)
+            If Not _disableAutoResize Then FillColumn(Me, _fillColumnName)
         End Sub
 
 #End Region

@@ -28,6 +28,28 @@ namespace SageL50Shell
             AddMenu("&Tools");
             Controls.Add(_menu);
 
+            AddEntry("Retail", "Settings", () => { var form = new Obtaza.PrideLia.Retail.UI.Forms.SettingForm(); form.InitializeControl(); form.ShowDialog(this); });
+            AddEntry("Retail", "Automated Import", () =>
+            {
+                var form = new Obtaza.PrideLia.Retail.UI.Forms.AutoImportForm();
+                form.InitializeForm();
+                if (form.ShowDialog(this) == DialogResult.OK) Obtaza.PrideLia.Retail.DTS.AutoImport.StartDownaloadTherad();
+            });
+            AddEntry("Retail", "Import File", () => { var form = new Obtaza.PrideLia.Retail.UI.Forms.ImportFileForm(); form.InitializeForm(); form.ShowDialog(this); });
+            AddEntry("Retail", "Transaction Enquiry", () => { var form = new Obtaza.PrideLia.Retail.UI.Forms.TransactionEnquiryForm(); form.InitializeForm(); form.ShowDialog(this); });
+            AddEntry("Retail", "Calendar Enquiry", () => { var form = new Obtaza.PrideLia.Retail.UI.Forms.CalendarEnquiryForm(); form.InitializeForm(); form.ShowDialog(this); });
+            AddEntry("Retail", "View Pending Transactions", () => OpenRetailTransactions(Obtaza.PrideLia.UI.Forms.SageTransactionFormLayoutEnum.ViewPending));
+            AddEntry("Retail", "Post Pending Transactions", () => OpenRetailTransactions(Obtaza.PrideLia.UI.Forms.SageTransactionFormLayoutEnum.PostPending));
+            AddEntry("Retail", "View Posted Transactions", () => OpenRetailTransactions(Obtaza.PrideLia.UI.Forms.SageTransactionFormLayoutEnum.ViewPosted));
+
+            AddEntry("Reports", "Profit & Loss Report Settings...", () => Obtaza.PrideLia.COVelmeria.Component.OpenReportSettingsForm(Obtaza.PrideLia.COVelmeria.ReportTypeEnum.ProfitAndLoss));
+            AddEntry("Reports", "Balance Sheet Report Settings...", () => Obtaza.PrideLia.COVelmeria.Component.OpenReportSettingsForm(Obtaza.PrideLia.COVelmeria.ReportTypeEnum.BalanceSheet));
+            AddEntry("Reports", "Profit & Loss Report", () => Obtaza.PrideLia.COVelmeria.Component.RunReport(Obtaza.PrideLia.COVelmeria.ReportTypeEnum.ProfitAndLoss));
+            AddEntry("Reports", "Balance Sheet Report", () => Obtaza.PrideLia.COVelmeria.Component.RunReport(Obtaza.PrideLia.COVelmeria.ReportTypeEnum.BalanceSheet));
+            AddEntry("Reports", "Standard Report Generator", Obtaza.PrideLia.COVelmeria.Component.RunEvdeViaReport);
+            // The reports ask their host to start loading the Sage data.
+            Obtaza.PrideLia.COVelmeria.Component.RequestServiceStart += (s, e) => Obtaza.PrideLia.COVelmeria.SageServiceSilent.StartLoadingTherad();
+
             AddEntry("Tools", "Send a Query to Support...", () => Obtaza.PrideLia.UI.ComponentManager.SendObtazaQuery());
             AddEntry("Tools", "Online Help", ComponentManager.OpenOnLineHelp);
             AddEntry("Tools", "Log Viewer", () => Obtaza.Diagnostics.v2.LogFileServices.OpenLogFileViewer(Obtaza.Diagnostics.v2.LogFileTypeEnum.HTMLFormat, ComponentManager.ApplicationFolderPathLog));
@@ -53,6 +75,13 @@ namespace SageL50Shell
             var item = new ToolStripMenuItem(text);
             _menu.Items.Add(item);
             return item;
+        }
+
+        private void OpenRetailTransactions(Obtaza.PrideLia.UI.Forms.SageTransactionFormLayoutEnum layout)
+        {
+            var form = new Obtaza.PrideLia.Retail.UI.Forms.SageTransactionForm();
+            form.InitializeForm(layout);
+            form.ShowDialog(this);
         }
 
         /// <summary>Shows a control of the add-on in a window of its own inside the shell.</summary>

@@ -146,6 +146,11 @@ namespace Xceed.Grid
         public event EventHandler DoubleClick;
         internal void RaiseDoubleClick(Cell clicked) { if (DoubleClick != null) DoubleClick(clicked, EventArgs.Empty); }
 
+        /// <summary>Raised on the cell of the grid's data row template when the user clicks a
+        /// data cell of that field; the sender is the cell clicked.</summary>
+        public event EventHandler Click;
+        internal void RaiseClick(Cell clicked) { if (Click != null) Click(clicked, EventArgs.Empty); }
+
     }
 
     /// <summary>A cell of a data row: reads and writes the field of the row's source object.</summary>
@@ -254,7 +259,7 @@ namespace Xceed.Grid
     public abstract class Row : GridElement
     {
         internal GridControl _grid;
-        internal bool _modified;
+        internal bool _modified, _heightSet;
         private int _height = 20;
 
         protected Row() { Cells = new CellList(this); }
@@ -262,7 +267,7 @@ namespace Xceed.Grid
         internal override GridControl Grid { get { return _grid; } }
         public GridControl GridControl { get { return _grid; } }
         public CellList Cells { get; private set; }
-        public int Height { get { return _height; } set { _height = value; Changed(true); } }
+        public int Height { get { return _height; } set { _height = value; _heightSet = true; Changed(true); } }
 
         public override Font Font
         {

@@ -44,7 +44,7 @@ namespace Xceed.Grid
         private InsertionRow _insertionRow;
         private Row _lastCurrentRow;
         private int _initCount;
-        private bool _filling, _committing, _inViewEvent, _viewRefreshPosted;
+        private bool _filling, _committing, _inViewEvent, _viewRefreshPosted, _inListChanged;
         private Control _editorControl;
         private Cell _editorCell;
         private PropertyDescriptor _editorProperty;
@@ -85,6 +85,9 @@ namespace Xceed.Grid
         #endregion
 
         #region Public Properties
+        /// <summary>A grid made in code has room for its rows before it is laid out (the view cannot move its current row at size 0).</summary>
+        protected override Size DefaultSize { get { return new Size(300, 150); } }
+
         public ColumnList Columns { get; private set; }
         public ReadOnlyDataRowList DataRows { get; private set; }
         public RowList FixedHeaderRows { get; private set; }
@@ -256,7 +259,14 @@ namespace Xceed.Grid
             else if (e.ListChangedType == ListChangedType.PropertyDescriptorAdded
                 || e.ListChangedType == ListChangedType.PropertyDescriptorDeleted
                 || e.ListChangedType == ListChangedType.PropertyDescriptorChanged) Rebind();
-            else RebuildRows();
+            else
+            {
+                // The list's own CurrencyManager hears of the change after the grid: it is left to
+                // move its position itself.
+                _inListChanged = true;
+                try { RebuildRows(); }
+                finally { _inListChanged = false; }
+            }
         }
 
         /// <summary>Makes a data row per list item (keeping the row objects of items already shown),
@@ -597,7 +607,7 @@ namespace Xceed.Grid
                     for (int i = 0; i < _shown.Count; i++)
                     {
                         Row row = _shown[i];
-                        int height = row is DataRow && _dataRowTemplate != null ? _dataRowTemplate.Height : row.Height;
+                        int height = row is DataRow && !row._heightSet && _dataRowTemplate != null ? _dataRowTemplate.Height : row.Height;
                         _view.Rows[i].Height = Math.Max(height, 4);
                         FillRow(i);
                     }
@@ -774,7 +784,7 @@ namespace Xceed.Grid
             if (row == _lastCurrentRow) return;
             _lastCurrentRow = row;
             DataRow dataRow = row as DataRow;
-            if (dataRow != null && _dataSource != null && BindingContext != null && _list != null)
+            if (dataRow != null && !_inListChanged && _dataSource != null && BindingContext != null && _list != null)
             {
                 CurrencyManager manager = BindingContext[_dataSource, _dataMember] as CurrencyManager;
                 int position = _list.IndexOf(dataRow.SourceObject);
@@ -824,6 +834,9 @@ namespace Xceed.Grid
 
         private void View_CellClick(object sender, DataGridViewCellEventArgs e)
         {
+            Cell clicked = CellAt(e.RowIndex, e.ColumnIndex);
+            Cell templateCell = clicked != null && clicked.ParentRow is DataRow ? _dataRowTemplate.Cells[clicked.FieldName] : null;
+            if (templateCell != null) templateCell.RaiseClick(clicked);
             if (e.RowIndex < 0 || e.ColumnIndex < 0 || ReadOnly || _view.IsCurrentCellInEditMode) return;
             if (_view.CurrentCell != null && _view.CurrentCell.RowIndex == e.RowIndex && _view.CurrentCell.ColumnIndex == e.ColumnIndex)
                 _view.BeginEdit(true);

@@ -8,6 +8,8 @@ using SageL50Shell.Core;
 
 namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
 {
+    using Component = SageL50Shell.Core.Component;
+
     public class NLBudgetInfos : Obtaza.PrideLia.COVelmeria.PersistentObjects.PersistentNLBudgetInfoCollection<NLBudgetInfo>
     {
         public NLBudgetInfos()
@@ -251,6 +253,12 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
 
     public class NLReport : Obtaza.PrideLia.COVelmeria.PersistentObjects.PersistentNLReport
     {
+        public const string FIELD_ReportID = FIELD_REPORTID;
+        public const string FIELD_Name = FIELD_NAME;
+        public const string FIELD_ReportTypeID = FIELD_REPORTTYPEID;
+        public const string FIELD_PLReportID = FIELD_PLREPORTID;
+        public const string FIELD_IsMcStandard = FIELD_ISMCSTANDARD;
+
         private NLReportGroups _groups;
         private NLReportGroups _deletedGroups;
         private NLReportColumns _columns;
@@ -379,7 +387,7 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
             if (string.IsNullOrEmpty(LoginName))
                 LoginName = Component.SageApplication.SageUserName;
             if (string.IsNullOrEmpty(this.Name))
-                throw new Exception(NLReports.Resources.msg_NameCannotBeLeftBlank);
+                throw new Exception("Report Name cannot be left blank!");
             if (RecordTimeStamp <= MyDateTime.MinValue)
                 RecordTimeStamp = DateTime.Now;
             // Titles are compared trimmed and case-insensitively, so "Actual" and " actual "
@@ -631,12 +639,12 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
                 throw new Exception("Default Report Item creation is available only when saving a new report!");
             if (ReportType == ReportTypeEnum.BalanceSheet)
             {
-                LoadFromXMLString(Properties.Resources.EvdeVias_MRI_Report_BS, ReportTypeEnum.BalanceSheet);
+                LoadFromXMLString(Properties.Resources.BribeRix_MRI_Report_BS, ReportTypeEnum.BalanceSheet);
                 IsMcStandard = true;
             }
             else
             {
-                LoadFromXMLString(Properties.Resources.EvdeVias_MRI_Report_PL, ReportTypeEnum.ProfitAndLoss);
+                LoadFromXMLString(Properties.Resources.BribeRix_MRI_Report_PL, ReportTypeEnum.ProfitAndLoss);
                 IsMcStandard = true;
             }
         }
@@ -798,6 +806,10 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
         public const string FIELD_PeriodType = "PeriodType";
         public const string FIELD_ValueType = "ValueType";
         public const string FIELD_ValueYearType = "ValueYearType";
+        public const string FIELD_ReportColumnID = FIELD_REPORTCOLUMNID;
+        public const string FIELD_Title = FIELD_TITLE;
+        public const string FIELD_PeriodNo = FIELD_PERIODNO;
+        public const string FIELD_SortIndex = FIELD_SORTINDEX;
 
         private decimal _subTotal;
         private decimal _grandTotal;
@@ -968,7 +980,7 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
             if (string.IsNullOrEmpty(LoginName))
                 LoginName = Component.SageApplication.SageUserName;
             if (string.IsNullOrEmpty(this.Title))
-                throw new Exception(NLReports.Resources.msg_TitleCannotBeLeftBlank);
+                throw new Exception("Report Column Title cannot be left blank!");
             if (RecordTimeStamp <= MyDateTime.MinValue)
                 RecordTimeStamp = DateTime.Now;
         }
@@ -986,6 +998,8 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
 
     public class NLReportColumns : Obtaza.PrideLia.COVelmeria.PersistentObjects.PersistentNLReportColumnCollection<NLReportColumn>
     {
+        public const string TABLE_NAME = NLReportColumn.TABLE_NAME;
+
         public bool IsDirty
         {
             get

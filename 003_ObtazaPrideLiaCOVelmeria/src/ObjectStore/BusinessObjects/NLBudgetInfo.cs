@@ -6,7 +6,7 @@ using System.Data;
 using Obtaza.PrideLia.COVelmeria.PersistentObjects;
 using Obtaza.SageLine50;
 using SageDataObject280;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 
 namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
 {

@@ -12,6 +12,9 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
     public class NLReportGroup : PersistentNLReportGroup
     {
         new public const string FIELD_GroupType = "GroupType";
+        public const string FIELD_ReportGroupID = FIELD_REPORTGROUPID;
+        public const string FIELD_ReportID = FIELD_REPORTID;
+        public const string FIELD_SortIndex = FIELD_SORTINDEX;
 
         private NLReport _parentReport;
         private NLReportGroupItems _items;
@@ -154,6 +157,11 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
         public const string FIELD_ItemTypeDisplay = "ItemTypeDisplay";
         public const string FIELD_HasRanges = "HasRanges";
         public const string FIELD_HasRangesIcon = "HasRangesIcon";
+        public const string FIELD_ReportGroupID = FIELD_REPORTGROUPID;
+        public const string FIELD_ReportGroupItemID = FIELD_REPORTGROUPITEMID;
+        public const string FIELD_NominalCodeLow = FIELD_NOMINALCODELOW;
+        public const string FIELD_NominalCodeHigh = FIELD_NOMINALCODEHIGH;
+        public const string FIELD_SortIndex = FIELD_SORTINDEX;
 
         private NLReportGroup _parentGroup;
         private NLReportGroupItemRanges _ranges;
@@ -249,7 +257,7 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
 
                 if (ParentGroup.ParentReport == null) { return ItemType.ToString(); }
 
-                if (ParentGroup.ParentReport.ReportType == ReportTypeEnum.ProfitLoss)
+                if (ParentGroup.ParentReport.ReportType == ReportTypeEnum.ProfitAndLoss)
                 {
                     if (ItemType == ReportItemType.CostLiabilities) { return "Cost"; }
                     else { return "Revenue"; }
@@ -350,6 +358,11 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
 
     public class NLReportGroupItemRange : PersistentNLReportGroupItemRange
     {
+        public const string FIELD_ReportGroupItemID = FIELD_REPORTGROUPITEMID;
+        public const string FIELD_ReportGroupItemRangeID = FIELD_REPORTGROUPITEMRANGEID;
+        public const string FIELD_NominalCodeLow = FIELD_NOMINALCODELOW;
+        public const string FIELD_NominalCodeHigh = FIELD_NOMINALCODEHIGH;
+
         private NLReportGroupItem _parentGroupItem;
 
         public NLReportGroupItem ParentGroupItem
@@ -413,6 +426,8 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
 
     public class NLReportGroupItemRanges : PersistentNLReportGroupItemRangeCollection<NLReportGroupItemRange>
     {
+        public const string TABLE_NAME = NLReportGroupItemRange.TABLE_NAME;
+
         public NLReportGroupItemRanges()
             : base(SageL50Shell.Core.Component.DataServer)
         {
@@ -466,6 +481,8 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
 
     public class NLReportGroupItems : PersistentNLReportGroupItemCollection<NLReportGroupItem>
     {
+        public const string TABLE_NAME = NLReportGroupItem.TABLE_NAME;
+
         public NLReportGroupItems() : base(SageL50Shell.Core.Component.DataServer) {}
 
         protected override object AddNewCore()
@@ -531,6 +548,8 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
 
     public class NLReportGroups : PersistentNLReportGroupCollection<NLReportGroup>
     {
+        public const string TABLE_NAME = NLReportGroup.TABLE_NAME;
+
         public NLReportGroups() : base(SageL50Shell.Core.Component.DataServer) {}
 
         protected override object AddNewCore()

@@ -9,6 +9,8 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
 {
     public class NLReports : PersistentNLReportCollection<NLReport>
     {
+        public const string TABLE_NAME = NLReport.TABLE_NAME;
+
         public bool IsDirty
         {
             get

@@ -1,0 +1,41 @@
+using System.IO;
+using System.Xml;
+using Obtaza.PrideLia;
+using Obtaza.PrideLia.COVelmeria;
+using Obtaza.PrideLia.COVelmeria.Report;
+using Xunit;
+
+namespace Obtaza.Tests.COVelmeria
+{
+    [Collection("Shell component")]
+    public class StandardReportGeneratorTests : COVelmeriaTestBase
+    {
+        [Fact]
+        public void WorkbookHasASheetPerDepartmentAndIsOpened()
+        {
+            LoadSageData();
+            ReportCriteria criteria = new ReportCriteria();
+            criteria.NLReport = SaveStandardProfitAndLoss();
+            criteria.StartPeriod = LastPostedPeriod.PeriodNo;
+            criteria.IsEvdeViasMRIReport = true;
+            // The spreadsheet program: a script that notes the file it is asked to open.
+            string opened = Path.Combine(_folder, "opened.txt");
+            string excel = Path.Combine(_folder, "excel.sh");
+            File.WriteAllText(excel, "#!/bin/sh\necho \"$1\" > '" + opened + "'\n");
+            System.Diagnostics.Process.Start("chmod", "+x " + excel).WaitForExit();
+            UserSettings.ExcelProgramPath = excel;
+
+            EvdeViaReportGenerator generator = new EvdeViaReportGenerator(criteria);
+
+            Assert.True(generator.BuildReport(), generator.Errors.Count > 0 ? generator.Errors[0].ErrorMessage : null);
+            for (int i = 0; i < 50 && !File.Exists(opened); i++) System.Threading.Thread.Sleep(100);
+            string workbook = File.ReadAllText(opened).Trim();
+            XmlDocument xml = new XmlDocument();
+            xml.Load(workbook);
+            XmlNamespaceManager ns = new XmlNamespaceManager(xml.NameTable);
+            ns.AddNamespace("ss", "urn:schemas-microsoft-com:office:spreadsheet");
+            Assert.Equal(SageService.SageDepartments.Count, xml.SelectNodes("//ss:Worksheet", ns).Count);
+            Assert.NotNull(xml.SelectSingleNode("//ss:Worksheet[@ss:Name='Camden']", ns));
+        }
+    }
+}
