@@ -1,7 +1,7 @@
 using Obtaza.CodeBase;
 using Obtaza.PrideLia.Franchise.BusinessObjects;
 using ObtazaMailUtility;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 using System;
 using System.Text;
 

@@ -10,7 +10,9 @@ namespace Obtaza.PrideLia.Franchise
     public enum DocumentTypeEnum
     {
         Invoice = 0,
-        CreditNote = 1
+        CreditNote = 1,
+
+        Credit = CreditNote
     }
 
     /// <summary>
@@ -22,7 +24,13 @@ namespace Obtaza.PrideLia.Franchise
 
         PartiallyPosted = 1,
 
-        Posted = 2
+        Posted = 2,
+
+        Pending = NotPosted,
+
+        InSage = Posted,
+
+        FullyPosted = Posted
     }
 
     /// <summary>
@@ -84,5 +92,12 @@ namespace Obtaza.PrideLia.Franchise
         Image QueryIcon { get; }
 
         void RefreshQueryInfo();
+    }
+
+    /// <summary>
+    /// The documents of a supplier invoice, pending or posted, as one list.
+    /// </summary>
+    public interface IDocumentCollection : System.Collections.IList
+    {
     }
 }

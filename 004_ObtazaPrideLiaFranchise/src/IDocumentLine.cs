@@ -19,7 +19,21 @@ namespace Obtaza.PrideLia.Franchise
 
         Unrecognized_Charge = 5,
 
-        Other = 6
+        Other = 6,
+
+        Undefined = None,
+
+        Unknown = None,
+
+        Price = Incorrect_Price,
+
+        Quantity = Incorrect_Quantity,
+
+        Finance = Incorrect_Charge,
+
+        Product = Unrecognized_Charge,
+
+        ShippingError = 7
     }
 
     /// <summary>
@@ -68,6 +82,16 @@ namespace Obtaza.PrideLia.Franchise
 
         Image QueryIcon { get; }
 
+        bool HasError { get; }
+
         void RefreshQueryInfo();
+    }
+
+    /// <summary>
+    /// The lines of a document, pending or posted; the indexer gives each as an IDocumentLine.
+    /// </summary>
+    public interface IDocumentLineCollection : System.ComponentModel.IBindingList
+    {
+        new IDocumentLine this[int index] { get; }
     }
 }

@@ -1,4 +1,4 @@
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 using System;
 using System.Text;
 

@@ -2,18 +2,16 @@ using System;
 using Obtaza.Data.Core;
 using Obtaza.SageL50v28.Data.PurchaseLedger;
 using Obtaza.SageLink;
-using Obtaza.SageLink.Business.PurchaseLedger;
 using Obtaza.PrideLia.Franchise.BusinessObjects;
 using Obtaza.PrideLia.Franchise.PersistentObjects;
 using Obtaza.PrideLia.Franchise.DrillDown;
 using Obtaza.SageLink.Collections;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 using Obtaza.SageLink.ObjectStore.PurchaseLedger;
 using Obtaza.SageLink.ObjectStore;
 using SageDataObject280;
 using System.Data;
 using System.Data.OleDb;
-using Obtaza.PrideLia.Business;
 
 namespace Obtaza.PrideLia.Franchise.SageLink
 {

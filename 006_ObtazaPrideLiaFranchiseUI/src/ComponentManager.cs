@@ -3,7 +3,6 @@ using System.Windows.Forms;
 
 //Obtaza Namespaces
 using Obtaza.PrideLia;
-using Obtaza.PrideLia.Entities;
 using Obtaza.PrideLia.Resources;
 using Obtaza.Windows.Forms;
 using Obtaza.Windows.Forms.XGrid;
@@ -13,7 +12,6 @@ using Obtaza.PrideLia.Franchise.BusinessObjects;
 using Obtaza.PrideLia.Franchise.UI.Forms;
 
 //Sage Namespaces
-using Obtaza.SageLink.v3;
 using Obtaza.PrideLia.SageLink;
 
 //DevEx

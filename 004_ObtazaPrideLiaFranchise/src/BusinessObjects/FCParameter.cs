@@ -9,7 +9,7 @@ using Obtaza.PrideLia.PersistentObjects;
 using Obtaza.PrideLia.Franchise.PersistentObjects;
 
 using Obtaza.SageLine50;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 
 namespace Obtaza.PrideLia.Franchise.BusinessObjects
 {

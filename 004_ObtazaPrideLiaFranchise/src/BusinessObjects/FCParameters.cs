@@ -1,7 +1,7 @@
 using System.Data;
 
 using Obtaza.PrideLia.Franchise.BusinessObjects;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 
 namespace Obtaza.PrideLia.Franchise.BusinessObjects
 {

@@ -10,10 +10,9 @@ using Obtaza.PrideLia.BusinessObjects;
 using Obtaza.PrideLia.PersistentObjects;
 using Obtaza.PrideLia.Franchise;
 using Obtaza.PrideLia.Franchise.PersistentObjects;
-using Obtaza.PrideLia.Franchise.Resources;
 using Obtaza.PrideLia.Franchise.DrillDown;
 
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 
 using Obtaza.PrideLia.Resources;
 

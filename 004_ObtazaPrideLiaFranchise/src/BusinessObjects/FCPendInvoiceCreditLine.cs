@@ -8,7 +8,7 @@ using Obtaza.PrideLia.BusinessObjects;
 using Obtaza.PrideLia.PersistentObjects;
 using Obtaza.PrideLia.Franchise.PersistentObjects;
 using Obtaza.PrideLia.Franchise;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 
 using Obtaza.PrideLia.Resources;
 

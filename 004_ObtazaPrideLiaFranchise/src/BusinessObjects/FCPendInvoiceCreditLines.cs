@@ -28,6 +28,8 @@ namespace Obtaza.PrideLia.Franchise.BusinessObjects
             return _FCPendInvoiceCreditLine;
         }
 
+        IDocumentLine IDocumentLineCollection.this[int index] { get { return this[index]; } }
+
         #endregion Standard Methods
 
         #region Load Methods

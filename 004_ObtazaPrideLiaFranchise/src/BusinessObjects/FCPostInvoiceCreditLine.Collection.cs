@@ -26,6 +26,8 @@ namespace Obtaza.PrideLia.Franchise.BusinessObjects
             return _FCPostInvoiceCreditLine;
         }
 
+        IDocumentLine IDocumentLineCollection.this[int index] { get { return this[index]; } }
+
         #endregion Standard Methods
 
         #region Load Methods

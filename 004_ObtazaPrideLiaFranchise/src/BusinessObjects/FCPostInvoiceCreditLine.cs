@@ -32,6 +32,14 @@ namespace Obtaza.PrideLia.Franchise.BusinessObjects
         }
 
         /// <summary>
+        /// A posted line was checked before it was posted, so it never reports an error.
+        /// </summary>
+        public bool HasError
+        {
+            get { return false; }
+        }
+
+        /// <summary>
         /// Returns the total gross value of the line(sum of net and tax)
         /// </summary>
         public double LineGrossValue

@@ -197,7 +197,7 @@ namespace Obtaza.PrideLia.Franchise.BusinessObjects
             String loadText = "select * from {0} {1}";
 
             //load credits
-            System.Data.OleDb.OleDbCommand loadFC = ComponentManager.PrepareSPCommand(String.Format(loadText, "[FCPendInvoiceCredit]", dataFilter));
+            System.Data.OleDb.OleDbCommand loadFC = Obtaza.PrideLia.ComponentManager.PrepareSPCommand(String.Format(loadText, "[FCPendInvoiceCredit]", dataFilter));
             FCPendInvoiceCredits pendDocs = new FCPendInvoiceCredits();
             // A pending match wins, so the posted table is only queried when no pending row
             // exists.
@@ -206,7 +206,7 @@ namespace Obtaza.PrideLia.Franchise.BusinessObjects
                 return pendDocs.First;
             }
             //else
-            loadFC = ComponentManager.PrepareSPCommand(String.Format(loadText, "[FCPostInvoiceCredit]", dataFilter));
+            loadFC = Obtaza.PrideLia.ComponentManager.PrepareSPCommand(String.Format(loadText, "[FCPostInvoiceCredit]", dataFilter));
             FCPostInvoiceCredits posteDocs = new FCPostInvoiceCredits();
             if (posteDocs.Load(loadFC))
             {

@@ -192,7 +192,7 @@ namespace Obtaza.PrideLia.Franchise.BusinessObjects
         {
             string sqlText = string.Format("select count(*) from {0} where {1}={2}", TABLE_FCPendInvoiceCredit, FCPendInvoiceCredit.FIELD_SupplierInvoiceID, supplierInvoiceID);
 
-            return ComponentManager.ExecuteScalarAsInt(ComponentManager.PrepareSPCommand(sqlText));
+            return Obtaza.PrideLia.ComponentManager.ExecuteScalarAsInt(Obtaza.PrideLia.ComponentManager.PrepareSPCommand(sqlText));
         }
 
         /// <summary>

@@ -153,7 +153,7 @@ namespace Obtaza.PrideLia.Franchise.BusinessObjects
         /// </summary>
         public void ValidateForDelete()
         {
-            int count = ComponentManager.ExecuteScalarAsInt(ComponentManager.PrepareSPCommand(
+            int count = Obtaza.PrideLia.ComponentManager.ExecuteScalarAsInt(Obtaza.PrideLia.ComponentManager.PrepareSPCommand(
                 string.Format("select count (*) from {0} where {1}={2}", TABLE_FCPostInvoiceCreditLine, FCPostInvoiceCreditLine.FIELD_TaxMappingID, TaxCodeID)));
 
             if (count > 0)
@@ -161,7 +161,7 @@ namespace Obtaza.PrideLia.Franchise.BusinessObjects
                 throw new Exception(string.Format("This entry cannot be deleted as it is in use on {0} posted transaction lines!", count.ToString()));
             }
 
-            count = ComponentManager.ExecuteScalarAsInt(ComponentManager.PrepareSPCommand(
+            count = Obtaza.PrideLia.ComponentManager.ExecuteScalarAsInt(Obtaza.PrideLia.ComponentManager.PrepareSPCommand(
                 string.Format("select count (*) from {0} where {1}={2}", TABLE_FCPendInvoiceCreditLine, FCPendInvoiceCreditLine.FIELD_TaxMappingID, TaxCodeID)));
 
             if (count > 0)

@@ -115,7 +115,7 @@ namespace Obtaza.PrideLia.Franchise.DrillDown
         /// </summary>
         public DataTable ExecuteQuery()
         {
-            return ComponentManager.ExecuteScriptAndReturnTable(BuildSQLQuery());
+            return Obtaza.PrideLia.ComponentManager.ExecuteScriptAndReturnTable(BuildSQLQuery());
         }
         #endregion
 
@@ -406,7 +406,7 @@ namespace Obtaza.PrideLia.Franchise.DrillDown
                 sqls = sqls.Replace("[FCPendInvoiceCreditLine]", "[FCPostInvoiceCreditLine]");
                 sqls = sqls.Replace("'False' as Posted", "'True' as Posted");
             }
-            return ComponentManager.ExecuteScriptAndReturnTable(sqls);
+            return Obtaza.PrideLia.ComponentManager.ExecuteScriptAndReturnTable(sqls);
         }
         #endregion
 

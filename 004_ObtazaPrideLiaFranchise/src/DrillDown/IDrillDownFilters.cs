@@ -18,7 +18,11 @@ namespace Obtaza.PrideLia.Franchise.DrillDown
 
         PendingOnly = 1,
 
-        PostedOnly = 2
+        PostedOnly = 2,
+
+        Pending = PendingOnly,
+
+        Posted = PostedOnly
     }
 
     public enum DocumentDateFilterTypeEnum

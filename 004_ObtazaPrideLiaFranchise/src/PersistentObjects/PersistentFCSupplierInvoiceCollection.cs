@@ -11,6 +11,20 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
     /// </summary>
     public class PersistentFCSupplierInvoiceCollection<T> : OleDbBaseDataObjectCollection<T>
     {
+        // The tables and columns the invoice collection's SQL names.
+        public const string PK_NAME = PersistentFCSupplierInvoice.PK_NAME;
+        public const string FIELD_DocumentDate = PersistentFCSupplierInvoice.FIELD_DocumentDate;
+        public const string FIELD_DocumentNumber = PersistentFCSupplierInvoice.FIELD_DocumentNumber;
+        public const string FIELD_FileName = PersistentFCSupplierInvoice.FIELD_FileName;
+        public const string TABLE_FCSupplierInvoice = PersistentFCSupplierInvoice.TABLE_NAME;
+        public const string TABLE_FCSupplierInvoicePosting = PersistentFCSupplierInvoicePosting.TABLE_NAME;
+        public const string TABLE_FCPendInvoiceCredit = PersistentFCPendInvoiceCredit.TABLE_NAME;
+        public const string TABLE_FCPendInvoiceCreditLine = PersistentFCPendInvoiceCreditLine.TABLE_NAME;
+        public const string TABLE_FCPostInvoiceCredit = PersistentFCPostInvoiceCredit.TABLE_NAME;
+        public const string TABLE_FCPostInvoiceCreditLine = PersistentFCPostInvoiceCreditLine.TABLE_NAME;
+        public const string TABLE_FCQueryTransaction = PersistentFCQueryTransaction.TABLE_NAME;
+        public const string TABLE_FCQueryTransactionLine = PersistentFCQueryTransactionLine.TABLE_NAME;
+
         #region Constructors
 
         public PersistentFCSupplierInvoiceCollection(OleDbServerConnection serverConnection) : base(serverConnection)

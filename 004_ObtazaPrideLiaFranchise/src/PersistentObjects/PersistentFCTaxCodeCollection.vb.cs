@@ -10,6 +10,8 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
     /// </summary>
     public class PersistentFCTaxCodeCollection<T> : OleDbBaseDataObjectCollection<T>
     {
+        public const string TABLE_FCTaxCode = PersistentFCTaxCode.TABLE_NAME;
+
         public PersistentFCTaxCodeCollection(OleDbServerConnection serverConnection)
             : base(serverConnection)
         {

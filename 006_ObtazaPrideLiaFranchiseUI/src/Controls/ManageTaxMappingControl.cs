@@ -76,11 +76,11 @@ namespace Obtaza.PrideLia.Franchise.UI.Controls
             // shows only then, so with a full-access login exactly one of the two is visible.
             // Without one, neither shows.
             resetDefaultLinkLabel.Visible = Obtaza.PrideLia.SageLink.SageService.IsFullAccessLogin
-                && !ComponentManager.HasPendingTransactions();
+                && !Obtaza.PrideLia.Franchise.ComponentManager.HasPendingTransactions();
 
             warningPanel.SetPendingTransactionWarningLayout();
             warningPanel.Visible = Obtaza.PrideLia.SageLink.SageService.IsFullAccessLogin
-                 && ComponentManager.HasPendingTransactions();
+                 && Obtaza.PrideLia.Franchise.ComponentManager.HasPendingTransactions();
 		}
 
 		private void resetDefaultLinkLabel_LinkClicked(object sender, LinkLabelLinkClickedEventArgs e)
@@ -125,11 +125,11 @@ namespace Obtaza.PrideLia.Franchise.UI.Controls
 				// throws to HandleError and changes nothing.
 				this.sageTaxMappingGrid1.CurrentTaxCode.ValidateForDelete();
 				// The code is kept in DeletedTaxCodes before it leaves
-				// ComponentManager.FCTaxCodes.
+				// Obtaza.PrideLia.Franchise.ComponentManager.FCTaxCodes.
 				this.DeletedTaxCodes.Add(this.sageTaxMappingGrid1.CurrentTaxCode);
 
 				// remove entry from grid
-				ComponentManager.FCTaxCodes.Remove(this.sageTaxMappingGrid1.CurrentTaxCode);
+				Obtaza.PrideLia.Franchise.ComponentManager.FCTaxCodes.Remove(this.sageTaxMappingGrid1.CurrentTaxCode);
 
 
 
@@ -183,7 +183,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Controls
 			bool foundError = false;
 
 			// There is no early break, so every code is validated.
-			foreach (FCTaxCode taxCode in ComponentManager.FCTaxCodes)
+			foreach (FCTaxCode taxCode in Obtaza.PrideLia.Franchise.ComponentManager.FCTaxCodes)
 			{
 				// validate mapping
 				if (taxCode.Validate() == false)

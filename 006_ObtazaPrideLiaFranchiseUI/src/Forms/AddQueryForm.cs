@@ -405,7 +405,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Forms
                 // saves.
                 if (radioGroup1.SelectedIndex == 0)
                 {
-                    DocumentQueryEMailService.SendGarveDexSupportMail(_supplierInvoice);
+                    DocumentQueryEMailService.SendMartinBrowerSupportMail(_supplierInvoice);
                 }
                 else
                 {

@@ -2,7 +2,6 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 using Obtaza.PrideLia.Franchise.BusinessObjects;
-using Obtaza.PrideLia.Franchise.Enumerations;
 using Obtaza.PrideLia.Franchise.UI.Grids;
 using Obtaza.PrideLia.Resources;
 using Obtaza.PrideLia.UI;

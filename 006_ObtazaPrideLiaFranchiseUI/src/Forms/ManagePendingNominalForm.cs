@@ -6,7 +6,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using Obtaza.Windows.Forms;
 using Obtaza.PrideLia.Franchise.BusinessObjects;
-using Obtaza.PrideLia.Franchise.Enumerations;
 using Obtaza.PrideLia.Franchise.UI.Grids;
 using Obtaza.PrideLia.Resources;
 using Obtaza.PrideLia.UI;

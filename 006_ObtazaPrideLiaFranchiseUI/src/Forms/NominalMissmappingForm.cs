@@ -35,7 +35,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Forms
         public bool InitializeForm()
         {
             // Initialize the components.
-            this.Size = ComponentManager.GetScreenSize(ComponentManager.ScreenSizeEnum.Small);
+            this.Size = Obtaza.PrideLia.UI.ComponentManager.GetScreenSize(Obtaza.PrideLia.UI.ComponentManager.ScreenSizeEnum.Small);
             this.Text = "Product Category Sage Miss-Mapping";
             titlePanel1.TitleImage = Icons.Mapping.ToBitmap();
             titlePanel1.Title = "Product Category Sage Miss-Mapping";

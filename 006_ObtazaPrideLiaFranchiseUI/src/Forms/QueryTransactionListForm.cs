@@ -30,7 +30,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Forms
         {
             _supplierInvoice = supplierInvoice;
             this.Text = String.Format("Martin Brower Customer Service Requests for Invoice File: {0}", supplierInvoice.DocumentNumber);
-            this.Size = ComponentManager.GetScreenSize(ComponentManager.ScreenSizeEnum.Medium);
+            this.Size = Obtaza.PrideLia.UI.ComponentManager.GetScreenSize(Obtaza.PrideLia.UI.ComponentManager.ScreenSizeEnum.Medium);
 
             toolBar.AddButton("New Customer Service Request", Icons.Symbol_Add.ToBitmap(), new EventHandler(addQuery_Click));
             // Kept in a field so row selection can enable it only for a request that is still

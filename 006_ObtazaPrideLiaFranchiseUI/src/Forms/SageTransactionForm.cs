@@ -6,7 +6,6 @@ using Obtaza.PrideLia.Franchise.SageLink;
 using Obtaza.PrideLia.Franchise.UI.Controls;
 using Obtaza.PrideLia.Resources;
 using Obtaza.PrideLia.UI;
-using Obtaza.PrideLia.UI.Classes;
 using Obtaza.PrideLia.UI.Forms;
 using Obtaza.Windows.Forms;
 using System.Drawing;
@@ -125,7 +124,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Forms
         /// </summary>
         private void LoadPendingTransactions()
         {
-            DocumentDrillDownCollection documentDrillDown = DrillDownManager.GetDrillDown(PostedFilterEnum.Pending, transactionFilterControl1.DateFrom, transactionFilterControl1.DateTo, transactionFilterControl1.DocumentNumber);
+            System.Data.DataTable documentDrillDown = DrillDownManager.GetDrillDown(PostedFilterEnum.Pending, transactionFilterControl1.DateFrom, transactionFilterControl1.DateTo, transactionFilterControl1.DocumentNumber);
 
             documentDrillDownGrid1.RefreshGrid(documentDrillDown);
 
@@ -141,7 +140,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Forms
 
         private void LoadPostedTransactions()
         {
-            DocumentDrillDownCollection documentDrillDown = DrillDownManager.GetDrillDown(PostedFilterEnum.Posted, transactionFilterControl1.DateFrom, transactionFilterControl1.DateTo, transactionFilterControl1.DocumentNumber);
+            System.Data.DataTable documentDrillDown = DrillDownManager.GetDrillDown(PostedFilterEnum.Posted, transactionFilterControl1.DateFrom, transactionFilterControl1.DateTo, transactionFilterControl1.DocumentNumber);
 
             documentDrillDownGrid1.RefreshGrid(documentDrillDown);
 

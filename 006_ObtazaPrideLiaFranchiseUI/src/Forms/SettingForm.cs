@@ -7,7 +7,7 @@ using Obtaza.PrideLia.Franchise.SageLink;
 using Obtaza.PrideLia.Franchise.UI.Controls;
 using Obtaza.PrideLia.UI.Forms;
 using Obtaza.Windows.Forms;
-using SageL50Shell.Core.Component;
+using static SageL50Shell.Core.Component;
 using Obtaza.PrideLia.SageLink;
 
 namespace Obtaza.PrideLia.Franchise.UI.Forms

@@ -59,7 +59,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Forms
             {
                 this.documentsViewerControl1.ShowErrorColunns();
                 this.toolBar.AddSeparator();
-                this.toolBar.AddButton("Mail Obderix Support", Icons.ObderixSupportMail.ToBitmap(), documentObtazaQuery_Click);
+                this.toolBar.AddButton("Mail Obderix Support", Icons.EnvisageSupportMail.ToBitmap(), documentObtazaQuery_Click);
                 this.Activated += new EventHandler(SupplierInvoiceForm_Activated); 
             }
             else

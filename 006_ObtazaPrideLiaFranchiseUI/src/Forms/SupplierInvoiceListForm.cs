@@ -2,21 +2,15 @@ using System;
 using System.Data;
 using System.Drawing;
 using System.Windows.Forms;
-using Obtaza.Collections;
 using Obtaza.Windows.Forms;
 using Obtaza.Windows.Forms.XGrid;
-using Obtaza.PrideLia.Attributes;
 using Obtaza.PrideLia.Resources;
 using Obtaza.PrideLia.PersistentObjects;
 using Obtaza.PrideLia.BusinessObjects;
-using Obtaza.PrideLia.SageLink.BusinessObjects;
-using Obtaza.PrideLia.Franchise.Attributes;
 using Obtaza.PrideLia.Franchise.PersistentObjects;
 using Obtaza.PrideLia.Franchise.BusinessObjects;
-using Obtaza.PrideLia.Franchise.SageLink.BusinessObjects;
 using Obtaza.PrideLia.Franchise.UI.Grids;
 using Obtaza.PrideLia.Franchise.UI.Controls;
-using Obtaza.PrideLia.Franchise.UI.Editors;
 
 namespace Obtaza.PrideLia.Franchise.UI.Forms
 {
@@ -82,11 +76,11 @@ namespace Obtaza.PrideLia.Franchise.UI.Forms
 			// Must come before the title is changed below, since the pending suffix is appended to
 			// the text set here.
 			base.InitializeForm("Supplier Invoice List");
-			this.Size = ComponentManager.GetScreenSize(ComponentManager.ScreenSizeEnum.Normal);
+			this.Size = Obtaza.PrideLia.UI.ComponentManager.GetScreenSize(Obtaza.PrideLia.UI.ComponentManager.ScreenSizeEnum.Normal);
 
 			// Add Actions and Export Button.
 			base.toolBar.AddGridExtensionButton(this.fcSupplierInvoiceGrid1, 
-				(ComponentManager.ParameterInfo as PersistentFCParameter).ExportPath, 
+				(Obtaza.PrideLia.Franchise.ComponentManager.ParameterInfo as PersistentFCParameter).ExportPath, 
 				"FCSupplierInvoiceList");
 			this.toolBar.AddButton("View Document", Obtaza.PrideLia.Resources.FranchiseIcons.Invoice.ToBitmap(), new EventHandler(viewDocument_Click));
 
@@ -115,7 +109,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Forms
 			{
 				// Only this mode resets the filter to the default dates, so pending mode loads
 				// with whatever dates InitializeControl left.
-				transactionFilterControl1.SetFilters(ComponentManager.DefaultDateFrom, ComponentManager.DefaultDateTo, false);
+				transactionFilterControl1.SetFilters(Obtaza.PrideLia.ComponentManager.DefaultDateFrom, Obtaza.PrideLia.ComponentManager.DefaultDateTo, false);
 
 				_objects.Load(transactionFilterControl1.DateFrom, transactionFilterControl1.DateTo, transactionFilterControl1.DocumentNumber);
 
@@ -123,7 +117,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Forms
 				base.toolBar.AddSeparator();
 				this.toolBar.AddButton("Extended Drill Down Enquiry", Obtaza.PrideLia.Resources.Icons.DrillDown.ToBitmap(), new EventHandler(extendedDrillDownEnquiry_Click));
 
-                if (!ComponentManager.IsReadOnlyMode)
+                if (!Obtaza.PrideLia.ComponentManager.IsReadOnlyMode)
                 {
                     // Add Actions button.
                     base.toolBar.AddSeparator();

@@ -11,7 +11,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Grids
 	/// <summary>
 	/// Summary description for ProductCatgeoryGrid.
 	/// </summary>
-	public class ProductCatgeoryGrid : XGridBase
+	public class ProductCatgeoryGrid : Obtaza.PrideLia.UI.Grids.XGridBase
 	{
 		private SageNominalLookUp _nominalComboBox;
 		/// <summary>
@@ -30,7 +30,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Grids
 		/// </summary>
 		public void InitializeGrid(bool readOnly)
 		{
-			this.InitializeGrid(ComponentManager.FCProductCategorys, readOnly, !readOnly);
+			this.InitializeGrid(Obtaza.PrideLia.Franchise.ComponentManager.FCProductCategorys, readOnly, !readOnly);
 		}
 		/// <summary>
 		/// Initializes the XTab grid.
@@ -92,7 +92,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Grids
 		/// </summary>
 		public void LoadDefaults()
 		{
-			RefreshGrid(ComponentManager.ResetProductCategories());
+			RefreshGrid(Obtaza.PrideLia.Franchise.ComponentManager.ResetProductCategories());
 		}
 
 

@@ -12,7 +12,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Grids
 	/// <summary>
 	/// Summary description for ProductGrid.
 	/// </summary>
-	public class ProductGrid : XGridBase
+	public class ProductGrid : Obtaza.PrideLia.UI.Grids.XGridBase
 	{
 		private SageNominalLookUp _nominalComboBox;
 
@@ -36,7 +36,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Grids
 
 			this.IsReadOnly = readOnly;
 
-			this.InitializeGrid(ComponentManager.FCProducts, "ProductName"); 
+			this.InitializeGrid(Obtaza.PrideLia.Franchise.ComponentManager.FCProducts, "ProductName"); 
 			// Column positions follow this counter, so the order of the ShowColumn calls below is
 			// the on-screen column order.
 			int i = 0;	
@@ -142,8 +142,8 @@ namespace Obtaza.PrideLia.Franchise.UI.Grids
 				this.CurrentProduct.ValidateForDelete();
 				// The delete runs against the store first and the object is then removed from the
 				// in-memory collection, so a failed delete leaves the row in the grid.
-				ComponentManager.FCProducts.Delete(CurrentProduct.ProductID);
-				ComponentManager.FCProducts.Remove(CurrentProduct);
+				Obtaza.PrideLia.Franchise.ComponentManager.FCProducts.Delete(CurrentProduct.ProductID);
+				Obtaza.PrideLia.Franchise.ComponentManager.FCProducts.Remove(CurrentProduct);
 				// Marks the delete as done here, presumably so the grid's own row removal does not
 				// run as well.
 				e.Handled = true;

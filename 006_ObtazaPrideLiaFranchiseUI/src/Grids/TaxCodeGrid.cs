@@ -10,7 +10,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Grids
 	/// <summary>
 	/// Summary description for TaxCodeGrid.
 	/// </summary>
-	public class TaxCodeGrid : XGridBase
+	public class TaxCodeGrid : Obtaza.PrideLia.UI.Grids.XGridBase
 	{
 		private SageTaxLookUp _taxComboBox;
 		public FCTaxCode CurrentTaxCode
@@ -26,7 +26,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Grids
 		/// </summary>
 		public void InitializeGrid(bool readOnly)
 		{
-			this.InitializeGrid(ComponentManager.FCTaxCodes, readOnly, !readOnly);
+			this.InitializeGrid(Obtaza.PrideLia.Franchise.ComponentManager.FCTaxCodes, readOnly, !readOnly);
 		}
 		/// <summary>
 		/// Initializes the XTab grid.
@@ -82,7 +82,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Grids
 		/// </summary>
 		public void LoadDefaults()
 		{
-			RefreshGrid(ComponentManager.ResetTaxCodes());
+			RefreshGrid(Obtaza.PrideLia.Franchise.ComponentManager.ResetTaxCodes());
 		}
 
 		/// <summary>

@@ -42,6 +42,16 @@ namespace SageL50Shell
             AddEntry("Retail", "Post Pending Transactions", () => OpenRetailTransactions(Obtaza.PrideLia.UI.Forms.SageTransactionFormLayoutEnum.PostPending));
             AddEntry("Retail", "View Posted Transactions", () => OpenRetailTransactions(Obtaza.PrideLia.UI.Forms.SageTransactionFormLayoutEnum.ViewPosted));
 
+            AddEntry("Franchise", "Import File", Obtaza.PrideLia.Franchise.UI.ComponentManager.ImportFile);
+            AddEntry("Franchise", "Mis-mapping", () => Obtaza.PrideLia.Franchise.UI.ComponentManager.ManageMissMapping());
+            AddEntry("Franchise", "Settings", () => { var form = new Obtaza.PrideLia.Franchise.UI.Forms.SettingForm(); form.InitializeControl(); form.ShowDialog(this); });
+            AddEntry("Franchise", "Supplier Invoices", () => { var form = new Obtaza.PrideLia.Franchise.UI.Forms.SupplierInvoiceListForm(); form.InitializeForm(false); form.ShowDialog(this); });
+            AddEntry("Franchise", "Pending Supplier Invoices", () => { var form = new Obtaza.PrideLia.Franchise.UI.Forms.SupplierInvoiceListForm(); form.InitializeForm(true); form.ShowDialog(this); });
+            AddEntry("Franchise", "Drill-down Enquiry", () => { var form = new Obtaza.PrideLia.Franchise.UI.Forms.DrillDownEnquiryForm(); form.InitializeForm(); form.ShowDialog(this); });
+            AddEntry("Franchise", "View Pending", () => OpenFranchiseTransactions(Obtaza.PrideLia.UI.Forms.SageTransactionFormLayoutEnum.ViewPending));
+            AddEntry("Franchise", "Post Pending", () => OpenFranchiseTransactions(Obtaza.PrideLia.UI.Forms.SageTransactionFormLayoutEnum.PostPending));
+            AddEntry("Franchise", "View Posted", () => OpenFranchiseTransactions(Obtaza.PrideLia.UI.Forms.SageTransactionFormLayoutEnum.ViewPosted));
+
             AddEntry("Reports", "Profit & Loss Report Settings...", () => Obtaza.PrideLia.COVelmeria.Component.OpenReportSettingsForm(Obtaza.PrideLia.COVelmeria.ReportTypeEnum.ProfitAndLoss));
             AddEntry("Reports", "Balance Sheet Report Settings...", () => Obtaza.PrideLia.COVelmeria.Component.OpenReportSettingsForm(Obtaza.PrideLia.COVelmeria.ReportTypeEnum.BalanceSheet));
             AddEntry("Reports", "Profit & Loss Report", () => Obtaza.PrideLia.COVelmeria.Component.RunReport(Obtaza.PrideLia.COVelmeria.ReportTypeEnum.ProfitAndLoss));
@@ -75,6 +85,13 @@ namespace SageL50Shell
             var item = new ToolStripMenuItem(text);
             _menu.Items.Add(item);
             return item;
+        }
+
+        private void OpenFranchiseTransactions(Obtaza.PrideLia.UI.Forms.SageTransactionFormLayoutEnum layout)
+        {
+            var form = new Obtaza.PrideLia.Franchise.UI.Forms.SageTransactionForm();
+            form.InitializeForm(layout);
+            form.ShowDialog(this);
         }
 
         private void OpenRetailTransactions(Obtaza.PrideLia.UI.Forms.SageTransactionFormLayoutEnum layout)
