@@ -31,7 +31,7 @@ namespace Obtaza.Data.Core
 		public object CurrentValue { get; set; }
 		public object OriginalValue { get; set; }
 		public bool IsDirty { get; set; }
-		public bool Nullable { get; set; }
+		public bool Nullable { get; set; } = true;
 		public bool IsIdentity { get; set; }
 		/// <summary>The longest text the column takes; -1 (the default) means no limit.</summary>
 		public int MaxLength { get { return _maxLength; } set { _maxLength = value; } }

@@ -58,7 +58,7 @@ namespace SqlServer
         /// <summary>Opens the SQLite file with a wait on locks held by other connections.</summary>
         public static SqliteConnection OpenDatabase(string databaseFile)
         {
-            var connection = new SqliteConnection("Data Source=" + databaseFile + ";Version=3;");
+            var connection = new SqliteConnection("Data Source=" + databaseFile + ";Version=3;Journal Mode=Wal;");
             connection.Open();
             using (SqliteCommand command = connection.CreateCommand())
             {

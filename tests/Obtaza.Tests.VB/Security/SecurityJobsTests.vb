@@ -1,0 +1,118 @@
+Imports Obtaza.Data.Core
+Imports Obtaza.Security
+Imports Obtaza.Security.Views
+Imports Obtaza.Windows.Forms
+
+Namespace Security
+
+    ''' <summary>
+    ''' The user, login, role and menu-rights jobs of Obtaza.Security through the SQL Server stand-in.
+    ''' </summary>
+    Public Class SecurityJobsTests
+
+        <Fact>
+        Public Sub AddedUserIsReadBackWithItsLogin()
+            Dim user As SysUser = SecurityDatabase.AddUser()
+
+            Dim users As New SysUsers
+            users.Load(user.SysUserId)
+            Dim logins As New SysLogins
+            logins.Load(user.SysUserId)
+
+            Assert.Equal(user.Username, users(0).Username)
+            Assert.Equal(user.Username, logins(0).LoginName)
+            Assert.True(logins(0).Disabled)
+        End Sub
+
+        <Fact>
+        Public Sub ChangedPasswordIsStoredEncrypted()
+            Dim user As SysUser = SecurityDatabase.AddUser()
+
+            user.LoginDetails.ChangePassword("s3cret")
+
+            Dim login As SysLogin = user.LoginDetails
+            Assert.NotEqual("s3cret", login.Password)
+            Assert.Equal("s3cret", login.PasswordRaw)
+            Assert.False(login.ChangePasswordOnNextLogon)
+        End Sub
+
+        <Fact>
+        Public Sub RoleIsGivenAndRemoved()
+            Dim user As SysUser = SecurityDatabase.AddUser()
+            Dim role As SysRole = SecurityDatabase.AddRole()
+
+            Dim userRoles As New UserRoles
+            Dim userRole As UserRole = userRoles.AddNew()
+            userRole.SysUserID = user.SysUserId
+            userRole.SysRoleID = role.SysRoleID
+            userRole.DateAdded = DateTime.Now
+            userRole.LoginName = SecurityManager.LoginName
+            userRole.Update()
+            Assert.Equal(role.RoleName, user.Roles()(0).RoleName)
+
+            userRoles.Delete(user.SysUserId, role.SysRoleID)
+            Assert.Empty(user.Roles())
+        End Sub
+
+        <Fact>
+        Public Sub RoleMenuRightsAreSavedAndReadBack()
+            Dim role As SysRole = SecurityDatabase.AddRole()
+
+            Obtaza.Security.Application.DataServer.BeginTransaction()
+            Dim group As RoleMenuGroup = New RoleMenuGroups().AddNew()
+            group.SysRoleId = role.SysRoleID
+            group.SysMenuGroupNo = 2
+            group.AddedBy = SecurityManager.LoginName
+            group.DateAdded = DateTime.Now
+            group.Update()
+            Dim item As RoleMenuGroupItem = New RoleMenuGroupItems().AddNew()
+            item.SysRoleId = role.SysRoleID
+            item.SysMenuGroupNo = 2
+            item.SysMenuGroupItemNo = 1
+            item.AddedBy = SecurityManager.LoginName
+            item.DateAdded = DateTime.Now
+            item.Update()
+            Obtaza.Security.Application.DataServer.Commit()
+
+            Dim groups As RoleMenuGroupViews = role.MenuGroups()
+            Assert.Equal("Tools", groups(0).MenuText)
+            Assert.Equal("Query builder", groups(0).MenuGroupItems()(0).MenuText)
+        End Sub
+
+        <Fact>
+        Public Sub LoggedInUserIsLoggedOut()
+            Dim login As SysLogin = SecurityDatabase.AddUser().LoginDetails
+            login.LoggedIn = True
+            login.WorkStationName = Environment.MachineName
+            login.DateLoggedIn = DateTime.Now
+            login.Update()
+            Dim manager As New SecurityManager
+            Assert.Contains(manager.GetLoggedInUsers(), Function(l) l.SysUserID = login.SysUserID)
+
+            Assert.True(login.LogOutUser())
+
+            Assert.DoesNotContain(manager.GetLoggedInUsers(), Function(l) l.SysUserID = login.SysUserID)
+        End Sub
+
+        <Fact>
+        Public Sub QueryBuilderListsValuesFromTheServer()
+            SecurityDatabase.Connect()
+            Dim userField As New QueryField("SysUserId", "User", GetType(Integer))
+            userField.ValueItemSql = "SELECT Username AS ItemText, SysUserId AS ItemKey FROM SysUser"
+            Dim fields As New QueryFieldsCollection
+            fields.Add(userField)
+
+            Using form As New QueryBuilder
+                form.QueryFields = fields
+                form.InitializeForm()
+                form.Show()
+                CType(form.Controls.Find("cboFields", True)(0), System.Windows.Forms.ComboBox).SelectedIndex = 0
+
+                Dim values As System.Windows.Forms.ComboBox = CType(form.Controls.Find("cboValue1", True)(0), System.Windows.Forms.ComboBox)
+                Assert.Contains(values.Items.Cast(Of DataValueItem)(), Function(v) v.ItemText = "admin")
+            End Using
+        End Sub
+
+    End Class
+
+End Namespace
