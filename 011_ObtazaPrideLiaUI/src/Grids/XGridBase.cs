@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
-using Obtaza.CodeBase;
 using Xceed.Grid;
 
 using Adv = Obtaza.Windows.Forms.XGrid;
@@ -268,12 +267,13 @@ namespace Obtaza.PrideLia.UI.Grids
                 col.Width = width + 12;
             }
         }
-        /// <summary>Writes the grid to a time-stamped Excel (XML spreadsheet) file and opens it when asked.</summary>
-        public void ExportToExcel(string baseFileName, bool openFile)
+
+        /// <summary>Writes the grid to an Excel (XML spreadsheet) file, named with the time of the
+        /// export when asked, and opens it in Excel.</summary>
+        public void ExportToExcel(string baseFileName, bool addTimeStamp)
         {
-            string fileName = string.Format("{0}_{1}.xml", baseFileName, DateTime.Now.ToString("yyyy.MM.dd_HH.mm.ss"));
-            new XLGridExporter().ExportExcelXML(this, fileName);
-            if (openFile) MyApplication.StartExternalAppForFile(fileName);
+            string fileName = addTimeStamp ? string.Format("{0}_{1}", baseFileName, DateTime.Now.ToString("yyyy.MM.dd_HH.mm.ss")) : baseFileName;
+            new XLGridExporter().ExportExcelXML(this, fileName + ".xml");
         }
         #endregion...
 
