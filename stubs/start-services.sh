@@ -32,3 +32,10 @@ export OBTAZA_SECURITY_CONNECTION="Data Source=127.0.0.1,$SQLSERVER_PORT;Initial
 # Windows programs the add-on starts (EXCEL.EXE, explorer.exe, opening a file or page): stand-in
 # scripts that record what they were asked to open in $OBTAZA_OPENED.
 export PATH="$OBTAZA_ROOT/stubs/Programs:$PATH" OBTAZA_OPENED="${OBTAZA_OPENED:-/tmp/obtaza-opened.log}"
+
+# Printing: CUPS with its PDF printer as the default, for the print previews (Mono's want a printer).
+if command -v cupsd >/dev/null; then
+  lpstat -r 2>/dev/null | grep -q "is running" || { /usr/sbin/cupsd; sleep 1; }
+  lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd -E 2>/dev/null
+  lpadmin -d PDF
+fi
