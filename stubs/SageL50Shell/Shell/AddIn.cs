@@ -51,6 +51,10 @@ namespace SageL50Shell
                 ComponentManager.RefreshSettings();
             }
             ComponentManager.UserLogIn(Component.SageApplication.SageUserName);
+
+            // The restaurants' daily files are fetched once a day, when the add-on starts.
+            if (Obtaza.PrideLia.Retail.DTS.AutoImport.ImportIsRequired())
+                Obtaza.PrideLia.Retail.DTS.AutoImport.StartDownaloadTherad();
         }
 
         public static void Stop()
