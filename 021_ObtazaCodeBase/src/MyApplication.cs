@@ -1,3 +1,4 @@
+using System;
 using System.Diagnostics;
 
 namespace Obtaza.CodeBase
@@ -5,11 +6,15 @@ namespace Obtaza.CodeBase
 	public static class MyApplication
 	{
 		/// <summary>
-		/// Opens a file or web address with the program the system has for it.
+		/// Opens a file or web address with the program the system has for it (on Unix, through
+		/// xdg-open).
 		/// </summary>
 		public static void StartExternalAppForFile(string fileName)
 		{
-			Process.Start(fileName);
+			if (Environment.OSVersion.Platform == PlatformID.Unix)
+				Process.Start("xdg-open", "\"" + fileName + "\"");
+			else
+				Process.Start(fileName);
 		}
 	}
 }
