@@ -24,11 +24,13 @@ namespace Obtaza.PrideLia
 
         private static string GetCompanyName()
         {
-            // The licence customer code is only a fallback. When a Sage instance is running, the
-            // Sage company name replaces it.
-            string companuName = SageApplication.RunningInstance != null ? SageApplication.CompanyName : LicenseService.GetCustomerCode("PRIDELIA");
+            // The licence customer code is only a fallback, read when no Sage instance is running;
+            // otherwise the Sage company name is used.
+            string companuName;
             if (SageApplication.RunningInstance != null)
                 companuName = SageApplication.CompanyName;
+            else
+                companuName = LicenseService.GetCustomerCode("PRIDELIA");
 
             return companuName;
         }
