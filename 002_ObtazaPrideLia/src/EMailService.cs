@@ -24,13 +24,11 @@ namespace Obtaza.PrideLia
 
         private static string GetCompanyName()
         {
-            // The licence customer code is only a fallback, read when no Sage instance is running;
-            // otherwise the Sage company name is used.
-            string companuName;
+            // The licence customer code is only a fallback. When a Sage instance is running, the
+            // Sage company name replaces it.
+            string companuName = LicenseService.GetCustomerCode("PRIDELIA");
             if (SageApplication.RunningInstance != null)
                 companuName = SageApplication.CompanyName;
-            else
-                companuName = LicenseService.GetCustomerCode("PRIDELIA");
 
             return companuName;
         }

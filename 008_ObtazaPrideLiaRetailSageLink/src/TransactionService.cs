@@ -396,7 +396,7 @@ namespace Obtaza.PrideLia.Retail.SageLink
             credit.CustomerAccountNumber = Retail.ComponentManager.ParameterInfo.CustomerAccountNumber;
             credit.TransactionReference = "Shops (Credits)";
             credit.TransactionDate = transactionDate;
-            credit.TransactionType = TransactionTypeEnum.CreditNote;
+            credit.TransactionType = TransactionTypeEnum.Credit;
 
             DataTable creditDetails = TransactionManager.SelectPostingData_CreditDetails(shopID, transactionDate);
             if (creditDetails.Rows.Count == 0)
@@ -506,7 +506,7 @@ namespace Obtaza.PrideLia.Retail.SageLink
             till.TransactionDate = transactionDate;
             if (isCredit)
             {
-                till.TransactionType = TransactionTypeEnum.CreditNote;
+                till.TransactionType = TransactionTypeEnum.Credit;
             }
             else
             {

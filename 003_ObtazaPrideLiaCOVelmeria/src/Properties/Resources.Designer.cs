@@ -119,6 +119,18 @@ namespace Obtaza.PrideLia.COVelmeria.Properties {
             }
         }
 
+        internal static string msg_NameCannotBeLeftBlank {
+            get {
+                return ResourceManager.GetString("msg_NameCannotBeLeftBlank", resourceCulture);
+            }
+        }
+        
+        internal static string msg_TitleCannotBeLeftBlank {
+            get {
+                return ResourceManager.GetString("msg_TitleCannotBeLeftBlank", resourceCulture);
+            }
+        }
+        
         internal static System.Drawing.Icon StatusIcon_Database {
             get {
                 object obj = ResourceManager.GetObject("StatusIcon_Database", resourceCulture);

@@ -44,29 +44,21 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
 		public const string FIELD_TAXMAPPINGID = "TaxMappingID";
 		public const string FIELD_ORIGINALSAGENOMINALCODE = "OriginalSageNominalCode";
 
-		// The names the business objects read: TableName, PK_NAME and one FIELD_ per column.
+		// The names the business objects read: TableName, PK_NAME and the FIELD_ names they use.
 		public const string TableName = TABLE_NAME;
 		public const string PK_NAME = FIELD_INVOICECREDITLINEID;
-		public const string FIELD_InvoiceCreditLineID = FIELD_INVOICECREDITLINEID;
 		public const string FIELD_InvoiceCreditID = FIELD_INVOICECREDITID;
 		public const string FIELD_LineNumber = FIELD_LINENUMBER;
 		public const string FIELD_ProductMappingID = FIELD_PRODUCTMAPPINGID;
-		public const string FIELD_ProductCode = FIELD_PRODUCTCODE;
 		public const string FIELD_ProductDescription = FIELD_PRODUCTDESCRIPTION;
-		public const string FIELD_LineQuantity = FIELD_LINEQUANTITY;
-		public const string FIELD_UnitPrice = FIELD_UNITPRICE;
 		public const string FIELD_LineNetValue = FIELD_LINENETVALUE;
-		public const string FIELD_LineDiscountValue = FIELD_LINEDISCOUNTVALUE;
 		public const string FIELD_TaxRate = FIELD_TAXRATE;
 		public const string FIELD_LineTaxValue = FIELD_LINETAXVALUE;
 		public const string FIELD_SageTaxCode = FIELD_SAGETAXCODE;
 		public const string FIELD_SageNominalCode = FIELD_SAGENOMINALCODE;
 		public const string FIELD_SageNominalDescr = FIELD_SAGENOMINALDESCR;
 		public const string FIELD_SageDepartment = FIELD_SAGEDEPARTMENT;
-		public const string FIELD_LoginName = FIELD_LOGINNAME;
-		public const string FIELD_RecordTimeStamp = FIELD_RECORDTIMESTAMP;
 		public const string FIELD_TaxMappingID = FIELD_TAXMAPPINGID;
-		public const string FIELD_OriginalSageNominalCode = FIELD_ORIGINALSAGENOMINALCODE;
 
 		#region Instance Variables
 		

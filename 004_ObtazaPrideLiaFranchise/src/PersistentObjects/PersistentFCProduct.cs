@@ -22,17 +22,11 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
 		public const string FIELD_LOGINNAME = "LoginName";
 		public const string FIELD_RECORDTIMESTAMP = "RecordTimeStamp";
 
-		// The names the business objects read: TableName, PK_NAME and one FIELD_ per column.
+		// The names the business objects read: TableName, PK_NAME and the FIELD_ names they use.
 		public const string TableName = TABLE_NAME;
 		public const string PK_NAME = FIELD_PRODUCTID;
-		public const string FIELD_ProductID = FIELD_PRODUCTID;
 		public const string FIELD_ProductCategoryID = FIELD_PRODUCTCATEGORYID;
 		public const string FIELD_ProductCode = FIELD_PRODUCTCODE;
-		public const string FIELD_ProductName = FIELD_PRODUCTNAME;
-		public const string FIELD_SageNominalCode = FIELD_SAGENOMINALCODE;
-		public const string FIELD_SageNominalDescr = FIELD_SAGENOMINALDESCR;
-		public const string FIELD_LoginName = FIELD_LOGINNAME;
-		public const string FIELD_RecordTimeStamp = FIELD_RECORDTIMESTAMP;
 
 
         protected DataField _productID = new DataField(FIELD_PRODUCTID, typeof(int), true);

@@ -25,16 +25,11 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
 		public const string FIELD_LOGINNAME = "LoginName";
 		public const string FIELD_RECORDTIMESTAMP = "RecordTimeStamp";
 
-		// The names the business objects read: TableName, PK_NAME and one FIELD_ per column.
+		// The names the business objects read: TableName, PK_NAME and the FIELD_ names they use.
 		public const string TableName = TABLE_NAME;
 		public const string PK_NAME = FIELD_PRODUCTCATEGORYID;
-		public const string FIELD_ProductCategoryID = FIELD_PRODUCTCATEGORYID;
 		public const string FIELD_CategoryCode = FIELD_CATEGORYCODE;
-		public const string FIELD_CategoryName = FIELD_CATEGORYNAME;
 		public const string FIELD_SageNominalCode = FIELD_SAGENOMINALCODE;
-		public const string FIELD_SageNominalDescr = FIELD_SAGENOMINALDESCR;
-		public const string FIELD_LoginName = FIELD_LOGINNAME;
-		public const string FIELD_RecordTimeStamp = FIELD_RECORDTIMESTAMP;
 		/// <summary>
 		/// The true flag marks the id field; SetDefaults later sets IsIdentity false on every
 		/// field, so the id is never treated as an identity by that flag.

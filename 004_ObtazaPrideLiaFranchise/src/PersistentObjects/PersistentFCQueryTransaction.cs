@@ -84,25 +84,10 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
 		/// </summary>
 		public const string FIELD_RECORDTIMESTAMP = "RecordTimeStamp";
 
-		// The names the business objects read: TableName, PK_NAME and one FIELD_ per column.
+		// The names the business objects read: TableName, PK_NAME and the FIELD_ names they use.
 		public const string TableName = TABLE_NAME;
 		public const string PK_NAME = FIELD_QUERYTRANSACTIONID;
-		public const string FIELD_QueryTransactionID = FIELD_QUERYTRANSACTIONID;
 		public const string FIELD_SupplierInvoiceID = FIELD_SUPPLIERINVOICEID;
-		public const string FIELD_ShopID = FIELD_SHOPID;
-		public const string FIELD_SupplierCode = FIELD_SUPPLIERCODE;
-		public const string FIELD_DocumentTypeID = FIELD_DOCUMENTTYPEID;
-		public const string FIELD_DocumentNumber = FIELD_DOCUMENTNUMBER;
-		public const string FIELD_QueryNotes = FIELD_QUERYNOTES;
-		public const string FIELD_IsLogged = FIELD_ISLOGGED;
-		public const string FIELD_LoggedDate = FIELD_LOGGEDDATE;
-		public const string FIELD_LoggedBy = FIELD_LOGGEDBY;
-		public const string FIELD_IsClosed = FIELD_ISCLOSED;
-		public const string FIELD_ClosedNotes = FIELD_CLOSEDNOTES;
-		public const string FIELD_ClosedDate = FIELD_CLOSEDDATE;
-		public const string FIELD_ClosedBy = FIELD_CLOSEDBY;
-		public const string FIELD_LoginName = FIELD_LOGINNAME;
-		public const string FIELD_RecordTimeStamp = FIELD_RECORDTIMESTAMP;
 		#endregion
 
 		#region "Fields"

@@ -27,20 +27,12 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
         public const string FIELD_RECORDTIMESTAMP = "RecordTimeStamp";
         public const string FIELD_POSTEDSTATUSID = "PostedStatusID";
 
-        // The names the business objects read: TableName, PK_NAME and one FIELD_ per column.
+        // The names the business objects read: TableName, PK_NAME and the FIELD_ names they use.
         public const string TableName = TABLE_NAME;
         public const string PK_NAME = FIELD_SUPPLIERINVOICEID;
-        public const string FIELD_SupplierInvoiceID = FIELD_SUPPLIERINVOICEID;
-        public const string FIELD_SupplierCode = FIELD_SUPPLIERCODE;
         public const string FIELD_DocumentNumber = FIELD_DOCUMENTNUMBER;
         public const string FIELD_DocumentDate = FIELD_DOCUMENTDATE;
-        public const string FIELD_TotalNetValue = FIELD_TOTALNETVALUE;
-        public const string FIELD_TotalTaxValue = FIELD_TOTALTAXVALUE;
-        public const string FIELD_TotalDiscount = FIELD_TOTALDISCOUNT;
         public const string FIELD_FileName = FIELD_FILENAME;
-        public const string FIELD_SysNotes = FIELD_SYSNOTES;
-        public const string FIELD_LoginName = FIELD_LOGINNAME;
-        public const string FIELD_RecordTimeStamp = FIELD_RECORDTIMESTAMP;
         public const string FIELD_PostedStatusID = FIELD_POSTEDSTATUSID;
 
         // Data Fields

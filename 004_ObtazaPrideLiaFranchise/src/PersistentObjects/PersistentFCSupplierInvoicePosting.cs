@@ -22,19 +22,9 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
         public const string FIELD_POSTEDURN = "PostedURN";
         public const string FIELD_POSTINGERROR = "PostingError";
 
-        // The names the business objects read: TableName, PK_NAME and one FIELD_ per column.
+        // The names the business objects read: TableName, PK_NAME and the FIELD_ names they use.
         public const string TableName = TABLE_NAME;
         public const string PK_NAME = FIELD_SUPPLIERINVOICEPOSTINGID;
-        public const string FIELD_SupplierInvoicePostingID = FIELD_SUPPLIERINVOICEPOSTINGID;
-        public const string FIELD_SupplierInvoiceID = FIELD_SUPPLIERINVOICEID;
-        public const string FIELD_DocumentTypeID = FIELD_DOCUMENTTYPEID;
-        public const string FIELD_DocumentDate = FIELD_DOCUMENTDATE;
-        public const string FIELD_PostedNetValue = FIELD_POSTEDNETVALUE;
-        public const string FIELD_PostedTaxValue = FIELD_POSTEDTAXVALUE;
-        public const string FIELD_PostedBy = FIELD_POSTEDBY;
-        public const string FIELD_PostedOn = FIELD_POSTEDON;
-        public const string FIELD_PostedURN = FIELD_POSTEDURN;
-        public const string FIELD_PostingError = FIELD_POSTINGERROR;
 
         protected DataField _supplierInvoicePostingID = new DataField(FIELD_SUPPLIERINVOICEPOSTINGID, typeof(System.Int32), true);
         protected DataField _supplierInvoiceID = new DataField(FIELD_SUPPLIERINVOICEID, typeof(System.Int32), false);

@@ -23,17 +23,12 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
         public const string FIELD_LOGINNAME = "LoginName";
         public const string FIELD_RECORDTIMESTAMP = "RecordTimeStamp";
 
-        // The names the business objects read: TableName, PK_NAME and one FIELD_ per column.
+        // The names the business objects read: TableName, PK_NAME and the FIELD_ names they use.
         public const string TableName = TABLE_NAME;
         public const string PK_NAME = FIELD_TAXCODEID;
-        public const string FIELD_TaxCodeID = FIELD_TAXCODEID;
         public const string FIELD_TaxCode = FIELD_TAXCODE;
-        public const string FIELD_TaxCodeName = FIELD_TAXCODENAME;
         public const string FIELD_TaxRate = FIELD_TAXRATE;
         public const string FIELD_SageTaxCode = FIELD_SAGETAXCODE;
-        public const string FIELD_SageTaxCodeName = FIELD_SAGETAXCODENAME;
-        public const string FIELD_LoginName = FIELD_LOGINNAME;
-        public const string FIELD_RecordTimeStamp = FIELD_RECORDTIMESTAMP;
         public const string TABLE_FCPendInvoiceCreditLine = PersistentFCPendInvoiceCreditLine.TABLE_NAME;
         public const string TABLE_FCPostInvoiceCreditLine = PersistentFCPostInvoiceCreditLine.TABLE_NAME;
 

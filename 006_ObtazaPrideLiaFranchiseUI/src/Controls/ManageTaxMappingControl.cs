@@ -125,7 +125,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Controls
 				// throws to HandleError and changes nothing.
 				this.sageTaxMappingGrid1.CurrentTaxCode.ValidateForDelete();
 				// The code is kept in DeletedTaxCodes before it leaves
-				// Obtaza.PrideLia.Franchise.ComponentManager.FCTaxCodes.
+				// ComponentManager.FCTaxCodes.
 				this.DeletedTaxCodes.Add(this.sageTaxMappingGrid1.CurrentTaxCode);
 
 				// remove entry from grid

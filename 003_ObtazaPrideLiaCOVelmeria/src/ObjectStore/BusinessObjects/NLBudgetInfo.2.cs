@@ -387,7 +387,7 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
             if (string.IsNullOrEmpty(LoginName))
                 LoginName = Component.SageApplication.SageUserName;
             if (string.IsNullOrEmpty(this.Name))
-                throw new Exception("Report Name cannot be left blank!");
+                throw new Exception(NLReports.Resources.msg_NameCannotBeLeftBlank);
             if (RecordTimeStamp <= MyDateTime.MinValue)
                 RecordTimeStamp = DateTime.Now;
             // Titles are compared trimmed and case-insensitively, so "Actual" and " actual "
@@ -980,7 +980,7 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
             if (string.IsNullOrEmpty(LoginName))
                 LoginName = Component.SageApplication.SageUserName;
             if (string.IsNullOrEmpty(this.Title))
-                throw new Exception("Report Column Title cannot be left blank!");
+                throw new Exception(NLReports.Resources.msg_TitleCannotBeLeftBlank);
             if (RecordTimeStamp <= MyDateTime.MinValue)
                 RecordTimeStamp = DateTime.Now;
         }

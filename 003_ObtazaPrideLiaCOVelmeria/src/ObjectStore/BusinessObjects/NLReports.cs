@@ -9,6 +9,9 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
 {
     public class NLReports : PersistentNLReportCollection<NLReport>
     {
+        /// <summary>The collection's messages, read from the project's resources.</summary>
+        internal class Resources : Properties.Resources { }
+
         public const string TABLE_NAME = NLReport.TABLE_NAME;
 
         public bool IsDirty
