@@ -520,7 +520,7 @@ Public Class QueryBuilder
             Dim selectedField As QueryField = CType(Me.cboFields.SelectedItem, QueryField)
             Dim selectedOperator As QueryField = CType(Me.cboOperator.SelectedItem, QueryField)
             If selectedField Is Nothing Then Exit Sub
-            If Me.cboValue2.Text.Trim = String.Empty OrElse Not Me.cboValue2.Enabled Then Exit Sub
+            If Me.cboValue2.Text.Trim = String.Empty Then Exit Sub
 
             newField = CType(selectedField.Copy, QueryField)
             newField.SelectedOperator = selectedOperator.FieldName
@@ -579,7 +579,7 @@ Public Class QueryBuilder
         Dim newField As QueryField
         Try
             Dim selectedField As QueryField = CType(Me.cboOrderFields.SelectedItem, QueryField)
-            If selectedField Is Nothing OrElse Not Me.cboSortType.Enabled Then Exit Sub
+            If selectedField Is Nothing Then Exit Sub
 
             newField = CType(selectedField.Copy, QueryField)
             ' SelectedValue is the FieldName of the chosen sort item, "ASC" or "DESC".
