@@ -28,12 +28,20 @@ Namespace Security
         Public Sub ChangedPasswordIsStoredEncrypted()
             Dim user As SysUser = SecurityDatabase.AddUser()
 
-            user.LoginDetails.ChangePassword("s3cret")
+            Using form As New ChangePasswordForm
+                form.InitializeForm(user.SysUserId)
+                Using driver As New WindowsForms.FormDriver(form)
+                    driver.Find(Of System.Windows.Forms.TextBox)("NewPasswordTextBox").Text = "s3cret"
+                    driver.Find(Of System.Windows.Forms.TextBox)("ConfirmTextBox").Text = "s3cret"
+                    driver.Find(Of System.Windows.Forms.Button)("OkButton").PerformClick()
+                End Using
+            End Using
 
-            Dim login As SysLogin = user.LoginDetails
-            Assert.NotEqual("s3cret", login.Password)
-            Assert.Equal("s3cret", login.PasswordRaw)
-            Assert.False(login.ChangePasswordOnNextLogon)
+            Dim logins As New SysLogins
+            logins.Load(user.SysUserId)
+            Assert.NotEqual("s3cret", logins(0).Password)
+            Assert.Equal("s3cret", New DataProtectionService().Decrypt(logins(0).Password))
+            Assert.False(logins(0).ChangePasswordOnNextLogon)
         End Sub
 
         <Fact>

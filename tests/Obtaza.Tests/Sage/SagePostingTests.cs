@@ -24,8 +24,7 @@ namespace Obtaza.Tests.Sage
             Assert.ThrowsAny<Exception>(() => MySage.GetDepartment("77"));
         }
 
-        [Fact]
-        public void SalesReceiptIsPostedWithAPostingNumberAndAuditRows()
+        private static TransactionRecord Receipt(decimal value)
         {
             TransactionRecord receipt = new TransactionRecord();
             receipt.CustomerAccountNumber = "CASH";
@@ -34,7 +33,14 @@ namespace Obtaza.Tests.Sage
             receipt.TransactionReference = "REC" + DateTime.Now.Ticks % 1000000;
             receipt.SecondReference = "Lodgement";
             receipt.BankReference = "1200";
-            receipt.GoodsValue = 123.45m;
+            receipt.GoodsValue = value;
+            return receipt;
+        }
+
+        [Fact]
+        public void SalesReceiptIsPostedWithAPostingNumberAndAuditRows()
+        {
+            TransactionRecord receipt = Receipt(123.45m);
             DataRecordCollection batch = new DataRecordCollection();
             batch.Add(receipt);
 
@@ -54,6 +60,25 @@ namespace Obtaza.Tests.Sage
                     Assert.Equal(123.45m, split.GetDecimal(2));
                 }
             }
+        }
+
+        [Fact]
+        public void ABatchWithAnInvalidRecordIsRefusedWholeAndACancelStopsTheRun()
+        {
+            SalesLedgerService service = new SalesLedgerService(null);
+            DataRecordCollection batch = new DataRecordCollection { Receipt(10m), Receipt(0m) };
+            Assert.False(service.ImportTransactions(batch));
+            Assert.False(batch[0].HasErrors);
+            Assert.Contains("Amount cannot be zero", batch[1].Exceptions[0].InnerException.Message);
+            Assert.Equal(0, ((TransactionRecord)batch[0]).ReturnedURN);
+
+            int after = 0;
+            service.BeforeDataProcessing += (sender, e) => e.Cancel = true;
+            service.AfterDataProcessing += (sender, e) => after++;
+            TransactionRecord receipt = Receipt(10m);
+            Assert.Throws<OperationCanceledException>(() => service.ImportTransactions(new DataRecordCollection { receipt }));
+            Assert.Equal(0, after);
+            Assert.Equal(0, receipt.ReturnedURN);
         }
     }
 }
