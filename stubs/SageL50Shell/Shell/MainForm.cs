@@ -62,7 +62,6 @@ namespace SageL50Shell
 
             AddEntry("Tools", "Send a Query to Support...", () => Obtaza.PrideLia.UI.ComponentManager.SendObtazaQuery());
             AddEntry("Tools", "Online Help", ComponentManager.OpenOnLineHelp);
-            AddEntry("Tools", "Log Viewer", () => Obtaza.Diagnostics.v2.LogFileServices.OpenLogFileViewer(Obtaza.Diagnostics.v2.LogFileTypeEnum.HTMLFormat, ComponentManager.ApplicationFolderPathLog));
             AddEntry("Tools", "Purged Transactions History", () =>
             {
                 var grid = new PurgedTranHistoryGrid();
