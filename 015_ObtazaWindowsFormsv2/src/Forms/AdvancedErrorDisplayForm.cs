@@ -175,7 +175,7 @@ namespace Obtaza.Windows.Forms.v2.Forms
             Environment.NewLine,
             this.ExportFileName))) 
           {
-            System.Diagnostics.Process.Start(this.ExportFileName);
+            Obtaza.CodeBase.MyApplication.StartExternalAppForFile(this.ExportFileName);
           }
           
         }

@@ -121,7 +121,7 @@ namespace SageL50Shell
                         {
                             var errorForm = new Obtaza.Windows.Forms.v2.Forms.AdvancedErrorDisplayForm();
                             errorForm.InitializeForm(ex, text);
-                            errorForm.Show(this);
+                            errorForm.ShowDialog(this);
                         }
                     });
         }
