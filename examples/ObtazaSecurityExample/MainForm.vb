@@ -92,13 +92,15 @@ Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Sets Application.DataServer, which both libraries share, to the database of App.config.
+    ''' Sets Application.DataServer, which both libraries share, to the database of App.config;
+    ''' the errors the forms meet are written to its SysEventEntry table.
     ''' </summary>
     Private Sub Connect()
         Dim server As New ServerConnection
         server.ConnectionString = ConfigurationManager.ConnectionStrings("ObtazaSecurity").ConnectionString
         server.Open()
         Obtaza.Security.Application.DataServer = server
+        Obtaza.Diagnostics.EventManager.DataServer = server
         _status.Text = "Connected: " & server.ConnectionString
     End Sub
 
@@ -194,6 +196,7 @@ Public Class MainForm
     Private Sub AddressInputClicked()
         Using dialog As New Obtaza.Windows.Forms.AddressInputForm
             dialog.InitializeForm()
+            dialog.FormMode = Obtaza.Windows.Forms.FormDisplayMode.Add
             If dialog.ShowDialog(Me) = DialogResult.OK Then
                 _status.Text = String.Join(", ", New String() {dialog.AddressLine1, dialog.AddressLine2, dialog.AddressLine3, dialog.AddressLine4, dialog.County})
             End If

@@ -5,7 +5,8 @@ Namespace Security
 
     ''' <summary>
     ''' Points the security library once at the SQL Server stand-in that stubs/start-services.sh
-    ''' starts (its OBTAZA_SECURITY_CONNECTION), and makes the users and roles the tests work on.
+    ''' starts (its OBTAZA_SECURITY_CONNECTION), as the example does (the forms' event entries go
+    ''' there too), and makes the users and roles the tests work on.
     ''' </summary>
     Friend Module SecurityDatabase
 
@@ -15,6 +16,7 @@ Namespace Security
             server.ConnectionString = If(Environment.GetEnvironmentVariable("OBTAZA_SECURITY_CONNECTION"), "Data Source=127.0.0.1,14330;Initial Catalog=ObtazaSecurity;User ID=sa;Password=stand-in;")
             server.Open()
             Obtaza.Security.Application.DataServer = server
+            Obtaza.Diagnostics.EventManager.DataServer = server
         End Sub
 
         ''' <summary>

@@ -1,0 +1,42 @@
+Imports System.Data.SqlClient
+
+Namespace WindowsForms
+
+    <Collection("WindowsForms")>
+    Public Class EventEntryTests
+
+        ''' <summary>A form of the program that meets an error.</summary>
+        Private Class ImportForm
+            Inherits Obtaza.Windows.Forms.BaseForm
+
+            Public Sub Import(ByVal message As String)
+                Try
+                    Throw New InvalidOperationException(message)
+                Catch ex As Exception
+                    HandleError(ex)
+                End Try
+            End Sub
+        End Class
+
+        <Fact>
+        Public Sub ErrorMetByAFormIsWrittenToSysEventEntry()
+            Security.SecurityDatabase.Connect()
+            Dim message As String = "The shop file is locked " & Guid.NewGuid().ToString("N")
+            Dim form As New ImportForm
+            Using driver As New FormDriver(form)
+                form.Import(message)
+            End Using
+
+            Dim server As Obtaza.Data.Core.ServerConnection = Obtaza.Diagnostics.EventManager.DataServer
+            Dim cmd As New SqlCommand("SELECT EventType, TechnicalInfo FROM SysEventEntry WHERE Description = @Description", server.ActiveConnection, server.ActiveTransaction)
+            cmd.Parameters.AddWithValue("Description", message)
+            Using reader As SqlDataReader = cmd.ExecuteReader()
+                Assert.True(reader.Read())
+                Assert.Equal(CInt(Obtaza.Diagnostics.EventEntryType.Error), reader.GetInt32(0))
+                Assert.Contains("Import", reader.GetString(1))
+            End Using
+        End Sub
+
+    End Class
+
+End Namespace
