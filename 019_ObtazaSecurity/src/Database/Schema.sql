@@ -247,23 +247,25 @@ VALUES (1, 'mnuAdministration', 'Administration', 'Users, roles and menu rights'
 INSERT INTO [dbo].[SysMenuGroup] ([SysMenuGroupNo], [MenuName], [MenuText], [ToolTipText], [OrderNo], [ImageIndex])
 VALUES (2, 'mnuTools', 'Tools', 'Queries, log files and mail', 2, 0);
 
+-- The menu-rights form keys its tree nodes by group and by item number alike, so each item's number
+-- differs from every group's number and from every other item's (group n holds items n01, n02 ...).
 INSERT INTO [dbo].[SysMenuGroupItem] ([SysMenuGroupNo], [SysMenuGroupItemNo], [MenuName], [MenuText], [ToolTipText], [OrderNo], [MenuLevel], [ImageIndex])
-VALUES (1, 1, 'mnuUsers', 'Users', 'Add and change users', 1, 1, 0);
+VALUES (1, 101, 'mnuUsers', 'Users', 'Add and change users', 1, 1, 0);
 
 INSERT INTO [dbo].[SysMenuGroupItem] ([SysMenuGroupNo], [SysMenuGroupItemNo], [MenuName], [MenuText], [ToolTipText], [OrderNo], [MenuLevel], [ImageIndex])
-VALUES (1, 2, 'mnuMenuRights', 'Menu rights', 'Menus each role may use', 2, 1, 0);
+VALUES (1, 102, 'mnuMenuRights', 'Menu rights', 'Menus each role may use', 2, 1, 0);
 
 INSERT INTO [dbo].[SysMenuGroupItem] ([SysMenuGroupNo], [SysMenuGroupItemNo], [MenuName], [MenuText], [ToolTipText], [OrderNo], [MenuLevel], [ImageIndex])
-VALUES (1, 3, 'mnuLoggedInUsers', 'Logged-in users', 'Who is logged in', 3, 1, 0);
+VALUES (1, 103, 'mnuLoggedInUsers', 'Logged-in users', 'Who is logged in', 3, 1, 0);
 
 INSERT INTO [dbo].[SysMenuGroupItem] ([SysMenuGroupNo], [SysMenuGroupItemNo], [MenuName], [MenuText], [ToolTipText], [OrderNo], [MenuLevel], [ImageIndex])
-VALUES (2, 1, 'mnuQueryBuilder', 'Query builder', 'Find records', 1, 1, 0);
+VALUES (2, 201, 'mnuQueryBuilder', 'Query builder', 'Find records', 1, 1, 0);
 
 INSERT INTO [dbo].[SysMenuGroupItem] ([SysMenuGroupNo], [SysMenuGroupItemNo], [MenuName], [MenuText], [ToolTipText], [OrderNo], [MenuLevel], [ImageIndex])
-VALUES (2, 2, 'mnuLogFiles', 'Log files', 'Browse the log files', 2, 1, 0);
+VALUES (2, 202, 'mnuLogFiles', 'Log files', 'Browse the log files', 2, 1, 0);
 
 INSERT INTO [dbo].[SysMenuGroupItem] ([SysMenuGroupNo], [SysMenuGroupItemNo], [MenuName], [MenuText], [ToolTipText], [OrderNo], [MenuLevel], [ImageIndex])
-VALUES (2, 3, 'mnuMailServer', 'Mail server', 'Test the mail server settings', 3, 1, 0);
+VALUES (2, 203, 'mnuMailServer', 'Mail server', 'Test the mail server settings', 3, 1, 0);
 
 INSERT INTO [dbo].[SysRoleMenuGroup] ([SysRoleId], [SysMenuGroupNo], [AddedBy], [DateAdded])
 SELECT 1, [SysMenuGroupNo], 'admin', GETDATE() FROM [dbo].[SysMenuGroup];

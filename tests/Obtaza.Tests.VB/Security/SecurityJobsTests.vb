@@ -68,7 +68,7 @@ Namespace Security
             Dim item As RoleMenuGroupItem = New RoleMenuGroupItems().AddNew()
             item.SysRoleId = role.SysRoleID
             item.SysMenuGroupNo = 2
-            item.SysMenuGroupItemNo = 1
+            item.SysMenuGroupItemNo = 201
             item.AddedBy = SecurityManager.LoginName
             item.DateAdded = DateTime.Now
             item.Update()
