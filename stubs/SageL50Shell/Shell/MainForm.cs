@@ -62,7 +62,6 @@ namespace SageL50Shell
 
             AddEntry("Tools", "Send a Query to Support...", () => Obtaza.PrideLia.UI.ComponentManager.SendObtazaQuery());
             AddEntry("Tools", "Online Help", ComponentManager.OpenOnLineHelp);
-            AddEntry("Tools", "Log Viewer", () => Obtaza.Diagnostics.v2.LogFileServices.OpenLogFileViewer(Obtaza.Diagnostics.v2.LogFileTypeEnum.HTMLFormat, ComponentManager.ApplicationFolderPathLog));
             AddEntry("Tools", "Purged Transactions History", () =>
             {
                 var grid = new PurgedTranHistoryGrid();
@@ -122,7 +121,7 @@ namespace SageL50Shell
                         {
                             var errorForm = new Obtaza.Windows.Forms.v2.Forms.AdvancedErrorDisplayForm();
                             errorForm.InitializeForm(ex, text);
-                            errorForm.Show(this);
+                            errorForm.ShowDialog(this);
                         }
                     });
         }
