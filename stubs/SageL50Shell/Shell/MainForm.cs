@@ -52,9 +52,9 @@ namespace SageL50Shell
             AddEntry("Franchise", "Post Pending", () => OpenFranchiseTransactions(Obtaza.PrideLia.UI.Forms.SageTransactionFormLayoutEnum.PostPending));
             AddEntry("Franchise", "View Posted", () => OpenFranchiseTransactions(Obtaza.PrideLia.UI.Forms.SageTransactionFormLayoutEnum.ViewPosted));
 
-            AddEntry("Reports", "Profit & Loss Report Settings...", () => Obtaza.PrideLia.COVelmeria.Component.OpenReportSettingsForm(Obtaza.PrideLia.COVelmeria.ReportTypeEnum.ProfitAndLoss));
+            AddEntry("Reports", "Profit && Loss Report Settings...", () => Obtaza.PrideLia.COVelmeria.Component.OpenReportSettingsForm(Obtaza.PrideLia.COVelmeria.ReportTypeEnum.ProfitAndLoss));
             AddEntry("Reports", "Balance Sheet Report Settings...", () => Obtaza.PrideLia.COVelmeria.Component.OpenReportSettingsForm(Obtaza.PrideLia.COVelmeria.ReportTypeEnum.BalanceSheet));
-            AddEntry("Reports", "Profit & Loss Report", () => Obtaza.PrideLia.COVelmeria.Component.RunReport(Obtaza.PrideLia.COVelmeria.ReportTypeEnum.ProfitAndLoss));
+            AddEntry("Reports", "Profit && Loss Report", () => Obtaza.PrideLia.COVelmeria.Component.RunReport(Obtaza.PrideLia.COVelmeria.ReportTypeEnum.ProfitAndLoss));
             AddEntry("Reports", "Balance Sheet Report", () => Obtaza.PrideLia.COVelmeria.Component.RunReport(Obtaza.PrideLia.COVelmeria.ReportTypeEnum.BalanceSheet));
             AddEntry("Reports", "Standard Report Generator", Obtaza.PrideLia.COVelmeria.Component.RunEvdeViaReport);
             // The reports ask their host to start loading the Sage data.
