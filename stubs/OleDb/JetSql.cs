@@ -38,6 +38,9 @@ namespace System.Data.OleDb
             s = Regex.Replace(s, "\\+(\\s*\u0001\\d+\u0001)", "||$1");
 
             s = Regex.Replace(s, @"@@IDENTITY", "last_insert_rowid()", Options);
+            // Jet's True is -1 (SQLite's TRUE would be 1).
+            s = Regex.Replace(s, @"\bTrue\b", "-1", Options);
+            s = Regex.Replace(s, @"\bFalse\b", "0", Options);
             if (dbase) s = Regex.Replace(s, @"\b(\w+)\.dbf\b", "[$1]", Options);
 
             var names = new List<string>();
@@ -104,12 +107,12 @@ namespace System.Data.OleDb
 
         #region Values and types
 
-        /// <summary>A parameter value as SQLite should hold it.</summary>
+        /// <summary>A parameter value as SQLite should hold it (True as -1, as Jet stores it).</summary>
         internal static object ToSqlite(object value)
         {
             if (value == null || value is DBNull) return DBNull.Value;
             if (value is DateTime) return ((DateTime)value).ToString(DateFormat, CultureInfo.InvariantCulture);
-            if (value is bool) return (bool)value ? 1L : 0L;
+            if (value is bool) return (bool)value ? -1L : 0L;
             if (value is decimal) return (double)(decimal)value;
             if (value is Enum) return Convert.ToInt64(value);
             return value;

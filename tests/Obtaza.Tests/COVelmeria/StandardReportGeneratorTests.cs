@@ -2,6 +2,7 @@ using System.IO;
 using System.Xml;
 using Obtaza.PrideLia;
 using Obtaza.PrideLia.COVelmeria;
+using Obtaza.PrideLia.COVelmeria.Forms;
 using Obtaza.PrideLia.COVelmeria.Report;
 using Xunit;
 
@@ -16,6 +17,8 @@ namespace Obtaza.Tests.COVelmeria
             LoadSageData();
             ReportCriteria criteria = new ReportCriteria();
             criteria.NLReport = SaveStandardProfitAndLoss();
+            // The menu entry's form offers the reports saved as standard (it throws when there is none).
+            new ReportRunForm().InitializeForm(ReportTypeEnum.ProfitAndLoss, true);
             criteria.StartPeriod = LastPostedPeriod.PeriodNo;
             criteria.IsEvdeViasMRIReport = true;
             // The spreadsheet program: a script that notes the file it is asked to open.
