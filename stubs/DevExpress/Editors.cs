@@ -234,11 +234,14 @@ namespace DevExpress.XtraEditors
         protected override void OnGotFocus(EventArgs e) { base.OnGotFocus(e); _combo.Focus(); }
     }
 
-    /// <summary>A radio button per item of Properties.Items; EditValue is the value of the item checked.</summary>
+    /// <summary>A radio button per item of Properties.Items; EditValue is the value of the item checked.
+    /// One item is checked at a time: the first whose value is EditValue, unless the user picked
+    /// another item of that value.</summary>
     public class RadioGroup : BaseEdit
     {
         private readonly FlowLayoutPanel _panel;
         private bool _showing;
+        private int _selectedIndex = -1;
 
         public RadioGroup() : base(new RepositoryItemRadioGroup())
         {
@@ -251,8 +254,20 @@ namespace DevExpress.XtraEditors
 
         public int SelectedIndex
         {
-            get { return _panel.Controls.Cast<RadioButton>().ToList().FindIndex(r => r.Checked); }
-            set { EditValue = value >= 0 && value < Properties.Items.Count ? Properties.Items[value].Value : null; }
+            get { return _selectedIndex; }
+            set
+            {
+                int index = value >= 0 && value < Properties.Items.Count ? value : -1;
+                if (index == _selectedIndex) return;
+                _selectedIndex = index;
+                object editValue = index >= 0 ? Properties.Items[index].Value : null;
+                if (Equals(EditValue, editValue))
+                {
+                    ShowEditValue();
+                    if (SelectedIndexChanged != null) SelectedIndexChanged(this, EventArgs.Empty);
+                }
+                else EditValue = editValue;
+            }
         }
 
         public event EventHandler SelectedIndexChanged;
@@ -265,11 +280,13 @@ namespace DevExpress.XtraEditors
 
         protected override void ShowEditValue()
         {
+            if (_selectedIndex < 0 || _selectedIndex >= Properties.Items.Count || !Equals(Properties.Items[_selectedIndex].Value, EditValue))
+                _selectedIndex = Properties.Items.Cast<RadioGroupItem>().ToList().FindIndex(i => Equals(i.Value, EditValue));
             _showing = true;
             try
             {
                 for (int i = 0; i < _panel.Controls.Count; i++)
-                    ((RadioButton)_panel.Controls[i]).Checked = Equals(Properties.Items[i].Value, EditValue);
+                    ((RadioButton)_panel.Controls[i]).Checked = i == _selectedIndex;
             }
             finally { _showing = false; }
         }
@@ -280,12 +297,13 @@ namespace DevExpress.XtraEditors
             _panel.Controls.Clear();
             foreach (RadioGroupItem item in Properties.Items)
             {
-                RadioGroupItem current = item;
-                RadioButton radio = new RadioButton { Text = item.Description, AutoSize = true, Checked = Equals(item.Value, EditValue) };
+                int index = _panel.Controls.Count;
+                RadioButton radio = new RadioButton { Text = item.Description, AutoSize = true };
                 if (Properties.Appearance.Options.UseFont) radio.Font = Properties.Appearance.Font;
-                radio.CheckedChanged += (s, e) => { if (!_showing && radio.Checked) EditValue = current.Value; };
+                radio.CheckedChanged += (s, e) => { if (!_showing && radio.Checked) SelectedIndex = index; };
                 _panel.Controls.Add(radio);
             }
+            ShowEditValue();
         }
     }
 
