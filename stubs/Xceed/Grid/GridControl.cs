@@ -43,6 +43,8 @@ namespace Xceed.Grid
         private DataRow _dataRowTemplate;
         private InsertionRow _insertionRow;
         private Row _lastCurrentRow;
+        /// <summary>The row made current before the view had a window handle (the view cannot move its current cell then).</summary>
+        private Row _pendingCurrentRow;
         private int _initCount;
         private bool _filling, _committing, _inViewEvent, _viewRefreshPosted, _inListChanged;
         private Control _editorControl;
@@ -150,15 +152,31 @@ namespace Xceed.Grid
 
         public Row CurrentRow
         {
-            get { return _view.CurrentCell == null ? null : RowAt(_view.CurrentCell.RowIndex); }
-            set
+            get
             {
-                int index = value == null ? -1 : _shown.IndexOf(value);
-                DataGridViewColumn first = _view.Columns.Cast<DataGridViewColumn>().Where(c => c.Visible).OrderBy(c => c.DisplayIndex).FirstOrDefault();
-                if (index < 0 || first == null || index >= _view.Rows.Count) { _view.CurrentCell = null; return; }
-                _view.CurrentCell = _view.Rows[index].Cells[first.Index];
-                OnViewCurrentCellChanged();
+                if (_pendingCurrentRow != null) return _pendingCurrentRow;
+                return _view.CurrentCell == null ? null : RowAt(_view.CurrentCell.RowIndex);
             }
+            set { SetCurrentCell(value, -1); }
+        }
+
+        /// <summary>Makes the row current at the column given (else at its first visible column);
+        /// before the view has a handle the row is kept and made current once the handle exists.</summary>
+        private void SetCurrentCell(Row value, int columnIndex)
+        {
+            int index = value == null ? -1 : _shown.IndexOf(value);
+            _pendingCurrentRow = null;
+            if (!_view.IsHandleCreated)
+            {
+                _pendingCurrentRow = index < 0 ? null : value;
+                OnViewCurrentCellChanged();
+                return;
+            }
+            DataGridViewColumn first = _view.Columns.Cast<DataGridViewColumn>().Where(c => c.Visible).OrderBy(c => c.DisplayIndex).FirstOrDefault();
+            if (index < 0 || first == null || index >= _view.Rows.Count) { _view.CurrentCell = null; return; }
+            if (columnIndex < 0 || columnIndex >= _view.Columns.Count || !_view.Columns[columnIndex].Visible) columnIndex = first.Index;
+            _view.CurrentCell = _view.Rows[index].Cells[columnIndex];
+            OnViewCurrentCellChanged();
         }
 
         public Column CurrentColumn
@@ -212,6 +230,7 @@ namespace Xceed.Grid
                 _list = (string.IsNullOrEmpty(_dataMember) ? ListBindingHelper.GetList(_dataSource)
                     : ListBindingHelper.GetList(_dataSource, _dataMember)) as IList;
                 _fields = GetItemProperties(_list);
+                if (_boundList != null) _boundList.ListChanged -= BoundList_ListChanged;
                 _boundList = _list as IBindingList;
                 if (_boundList != null) _boundList.ListChanged += BoundList_ListChanged;
             }
@@ -224,12 +243,16 @@ namespace Xceed.Grid
             }
             if (_fields != null && AutoCreateColumns)
             {
+                // Fields met once the grid has its columns (a data source replaced) come hidden:
+                // the grid shows the columns the code set up.
+                bool hidden = Columns.Count > 0;
                 foreach (PropertyDescriptor pd in _fields)
                 {
                     if (Columns[pd.Name] != null) continue;
                     DataBoundColumn column = new DataBoundColumn(pd.Name);
                     column.DataType = Nullable.GetUnderlyingType(pd.PropertyType) ?? pd.PropertyType;
                     column.Linked = true;
+                    if (hidden) column.Visible = false;
                     Columns.Add(column);
                 }
             }
@@ -255,18 +278,18 @@ namespace Xceed.Grid
         private void BoundList_ListChanged(object sender, ListChangedEventArgs e)
         {
             if (_committing || _initCount > 0) return;
-            if (e.ListChangedType == ListChangedType.ItemChanged) RefreshValues();
-            else if (e.ListChangedType == ListChangedType.PropertyDescriptorAdded
-                || e.ListChangedType == ListChangedType.PropertyDescriptorDeleted
-                || e.ListChangedType == ListChangedType.PropertyDescriptorChanged) Rebind();
-            else
+            if (e.ListChangedType == ListChangedType.ItemChanged) { RefreshValues(); return; }
+            // The list's own CurrencyManager hears of the change after the grid: it is left to
+            // move its position itself.
+            _inListChanged = true;
+            try
             {
-                // The list's own CurrencyManager hears of the change after the grid: it is left to
-                // move its position itself.
-                _inListChanged = true;
-                try { RebuildRows(); }
-                finally { _inListChanged = false; }
+                if (e.ListChangedType == ListChangedType.PropertyDescriptorAdded
+                    || e.ListChangedType == ListChangedType.PropertyDescriptorDeleted
+                    || e.ListChangedType == ListChangedType.PropertyDescriptorChanged) Rebind();
+                else RebuildRows();
             }
+            finally { _inListChanged = false; }
         }
 
         /// <summary>Makes a data row per list item (keeping the row objects of items already shown),
@@ -542,6 +565,8 @@ namespace Xceed.Grid
                     viewColumn.MinimumWidth = Math.Max(2, Math.Min(column.MinWidth, column.Width));
                     viewColumn.Width = Math.Max(viewColumn.MinimumWidth, column.Width);
                     viewColumn.Visible = column.Visible;
+                    // A read-only check box column is not toggled by the view (a click handler may flip it).
+                    if (viewColumn is DataGridViewCheckBoxColumn) viewColumn.ReadOnly = column.ReadOnly;
                 }
                 int displayIndex = 0;
                 foreach (Column column in Columns.InOrder)
@@ -588,6 +613,7 @@ namespace Xceed.Grid
             }
             _viewRefreshPosted = false;
             Row current = CurrentRow;
+            int currentColumn = _view.CurrentCell == null ? -1 : _view.CurrentCell.ColumnIndex;
             object currentItem = current is DataRow ? ((DataRow)current).SourceObject : null;
             _shown.Clear();
             _shown.AddRange(FixedHeaderRows.Where(r => r.Visible && !(r is ColumnManagerRow) && !(r is GroupByRow)));
@@ -620,7 +646,7 @@ namespace Xceed.Grid
             Row again = currentItem == null ? (current != null && _shown.Contains(current) ? current : null)
                 : _shown.OfType<DataRow>().FirstOrDefault(r => Equals(r.SourceObject, currentItem));
             if (again == null) again = _shown.FirstOrDefault(r => r is DataRow);
-            if (again != null) CurrentRow = again;
+            if (again != null) SetCurrentCell(again, currentColumn);
             else OnViewCurrentCellChanged();
         }
 
@@ -747,6 +773,7 @@ namespace Xceed.Grid
             _view.CurrentCellDirtyStateChanged += (s, e) => { if (_view.CurrentCell is DataGridViewCheckBoxCell) _view.CommitEdit(DataGridViewDataErrorContexts.Commit); };
             _view.RowValidating += View_RowValidating;
             _view.CurrentCellChanged += (s, e) => { HideEditor(); OnViewCurrentCellChanged(); };
+            _view.HandleCreated += (s, e) => { if (_pendingCurrentRow != null) _view.BeginInvoke(new MethodInvoker(ShowPendingCurrentRow)); };
             _view.CellClick += View_CellClick;
             _view.CellDoubleClick += View_CellDoubleClick;
             _view.CellMouseDown += View_CellMouseDown;
@@ -777,12 +804,27 @@ namespace Xceed.Grid
             base.OnFontChanged(e);
         }
 
+        private void ShowPendingCurrentRow()
+        {
+            Row row = _pendingCurrentRow;
+            if (row != null) SetCurrentCell(row, -1);
+        }
+
         private void OnViewCurrentCellChanged()
         {
             if (_filling) return;
             Row row = CurrentRow;
             if (row == _lastCurrentRow) return;
+            Row left = _lastCurrentRow;
             _lastCurrentRow = row;
+            // The row the user leaves is committed (Mono's DataGridView raises no RowValidating).
+            if (left != null && left._modified && (left == _insertionRow || _dataRows.Contains(left)))
+            {
+                bool inViewEvent = _inViewEvent;
+                _inViewEvent = inViewEvent || _view.IsHandleCreated;
+                try { CommitRow(left); }
+                finally { _inViewEvent = inViewEvent; }
+            }
             DataRow dataRow = row as DataRow;
             if (dataRow != null && !_inListChanged && _dataSource != null && BindingContext != null && _list != null)
             {

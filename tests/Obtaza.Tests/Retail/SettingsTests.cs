@@ -1,6 +1,8 @@
 using System.Linq;
 using Obtaza.PrideLia.Retail;
 using Obtaza.PrideLia.Retail.BusinessObjects;
+using Obtaza.PrideLia.Retail.UI.Forms;
+using Obtaza.PrideLia.Retail.UI.Grids;
 using Xunit;
 using RetailManager = Obtaza.PrideLia.Retail.ComponentManager;
 
@@ -35,6 +37,34 @@ namespace Obtaza.Tests.Retail
             Assert.True(pending.Load(_shop.ShopID, _day1, food.TransactionTypeLinkID));
             Assert.Equal("4900", pending.First.SageNominalCode);
             Assert.Equal("1", pending.First.SageDepartment);
+        }
+
+        [Fact]
+        public void SettingsReopenWithTheSavedLinksAndTakeALinkTypedInTheInsertionRowWhenItIsLeft()
+        {
+            SettingForm form = new SettingForm();
+            form.InitializeControl();
+            TransactionTypeLinkGrid grid = FindGrid(form);
+            Assert.Equal(4, grid.DataRows.Count);
+            Assert.Same(grid.DataRows[0].SourceObject, grid.CurrentTransactionTypeLink);
+
+            grid.CurrentRow = grid.InsertionRow;
+            grid.InsertionRow.Cells["Description"].Value = "Tips";
+            grid.InsertionRow.Cells["IntegrationCode"].Value = "ICATIP";
+            grid.CurrentRow = grid.DataRows[0];
+
+            Assert.Equal(5, grid.DataRows.Count);
+            Assert.Contains(RetailManager.RCTransactionTypeLinks, l => l.Description == "Tips" && l.IntegrationCode == "ICATIP");
+        }
+
+        private static TransactionTypeLinkGrid FindGrid(System.Windows.Forms.Control parent)
+        {
+            foreach (System.Windows.Forms.Control child in parent.Controls)
+            {
+                TransactionTypeLinkGrid grid = child as TransactionTypeLinkGrid ?? FindGrid(child);
+                if (grid != null) return grid;
+            }
+            return null;
         }
     }
 }
