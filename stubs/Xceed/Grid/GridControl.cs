@@ -421,7 +421,7 @@ namespace Xceed.Grid
         internal void OnElementChanged(GridElement element, bool layout)
         {
             if (_filling || _initCount > 0) return;
-            if (element is Column) { if (layout) SyncColumns(); _view.Invalidate(); return; }
+            if (element is Column) { if (layout && SyncColumns()) RefreshView(); _view.Invalidate(); return; }
             if (layout) { RefreshView(); return; }
             Cell cell = element as Cell;
             if (cell != null) RefreshValues();
@@ -529,12 +529,15 @@ namespace Xceed.Grid
             return row == null || column == null ? null : row.Cells[column.FieldName];
         }
 
-        /// <summary>Makes one view column per grid column, in VisibleIndex order, with the column's title, width and visibility.</summary>
-        private void SyncColumns()
+        /// <summary>Makes one view column per grid column, in VisibleIndex order (Mono's Tab follows
+        /// the view's column indexes), with the column's title, width and visibility; true when
+        /// the view's columns (and so its rows) were made anew.</summary>
+        private bool SyncColumns()
         {
-            bool same = _view.Columns.Count == Columns.Count;
-            for (int i = 0; same && i < Columns.Count; i++)
-                same = _view.Columns[i].Tag == Columns[i] && _view.Columns[i].GetType() == ViewColumnType(Columns[i]);
+            List<Column> order = Columns.InOrder.ToList();
+            bool same = _view.Columns.Count == order.Count;
+            for (int i = 0; same && i < order.Count; i++)
+                same = _view.Columns[i].Tag == order[i] && _view.Columns[i].GetType() == ViewColumnType(order[i]);
             _filling = true;
             try
             {
@@ -543,7 +546,7 @@ namespace Xceed.Grid
                     HideEditor();
                     _view.Rows.Clear();
                     _view.Columns.Clear();
-                    foreach (Column column in Columns)
+                    foreach (Column column in order)
                     {
                         DataGridViewColumn viewColumn = (DataGridViewColumn)Activator.CreateInstance(ViewColumnType(column));
                         viewColumn.Tag = column;
@@ -568,9 +571,6 @@ namespace Xceed.Grid
                     // A read-only check box column is not toggled by the view (a click handler may flip it).
                     if (viewColumn is DataGridViewCheckBoxColumn) viewColumn.ReadOnly = column.ReadOnly;
                 }
-                int displayIndex = 0;
-                foreach (Column column in Columns.InOrder)
-                    _view.Columns[Columns.IndexOf(column)].DisplayIndex = displayIndex++;
                 foreach (DataGridViewColumn viewColumn in _view.Columns)
                     viewColumn.Frozen = ((Column)viewColumn.Tag).Fixed;
                 foreach (DataGridViewColumn viewColumn in _view.Columns)
@@ -591,6 +591,7 @@ namespace Xceed.Grid
             {
                 _filling = false;
             }
+            return !same;
         }
 
         private static Type ViewColumnType(Column column)
@@ -773,6 +774,7 @@ namespace Xceed.Grid
             _view.CurrentCellDirtyStateChanged += (s, e) => { if (_view.CurrentCell is DataGridViewCheckBoxCell) _view.CommitEdit(DataGridViewDataErrorContexts.Commit); };
             _view.RowValidating += View_RowValidating;
             _view.CurrentCellChanged += (s, e) => { HideEditor(); OnViewCurrentCellChanged(); };
+            _view.Leave += (s, e) => CommitLeftRow(CurrentRow);
             _view.HandleCreated += (s, e) => { if (_pendingCurrentRow != null) _view.BeginInvoke(new MethodInvoker(ShowPendingCurrentRow)); };
             _view.CellClick += View_CellClick;
             _view.CellDoubleClick += View_CellDoubleClick;
@@ -810,6 +812,17 @@ namespace Xceed.Grid
             if (row != null) SetCurrentCell(row, -1);
         }
 
+        /// <summary>Commits a row the user has left (another row made current, or the grid left):
+        /// Mono's DataGridView raises no RowValidating.</summary>
+        private void CommitLeftRow(Row left)
+        {
+            if (_filling || left == null || !left._modified || !(left == _insertionRow || _dataRows.Contains(left))) return;
+            bool inViewEvent = _inViewEvent;
+            _inViewEvent = inViewEvent || _view.IsHandleCreated;
+            try { CommitRow(left); }
+            finally { _inViewEvent = inViewEvent; }
+        }
+
         private void OnViewCurrentCellChanged()
         {
             if (_filling) return;
@@ -817,14 +830,7 @@ namespace Xceed.Grid
             if (row == _lastCurrentRow) return;
             Row left = _lastCurrentRow;
             _lastCurrentRow = row;
-            // The row the user leaves is committed (Mono's DataGridView raises no RowValidating).
-            if (left != null && left._modified && (left == _insertionRow || _dataRows.Contains(left)))
-            {
-                bool inViewEvent = _inViewEvent;
-                _inViewEvent = inViewEvent || _view.IsHandleCreated;
-                try { CommitRow(left); }
-                finally { _inViewEvent = inViewEvent; }
-            }
+            CommitLeftRow(left);
             DataRow dataRow = row as DataRow;
             if (dataRow != null && !_inListChanged && _dataSource != null && BindingContext != null && _list != null)
             {
