@@ -176,6 +176,9 @@ namespace Xceed.Grid
             if (index < 0 || first == null || index >= _view.Rows.Count) { _view.CurrentCell = null; return; }
             if (columnIndex < 0 || columnIndex >= _view.Columns.Count || !_view.Columns[columnIndex].Visible) columnIndex = first.Index;
             _view.CurrentCell = _view.Rows[index].Cells[columnIndex];
+            // Mono's view at times keeps its current row (seen after a refresh kept the first row
+            // current); it moves once its current cell is cleared.
+            if (_view.CurrentCell == null || _view.CurrentCell.RowIndex != index) { _view.CurrentCell = null; _view.CurrentCell = _view.Rows[index].Cells[columnIndex]; }
             OnViewCurrentCellChanged();
         }
 
@@ -421,7 +424,7 @@ namespace Xceed.Grid
         internal void OnElementChanged(GridElement element, bool layout)
         {
             if (_filling || _initCount > 0) return;
-            if (element is Column) { if (layout && SyncColumns()) RefreshView(); _view.Invalidate(); return; }
+            if (element is Column) { if (SyncColumns()) RefreshView(); _view.Invalidate(); return; }
             if (layout) { RefreshView(); return; }
             Cell cell = element as Cell;
             if (cell != null) RefreshValues();
