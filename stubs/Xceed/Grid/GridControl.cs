@@ -46,7 +46,7 @@ namespace Xceed.Grid
         /// <summary>The row made current before the view had a window handle (the view cannot move its current cell then).</summary>
         private Row _pendingCurrentRow;
         private int _initCount;
-        private bool _filling, _committing, _inViewEvent, _viewRefreshPosted, _inListChanged;
+        private bool _filling, _committing, _inViewEvent, _viewRefreshPosted, _inListChanged, _currentRowPosted;
         private Control _editorControl;
         private Cell _editorCell;
         private PropertyDescriptor _editorProperty;
@@ -831,11 +831,22 @@ namespace Xceed.Grid
             if (_filling) return;
             Row row = CurrentRow;
             if (row == _lastCurrentRow) return;
+            if (_inListChanged)
+            {
+                // The list's CurrencyManager hears of the change after the grid: the new current
+                // row is told once it has (a handler reading the binding's Current would fail now).
+                if (_view.IsHandleCreated && !_currentRowPosted)
+                {
+                    _currentRowPosted = true;
+                    _view.BeginInvoke(new MethodInvoker(() => { _currentRowPosted = false; OnViewCurrentCellChanged(); }));
+                }
+                return;
+            }
             Row left = _lastCurrentRow;
             _lastCurrentRow = row;
             CommitLeftRow(left);
             DataRow dataRow = row as DataRow;
-            if (dataRow != null && !_inListChanged && _dataSource != null && BindingContext != null && _list != null)
+            if (dataRow != null && _dataSource != null && BindingContext != null && _list != null)
             {
                 CurrencyManager manager = BindingContext[_dataSource, _dataMember] as CurrencyManager;
                 int position = _list.IndexOf(dataRow.SourceObject);
