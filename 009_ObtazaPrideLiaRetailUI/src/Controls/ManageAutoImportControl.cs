@@ -15,6 +15,7 @@ namespace Obtaza.PrideLia.Retail.UI.Controls
         #region Fields
         private readonly TableLayoutPanel _table = new TableLayoutPanel();
         private readonly DataGridView _shopGrid = new DataGridView();
+        private readonly Button _addShopButton = new Button();
         #endregion
 
         public ManageAutoImportControl()
@@ -26,7 +27,12 @@ namespace Obtaza.PrideLia.Retail.UI.Controls
             _table.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 100));
             _shopGrid.Dock = DockStyle.Fill;
             _shopGrid.AutoGenerateColumns = false;
+            _addShopButton.Text = "Add Restaurant";
+            _addShopButton.AutoSize = true;
+            _addShopButton.Dock = DockStyle.Top;
+            _addShopButton.Click += new EventHandler(addShopButton_Click);
             Controls.Add(_shopGrid);
+            Controls.Add(_addShopButton);
             Controls.Add(_table);
         }
 
@@ -47,7 +53,9 @@ namespace Obtaza.PrideLia.Retail.UI.Controls
             AddColumn("McDVPNCashFileName", "Cash File");
             AddColumn(SysShop.FIELD_ErrorMessage, "Error Message").Visible = false;
             _shopGrid.ReadOnly = readOnly;
-            _shopGrid.AllowUserToAddRows = !readOnly;
+            // Mono's grid loses a row typed into its new-row line, so shops are added by the button.
+            _shopGrid.AllowUserToAddRows = false;
+            _addShopButton.Enabled = !readOnly;
             _shopGrid.DataSource = Obtaza.PrideLia.ComponentManager.Shops;
         }
 
@@ -57,9 +65,22 @@ namespace Obtaza.PrideLia.Retail.UI.Controls
         public void ShowErrorColumn()
         {
             _shopGrid.Columns[SysShop.FIELD_ErrorMessage].Visible = true;
+            _shopGrid.Columns[SysShop.FIELD_ErrorMessage].AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells;
         }
 
         #region Private Methods
+        /// <summary>
+        /// Adds a shop with the link defaults and puts the cursor on its code.
+        /// </summary>
+        private void addShopButton_Click(object sender, EventArgs e)
+        {
+            SysShops shops = Obtaza.PrideLia.ComponentManager.Shops;
+            shops.AddNew();
+            shops.EndNew(shops.Count - 1);
+            _shopGrid.CurrentCell = _shopGrid.Rows[_shopGrid.Rows.Count - 1].Cells["ShopCode"];
+            _shopGrid.BeginEdit(true);
+        }
+
         private DataGridViewColumn AddColumn(string member, string caption)
         {
             DataGridViewTextBoxColumn column = new DataGridViewTextBoxColumn();
@@ -76,9 +97,11 @@ namespace Obtaza.PrideLia.Retail.UI.Controls
             label.AutoSize = true;
             editor.Dock = DockStyle.Top;
             editor.Enabled = !readOnly;
-            editor.DataBindings.Add(property, dataSource, member, false, DataSourceUpdateMode.OnPropertyChanged);
             _table.Controls.Add(label);
             _table.Controls.Add(editor);
+            // Bound once placed: Mono binds a box only when it gets its binding context, and
+            // this page is filled after the form's context exists (the Mappings grid makes it).
+            editor.DataBindings.Add(property, dataSource, member, false, DataSourceUpdateMode.OnPropertyChanged);
         }
         #endregion
     }

@@ -131,7 +131,8 @@ Namespace XGrid
         Public Sub RefreshGrid(ByVal dataSource As Object, ByVal keyFieldName As String, ByVal selectFirstRow As Boolean)
             Dim currentKey As Object = Nothing
             If Not selectFirstRow AndAlso keyFieldName <> String.Empty AndAlso IsCurrentRowDataRow() Then
-                currentKey = CurrentDataRow.Cells(keyFieldName).Value
+                Dim keyCell As Cell = CurrentDataRow.Cells(keyFieldName)
+                If keyCell IsNot Nothing Then currentKey = keyCell.Value
             End If
 
             Me.DataSource = dataSource

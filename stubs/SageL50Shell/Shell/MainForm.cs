@@ -37,6 +37,7 @@ namespace SageL50Shell
             });
             AddEntry("Retail", "Import File", () => { var form = new Obtaza.PrideLia.Retail.UI.Forms.ImportFileForm(); form.InitializeForm(); form.ShowDialog(this); });
             AddEntry("Retail", "Transaction Enquiry", () => { var form = new Obtaza.PrideLia.Retail.UI.Forms.TransactionEnquiryForm(); form.InitializeForm(); form.ShowDialog(this); });
+            AddEntry("Retail", "Pending Transactions Summary", () => { var form = new Obtaza.PrideLia.Retail.UI.Forms.TransactionSummaryForm(); form.InitializeForm(true, true); form.ShowDialog(this); });
             AddEntry("Retail", "Calendar Enquiry", () => { var form = new Obtaza.PrideLia.Retail.UI.Forms.CalendarEnquiryForm(); form.InitializeForm(); form.ShowDialog(this); });
             AddEntry("Retail", "View Pending Transactions", () => OpenRetailTransactions(Obtaza.PrideLia.UI.Forms.SageTransactionFormLayoutEnum.ViewPending));
             AddEntry("Retail", "Post Pending Transactions", () => OpenRetailTransactions(Obtaza.PrideLia.UI.Forms.SageTransactionFormLayoutEnum.PostPending));

@@ -1,6 +1,12 @@
+using System;
+using System.Collections.Generic;
 using System.Linq;
+using System.Windows.Forms;
+using Obtaza.PrideLia.BusinessObjects;
 using Obtaza.PrideLia.Retail;
 using Obtaza.PrideLia.Retail.BusinessObjects;
+using Obtaza.PrideLia.Retail.UI.Forms;
+using Obtaza.PrideLia.UI.Controls;
 using Xunit;
 using RetailManager = Obtaza.PrideLia.Retail.ComponentManager;
 
@@ -35,6 +41,49 @@ namespace Obtaza.Tests.Retail
             Assert.True(pending.Load(_shop.ShopID, _day1, food.TransactionTypeLinkID));
             Assert.Equal("4900", pending.First.SageNominalCode);
             Assert.Equal("1", pending.First.SageDepartment);
+        }
+
+        [Fact]
+        public void ShopIsAddedAndSavedInTheSettingsWindowWhoseImportPageShowsAndSavesItsValues()
+        {
+            // Without mapping links: the grid stand-in cannot yet reopen saved ones (a fault of its own).
+            RetailManager.RCTransactionTypeLinks.TruncateTable();
+            using (SettingForm form = new SettingForm())
+            {
+                form.InitializeControl();
+                form.Show();
+                List<Control> controls = AllControls(form);
+                controls.OfType<TabControl>().Single().SelectedIndex = 2;
+                TextBox address = controls.OfType<TextBox>().Single(t => t.Text == @"\\127.0.0.1\c$");
+                controls.OfType<Button>().Single(b => b.Text == "Add Restaurant").PerformClick();
+                DataGridView grid = controls.OfType<DataGridView>().Single(g => g.Columns.Contains("ShopCode"));
+                DataGridViewRow row = grid.Rows[grid.Rows.Count - 1];
+                row.Cells["ShopCode"].Value = "KEN02";
+                row.Cells["ShopName"].Value = "Kensington";
+                row.Cells["SageDepartment"].Value = "999";
+                SysShop shop = (SysShop)row.DataBoundItem;
+                Assert.Equal("Kensington", shop.ShopName);
+
+                Assert.False(Obtaza.PrideLia.ComponentManager.Shops.UpdateAll());
+                Assert.StartsWith("Invalid Department Code", shop.ErrorMessage);
+
+                row.Cells["SageDepartment"].Value = "2";
+                address.Text = @"\\127.0.0.2\c$";
+                controls.OfType<DialogButtonPanel>().Single().PerformClick(DialogButtonEnum.Save);
+                Assert.Equal("Kensington", SysShops.Fetch(shop.ShopID).ShopName);
+                Assert.Equal(@"\\127.0.0.2\c$", RCParameters.Fetch().McDVPNIPAddress);
+            }
+        }
+
+        private static List<Control> AllControls(Control parent)
+        {
+            List<Control> controls = new List<Control>();
+            foreach (Control control in parent.Controls)
+            {
+                controls.Add(control);
+                controls.AddRange(AllControls(control));
+            }
+            return controls;
         }
     }
 }
