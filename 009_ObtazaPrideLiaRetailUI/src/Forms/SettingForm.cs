@@ -1,4 +1,7 @@
 using System;
+using System.Collections.Generic;
+using System.Data;
+using Obtaza.Data.Core;
 
 using Obtaza.PrideLia.Retail.UI.Controls;
 using Obtaza.PrideLia.Retail.PersistentObjects;
@@ -121,6 +124,13 @@ namespace Obtaza.PrideLia.Retail.UI.Forms
         /// </summary>
         private void SettingForm_SettingsFormSaveButtonClicked(object sender, EventArgs e)
         {
+            // The records a rolled-back save wrote are marked saved; they take back their states
+            // so that the next save writes them again.
+            List<OleDbBaseDataObject> records = new List<OleDbBaseDataObject>();
+            records.Add(ComponentManager.ParameterInfo);
+            records.AddRange(Obtaza.PrideLia.ComponentManager.Shops);
+            records.AddRange(ComponentManager.RCTransactionTypeLinks);
+            List<DataRowState> states = records.ConvertAll(record => record.RowState);
             try
             {
                 if (IsDirty)
@@ -170,6 +180,7 @@ namespace Obtaza.PrideLia.Retail.UI.Forms
             {
                 // Rollback... Removes all changes found in database
                 SageComponentManager.DataServer.Rollback();
+                for (int i = 0; i < records.Count; i++) records[i].RowState = states[i];
                 throw (ex);
             }
         }
