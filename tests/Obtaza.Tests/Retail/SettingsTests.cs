@@ -7,6 +7,7 @@ using Obtaza.PrideLia.Retail;
 using Obtaza.PrideLia.Retail.BusinessObjects;
 using Obtaza.PrideLia.Retail.UI.Forms;
 using Obtaza.PrideLia.UI.Controls;
+using Obtaza.PrideLia.UI.Forms;
 using Xunit;
 using RetailManager = Obtaza.PrideLia.Retail.ComponentManager;
 
@@ -62,14 +63,30 @@ namespace Obtaza.Tests.Retail
                 row.Cells["ShopName"].Value = "Kensington";
                 row.Cells["SageDepartment"].Value = "999";
                 SysShop shop = (SysShop)row.DataBoundItem;
-                Assert.Equal("Kensington", shop.ShopName);
+                address.Text = @"\\127.0.0.2\c$";
+                DialogButtonPanel buttons = controls.OfType<DialogButtonPanel>().Single();
 
-                Assert.False(Obtaza.PrideLia.ComponentManager.Shops.UpdateAll());
+                // The failed save's message is a dialog: the timer closes it.
+                List<string> messages = new List<string>();
+                using (Timer closer = new Timer())
+                {
+                    closer.Interval = 200;
+                    closer.Tick += delegate
+                    {
+                        foreach (AdvancedErrorMessageForm shown in Application.OpenForms.OfType<AdvancedErrorMessageForm>().ToList())
+                        {
+                            messages.Add(AllControls(shown).OfType<TextBox>().Single().Text);
+                            shown.Close();
+                        }
+                    };
+                    closer.Start();
+                    buttons.PerformClick(DialogButtonEnum.Save);
+                }
+                Assert.StartsWith("Some Shop details failed", messages.Single());
                 Assert.StartsWith("Invalid Department Code", shop.ErrorMessage);
 
                 row.Cells["SageDepartment"].Value = "2";
-                address.Text = @"\\127.0.0.2\c$";
-                controls.OfType<DialogButtonPanel>().Single().PerformClick(DialogButtonEnum.Save);
+                buttons.PerformClick(DialogButtonEnum.Save);
                 Assert.Equal("Kensington", SysShops.Fetch(shop.ShopID).ShopName);
                 Assert.Equal(@"\\127.0.0.2\c$", RCParameters.Fetch().McDVPNIPAddress);
             }
