@@ -126,7 +126,8 @@ Namespace XGrid
 
         ''' <summary>
         ''' Shows another collection; selectFirstRow makes the first row current, otherwise the
-        ''' row with the key of the current row stays current.
+        ''' row with the key of the current row stays current (none where the rows lack the key
+        ''' field).
         ''' </summary>
         Public Sub RefreshGrid(ByVal dataSource As Object, ByVal keyFieldName As String, ByVal selectFirstRow As Boolean)
             Dim currentKey As Object = Nothing
