@@ -126,12 +126,14 @@ Namespace XGrid
 
         ''' <summary>
         ''' Shows another collection; selectFirstRow makes the first row current, otherwise the
-        ''' row with the key of the current row stays current.
+        ''' row with the key of the current row stays current (none where the rows lack the key
+        ''' field).
         ''' </summary>
         Public Sub RefreshGrid(ByVal dataSource As Object, ByVal keyFieldName As String, ByVal selectFirstRow As Boolean)
             Dim currentKey As Object = Nothing
             If Not selectFirstRow AndAlso keyFieldName <> String.Empty AndAlso IsCurrentRowDataRow() Then
-                currentKey = CurrentDataRow.Cells(keyFieldName).Value
+                Dim keyCell As Cell = CurrentDataRow.Cells(keyFieldName)
+                If keyCell IsNot Nothing Then currentKey = keyCell.Value
             End If
 
             Me.DataSource = dataSource

@@ -1,8 +1,14 @@
+using System;
+using System.Collections.Generic;
 using System.Linq;
+using System.Windows.Forms;
+using Obtaza.PrideLia.BusinessObjects;
 using Obtaza.PrideLia.Retail;
 using Obtaza.PrideLia.Retail.BusinessObjects;
 using Obtaza.PrideLia.Retail.UI.Forms;
 using Obtaza.PrideLia.Retail.UI.Grids;
+using Obtaza.PrideLia.UI.Controls;
+using Obtaza.PrideLia.UI.Forms;
 using Xunit;
 using RetailManager = Obtaza.PrideLia.Retail.ComponentManager;
 
@@ -44,7 +50,7 @@ namespace Obtaza.Tests.Retail
         {
             SettingForm form = new SettingForm();
             form.InitializeControl();
-            TransactionTypeLinkGrid grid = FindGrid(form);
+            TransactionTypeLinkGrid grid = AllControls(form).OfType<TransactionTypeLinkGrid>().Single();
             Assert.Equal(4, grid.DataRows.Count);
             Assert.Same(grid.DataRows[0].SourceObject, grid.CurrentTransactionTypeLink);
 
@@ -57,14 +63,61 @@ namespace Obtaza.Tests.Retail
             Assert.Contains(RetailManager.RCTransactionTypeLinks, l => l.Description == "Tips" && l.IntegrationCode == "ICATIP");
         }
 
-        private static TransactionTypeLinkGrid FindGrid(System.Windows.Forms.Control parent)
+        [Fact]
+        public void ShopIsAddedAndSavedInTheSettingsWindowWhoseImportPageShowsAndSavesItsValues()
         {
-            foreach (System.Windows.Forms.Control child in parent.Controls)
+            using (SettingForm form = new SettingForm())
             {
-                TransactionTypeLinkGrid grid = child as TransactionTypeLinkGrid ?? FindGrid(child);
-                if (grid != null) return grid;
+                form.InitializeControl();
+                form.Show();
+                List<Control> controls = AllControls(form);
+                controls.OfType<TabControl>().Single().SelectedIndex = 2;
+                TextBox address = controls.OfType<TextBox>().Single(t => t.Text == @"\\127.0.0.1\c$");
+                controls.OfType<Button>().Single(b => b.Text == "Add Restaurant").PerformClick();
+                DataGridView grid = controls.OfType<DataGridView>().Single(g => g.Columns.Contains("ShopCode"));
+                DataGridViewRow row = grid.Rows[grid.Rows.Count - 1];
+                row.Cells["ShopCode"].Value = "KEN02";
+                row.Cells["ShopName"].Value = "Kensington";
+                row.Cells["SageDepartment"].Value = "999";
+                SysShop shop = (SysShop)row.DataBoundItem;
+                address.Text = @"\\127.0.0.2\c$";
+                DialogButtonPanel buttons = controls.OfType<DialogButtonPanel>().Single();
+
+                // The failed save's message is a dialog: the timer closes it.
+                List<string> messages = new List<string>();
+                using (Timer closer = new Timer())
+                {
+                    closer.Interval = 200;
+                    closer.Tick += delegate
+                    {
+                        foreach (AdvancedErrorMessageForm shown in Application.OpenForms.OfType<AdvancedErrorMessageForm>().ToList())
+                        {
+                            messages.Add(AllControls(shown).OfType<TextBox>().Single().Text);
+                            shown.Close();
+                        }
+                    };
+                    closer.Start();
+                    buttons.PerformClick(DialogButtonEnum.Save);
+                }
+                Assert.StartsWith("Some Shop details failed", messages.Single());
+                Assert.StartsWith("Invalid Department Code", shop.ErrorMessage);
+
+                row.Cells["SageDepartment"].Value = "2";
+                buttons.PerformClick(DialogButtonEnum.Save);
+                Assert.Equal("Kensington", SysShops.Fetch(shop.ShopID).ShopName);
+                Assert.Equal(@"\\127.0.0.2\c$", RCParameters.Fetch().McDVPNIPAddress);
             }
-            return null;
+        }
+
+        private static List<Control> AllControls(Control parent)
+        {
+            List<Control> controls = new List<Control>();
+            foreach (Control control in parent.Controls)
+            {
+                controls.Add(control);
+                controls.AddRange(AllControls(control));
+            }
+            return controls;
         }
     }
 }
