@@ -28,7 +28,9 @@ namespace Obtaza.Tests.Core
             ComponentManager.ParameterInfo.EnableMailIntegration = true;
             string query = "Query " + Guid.NewGuid().ToString("N");
 
-            Assert.Throws<LicenseNotLoadedException>(() => EMailService.SendObtazaQueryMail(query));
+            // No licence file: the client refuses (LicenseNotLoadedException); once a licence has
+            // been asked of the server in this process, the server's refusal ends it instead.
+            Assert.ThrowsAny<LicenseExceptionBase>(() => EMailService.SendObtazaQueryMail(query));
 
             Assert.Empty(Sent(Mailbox, query));
             Assert.Empty(Sent(Outbox, query));
