@@ -40,7 +40,7 @@ Namespace Security
             Dim logins As New SysLogins
             logins.Load(user.SysUserId)
             Assert.NotEqual("s3cret", logins(0).Password)
-            Assert.Equal("s3cret", New DataProtectionService().Decrypt(logins(0).Password))
+            Assert.Equal("s3cret", logins(0).PasswordRaw)
             Assert.False(logins(0).ChangePasswordOnNextLogon)
         End Sub
 
