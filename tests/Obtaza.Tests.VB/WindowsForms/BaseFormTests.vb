@@ -1,38 +1,42 @@
+Imports System.Data.SqlClient
+
 Namespace WindowsForms
 
     <Collection("WindowsForms")>
     Public Class BaseFormTests
 
-        ''' <summary>A form of the program that meets an error; it keeps the entry it is given to save.</summary>
+        ''' <summary>A form of the program that meets an error.</summary>
         Private Class FailingForm
             Inherits Obtaza.Windows.Forms.BaseForm
 
-            Public Entry As Obtaza.Diagnostics.SysEventEntry
-
-            Public Sub Fail()
+            Public Sub Fail(ByVal message As String)
                 Try
-                    Throw New InvalidOperationException("The shop file is locked.")
+                    Throw New InvalidOperationException(message)
                 Catch ex As Exception
                     HandleError(ex)
                 End Try
             End Sub
-
-            Protected Overrides Sub OnCreateEventEntry(ByVal entryInfo As Obtaza.Diagnostics.SysEventEntry)
-                Entry = entryInfo
-            End Sub
         End Class
 
         <Fact>
-        Public Sub HandleErrorShowsTheErrorAndRecordsIt()
+        Public Sub HandleErrorShowsTheErrorAndWritesItToSysEventEntry()
+            Security.SecurityDatabase.Connect()
+            Dim message As String = "The shop file is locked " & Guid.NewGuid().ToString("N")
             Dim form As New FailingForm
             Using driver As New FormDriver(form)
-                form.Fail()
+                form.Fail(message)
 
                 Assert.Equal(1, driver.MessageBoxes)
-                Assert.Equal("The shop file is locked.", form.Entry.Description)
-                Assert.Equal(Obtaza.Diagnostics.EventEntryType.Error, form.Entry.EventType)
-                Assert.Contains("Fail", form.Entry.TechnicalInfo)
-                Assert.NotEmpty(form.Entry.ScreenState)
+            End Using
+
+            Dim server As Obtaza.Data.Core.ServerConnection = Obtaza.Diagnostics.EventManager.DataServer
+            Dim cmd As New SqlCommand("SELECT EventType, TechnicalInfo, ScreenState FROM SysEventEntry WHERE Description = @Description", server.ActiveConnection, server.ActiveTransaction)
+            cmd.Parameters.AddWithValue("Description", message)
+            Using reader As SqlDataReader = cmd.ExecuteReader()
+                Assert.True(reader.Read())
+                Assert.Equal(CInt(Obtaza.Diagnostics.EventEntryType.Error), reader.GetInt32(0))
+                Assert.Contains("Fail", reader.GetString(1))
+                Assert.NotEmpty(CType(reader(2), Byte()))
             End Using
         End Sub
 
