@@ -137,7 +137,7 @@ Public Class ManageMenuForm
             Dim selectedNode As TreeNode = Me.tvSelected.SelectedNode
             If selectedNode Is Nothing Then Return
             Dim parentNode As TreeNode = selectedNode.Parent
-            Me.tvSelected.Nodes.Remove(selectedNode)
+            selectedNode.Remove()
             ' Removing a group's last item also removes the group, so an empty group is never
             ' saved.
             If Not parentNode Is Nothing AndAlso parentNode.Nodes.Count = 0 Then Me.tvSelected.Nodes.Remove(parentNode)

@@ -63,7 +63,7 @@ namespace Obtaza.Diagnostics.v2.Controls
                     return;
 
                 // Opens the file with the program Windows associates with its extension.
-                System.Diagnostics.Process.Start(this.CurrentLogFile.FullFileName);
+                Obtaza.CodeBase.MyApplication.StartExternalAppForFile(this.CurrentLogFile.FullFileName);
             }
             catch (Exception ex)
             {

@@ -23,7 +23,7 @@ namespace Obtaza.Windows.Forms.v2.Controls
                 }
 
                 // Opens the folder in the shell rather than the file itself.
-                Process.Start(MyFile.FileLocation);
+                Obtaza.CodeBase.MyApplication.StartExternalAppForFile(MyFile.FileLocation);
             }
             catch (Exception ex)
             {
@@ -46,7 +46,7 @@ namespace Obtaza.Windows.Forms.v2.Controls
                     return;
                 }
 
-                Process.Start(MyFile.FilePath);
+                Obtaza.CodeBase.MyApplication.StartExternalAppForFile(MyFile.FilePath);
             }
             catch (Exception ex)
             {

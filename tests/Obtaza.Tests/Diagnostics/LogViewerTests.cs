@@ -1,6 +1,8 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using Obtaza.Diagnostics.v2;
 using Obtaza.Diagnostics.v2.Forms;
@@ -12,7 +14,7 @@ namespace Obtaza.Tests.Diagnostics
     public class LogViewerTests
     {
         [Fact]
-        public void Viewer_ListsLogFiles_OpensOne_FiltersEntriesByType()
+        public void Viewer_ListsLogFiles_OpensOne_FiltersEntriesByType_OpensTheFileAndItsFolder()
         {
             string folder = Path.Combine(Path.GetTempPath(), "logviewer_" + Guid.NewGuid().ToString("N"));
             CSVLogFile csv = new CSVLogFile(folder, true);
@@ -39,11 +41,33 @@ namespace Obtaza.Tests.Diagnostics
 
                 typeFilter.SelectedItem = "Error";
                 Assert.Equal("Posting failed", entries.Items.Cast<ListViewItem>().Single().SubItems[3].Text);
+
+                // The double-clicked log, and the file name and folder shown beside it, open with
+                // the system's program (the xdg-open stand-in records what it was asked to open).
+                string opened = Environment.GetEnvironmentVariable("OBTAZA_OPENED") ?? "/tmp/obtaza-opened.log";
+                File.Delete(opened);
+                Timer closer = new Timer { Interval = 200 };
+                closer.Tick += delegate { foreach (Form box in Application.OpenForms.Cast<Form>().Where(f => f.Modal).ToList()) box.Close(); };
+                closer.Start();
+                DataGridView view = Descendants(form).OfType<DataGridView>().Single();
+                typeof(DataGridView).GetMethod("OnCellDoubleClick", BindingFlags.NonPublic | BindingFlags.Instance)
+                    .Invoke(view, new object[] { new DataGridViewCellEventArgs(view.Columns.Cast<DataGridViewColumn>().First(c => c.Visible).Index, 0) });
+                foreach (string label in new[] { "fileNameLabel", "fileLocationLabel" })
+                    typeof(Control).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form.Controls.Find(label, true).Single(), new object[] { EventArgs.Empty });
+                for (int i = 0; i < 50 && (!File.Exists(opened) || File.ReadAllLines(opened).Length < 3); i++) System.Threading.Thread.Sleep(100);
+                string log = "xdg-open " + Directory.GetFiles(folder, "*.html").Single();
+                closer.Dispose();
+                Assert.Equal(new[] { log, log, "xdg-open " + folder }, File.ReadAllLines(opened));
             }
             finally
             {
                 form.Close();
             }
+        }
+
+        private static IEnumerable<Control> Descendants(Control parent)
+        {
+            return parent.Controls.Cast<Control>().SelectMany(c => new[] { c }.Concat(Descendants(c)));
         }
     }
 }
