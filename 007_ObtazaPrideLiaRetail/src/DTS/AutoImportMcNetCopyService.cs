@@ -399,7 +399,7 @@ namespace Obtaza.PrideLia.Retail.DTS
 			}
 			else
 			{
-				fileName = AutoImportMcNetworking.GetLocalPath(string.Format(@"{0}\{1}\{2}", shop.GetIPAddress(_parameterInfo.McDVPNIPAddress), shop.McDVPNDataFolder, shop.McDVPNSalesFileName));
+				fileName = string.Format(@"{0}\{1}\{2}", shop.GetIPAddress(_parameterInfo.McDVPNIPAddress), shop.McDVPNDataFolder, shop.McDVPNSalesFileName);
 			}
 
 			return fileName;
@@ -416,7 +416,7 @@ namespace Obtaza.PrideLia.Retail.DTS
 			}
 			else
 			{
-				fileName = AutoImportMcNetworking.GetLocalPath(string.Format(@"{0}\{1}\{2}", shop.GetIPAddress(_parameterInfo.McDVPNIPAddress), shop.McDVPNDataFolder, shop.McDVPNCashFileName));
+				fileName = string.Format(@"{0}\{1}\{2}", shop.GetIPAddress(_parameterInfo.McDVPNIPAddress), shop.McDVPNDataFolder, shop.McDVPNCashFileName);
 			}
 
 			return fileName;

@@ -14,14 +14,23 @@ namespace Obtaza.Tests.Retail
         [Fact]
         public void AutomatedImportCopiesConvertsImportsLogsAndArchives()
         {
-            string shares = Folder("Shares");
-            Environment.SetEnvironmentVariable("OBTAZA_SHOP_SHARE_ROOT", shares);
-            string data = Directory.CreateDirectory(Path.Combine(shares, "127.0.0.1", "c$", "McData")).FullName;
+            // The shop's share \\127.0.0.1\<share> is read as the folder /127.0.0.1/<share> (MONO_IOMAP=all).
+            string share = "obtaza-test-" + Guid.NewGuid().ToString("N");
+            ComponentManager.ParameterInfo.McDVPNIPAddress = @"\\127.0.0.1\" + share;
+            ComponentManager.ParameterInfo.Update();
+            string data = Directory.CreateDirectory(Path.Combine("/127.0.0.1", share, "McData")).FullName;
             WriteDbase(Path.Combine(data, "CSHICAP0.dbf"), SalesLines(new[] { _day1, _day2 }));
             WriteDbase(Path.Combine(data, "CSHDPTP0.dbf"), CashLines(new[] { _day1, _day2 }, 20));
 
             AutoImportMcNetCopyService service = new AutoImportMcNetCopyService();
-            service.StartDownload();
+            try
+            {
+                service.StartDownload();
+            }
+            finally
+            {
+                Directory.Delete(Path.Combine("/127.0.0.1", share), true);
+            }
 
             Assert.Equal(AutoImportServiceStatusEnum.Success, service.Status);
             RCAutoImportLog log = RCAutoImportLogs.GetLast();
