@@ -1,6 +1,7 @@
 using System;
 using System.ComponentModel;
 using System.Windows.Forms;
+using Obtaza.Data.Core;
 using Obtaza.PrideLia.Franchise.BusinessObjects;
 using Obtaza.PrideLia.Franchise.DTS;
 using Obtaza.PrideLia.Franchise.SageLink;
@@ -72,6 +73,12 @@ namespace Obtaza.PrideLia.Franchise.UI.Forms
 
         private void SettingForm_SettingsFormSaveButtonClicked(object sender, EventArgs e)
         {
+            // The records a rolled-back save wrote are marked saved; they take back their states
+            // so that the next save writes them again.
+            OleDbRowStates states = new OleDbRowStates();
+            states.Keep(Obtaza.PrideLia.Franchise.ComponentManager.ParameterInfo);
+            states.Keep(Obtaza.PrideLia.Franchise.ComponentManager.FCProductCategorys);
+            states.Keep(Obtaza.PrideLia.Franchise.ComponentManager.FCTaxCodes);
             try
             {
                 if (IsDirty)
@@ -124,6 +131,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Forms
                 // Rethrown so the base form can report the failure; note that throw exception
                 // resets the stack trace.
                 DataServer.Rollback();
+                states.Restore();
                 throw exception;
             }
         }

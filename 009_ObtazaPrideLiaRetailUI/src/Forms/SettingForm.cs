@@ -1,6 +1,4 @@
 using System;
-using System.Collections.Generic;
-using System.Data;
 using Obtaza.Data.Core;
 
 using Obtaza.PrideLia.Retail.UI.Controls;
@@ -126,11 +124,10 @@ namespace Obtaza.PrideLia.Retail.UI.Forms
         {
             // The records a rolled-back save wrote are marked saved; they take back their states
             // so that the next save writes them again.
-            List<OleDbBaseDataObject> records = new List<OleDbBaseDataObject>();
-            records.Add(ComponentManager.ParameterInfo);
-            records.AddRange(Obtaza.PrideLia.ComponentManager.Shops);
-            records.AddRange(ComponentManager.RCTransactionTypeLinks);
-            List<DataRowState> states = records.ConvertAll(record => record.RowState);
+            OleDbRowStates states = new OleDbRowStates();
+            states.Keep(ComponentManager.ParameterInfo);
+            states.Keep(Obtaza.PrideLia.ComponentManager.Shops);
+            states.Keep(ComponentManager.RCTransactionTypeLinks);
             try
             {
                 if (IsDirty)
@@ -180,7 +177,7 @@ namespace Obtaza.PrideLia.Retail.UI.Forms
             {
                 // Rollback... Removes all changes found in database
                 SageComponentManager.DataServer.Rollback();
-                for (int i = 0; i < records.Count; i++) records[i].RowState = states[i];
+                states.Restore();
                 throw (ex);
             }
         }

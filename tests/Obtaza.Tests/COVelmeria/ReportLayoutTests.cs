@@ -1,3 +1,4 @@
+using System;
 using Obtaza.PrideLia.COVelmeria;
 using Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects;
 using Xunit;
@@ -8,7 +9,7 @@ namespace Obtaza.Tests.COVelmeria
     public class ReportLayoutTests : COVelmeriaTestBase
     {
         [Fact]
-        public void LayoutIsSavedWithGroupsItemsRangesAndColumns()
+        public void LayoutIsSavedWithGroupsItemsRangesAndColumnsWhenRetriedAfterAFailedSave()
         {
             NLReport report = new NLReports().AddNew(ReportTypeEnum.ProfitAndLoss);
             report.Name = "Sales only";
@@ -18,8 +19,6 @@ namespace Obtaza.Tests.COVelmeria
             NLReportGroupItem item = group.Items.AddNew();
             item.ItemName = "Food and Drink";
             item.ItemType = ReportItemType.RevenueAssets;
-            item.NominalCodeLow = "4000";
-            item.NominalCodeHigh = "4009";
             NLReportGroupItemRange range = item.Ranges.AddNew();
             range.NominalCodeLow = "4010";
             range.NominalCodeHigh = "4099";
@@ -28,6 +27,11 @@ namespace Obtaza.Tests.COVelmeria
             column.PeriodType = PeriodTypeEnumX.Month;
             column.ValueType = ValueTypeEnum.Actual;
             column.ValueYearType = ValueYearEnum.Current;
+            // An item without nominal codes fails the save after the report and group were
+            // written; the rolled-back save is retried once the codes are entered.
+            Assert.ThrowsAny<Exception>(() => report.Update());
+            item.NominalCodeLow = "4000";
+            item.NominalCodeHigh = "4009";
             report.Update();
 
             NLReport saved = NLReports.Fetch(report.ReportID);

@@ -4,6 +4,7 @@ using System.Linq;
 using Obtaza.CodeBase;
 using System.Data;
 using System.Data.OleDb;
+using Obtaza.Data.Core;
 using SageL50Shell.Core;
 
 namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
@@ -404,16 +405,19 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
         }
         /// <summary>
         /// Everything runs in one transaction. The deleted lists are cleared only after the commit,
-        /// so after a rollback they still hold their objects and a retry deletes them again.
+        /// so after a rollback they still hold their objects and a retry deletes them again; the
+        /// objects written take back their row states, so a retry writes them again too.
         /// </summary>
         public override void Update()
         {
             ValidateForUpdate();
+            OleDbRowStates states = new OleDbRowStates();
             try
             {
                 Component.DataServer.BeginTransaction();
                 // The report is saved first so that a new report has its ReportID before children
                 // are stamped with it.
+                states.Keep(this);
                 base.Update();
                 //delete the full flagged groups
                 foreach (NLReportGroup nrg in DeletedGroups)
@@ -425,6 +429,7 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
                 foreach (NLReportGroup nrg in Groups)
                 {
                     //update the group
+                    states.Keep(nrg);
                     nrg.ReportID = this.ReportID;
                     // The group is saved before its items so that a new group has a ReportGroupID
                     // for them to take.
@@ -448,12 +453,14 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
                             NLReportGroupItemRanges ranges = new NLReportGroupItemRanges();
                             ranges.Delete(nrgir.ReportGroupItemRangeID);
                         }
+                        states.Keep(nrgi);
                         nrgi.ReportGroupID = nrg.ReportGroupID;
                         // The item is saved before its ranges for the same reason: the ranges need
                         // its ReportGroupItemID.
                         nrgi.Update();
                         foreach (NLReportGroupItemRange nrgir in nrgi.Ranges)
                         {
+                            states.Keep(nrgir);
                             nrgir.ReportGroupItemID = nrgi.ReportGroupItemID;
                             nrgir.Update();
                         }
@@ -468,6 +475,7 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
                 //save the columns for this group
                 foreach (NLReportColumn nrc in Columns)
                 {
+                    states.Keep(nrc);
                     nrc.ReportID = this.ReportID;
                     nrc.Update();
                 }
@@ -486,6 +494,7 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
                         nrc.Title = "Actual";
                         nrc.ValueType = ValueTypeEnum.Actual;
                         nrc.ValueYearType = ValueYearEnum.Current;
+                        states.Keep(nrc);
                         nrc.Update();
 
                         nrc = Columns.AddNew();
@@ -496,6 +505,7 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
                         nrc.Title = "YTD";
                         nrc.ValueType = ValueTypeEnum.Actual;
                         nrc.ValueYearType = ValueYearEnum.AllPeriodsToDate;
+                        states.Keep(nrc);
                         nrc.Update();
                     }
                 }
@@ -515,6 +525,7 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
             catch (Exception)
             {
                 Component.DataServer.Rollback();
+                states.Restore();
                 throw;
             }
         }
