@@ -3,6 +3,7 @@ using System.Windows.Forms;
 using Obtaza.PrideLia.COVelmeria;
 using Obtaza.PrideLia.COVelmeria.Forms;
 using Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects;
+using Obtaza.Tests.Core;
 using Xunit;
 
 namespace Obtaza.Tests.COVelmeria
@@ -31,7 +32,7 @@ namespace Obtaza.Tests.COVelmeria
                 ReportValidatorServiceExceptionForm form = Application.OpenForms.OfType<ReportValidatorServiceExceptionForm>().FirstOrDefault();
                 if (form == null) return;
                 timer.Stop();
-                gridRows = Controls(form).OfType<Xceed.Grid.GridControl>().First().DataRows.Count;
+                gridRows = FormControls.All(form).OfType<Xceed.Grid.GridControl>().First().DataRows.Count;
                 form.Close();
             };
             timer.Start();
@@ -40,15 +41,6 @@ namespace Obtaza.Tests.COVelmeria
             Assert.False(service.VlidateReport(report, 1, true));
             Assert.Equal(new[] { 4900, 5000, 5010, 7000, 7100, 7200, 7500 }, service.Exceptions.Select(x => x.NominalCode).OrderBy(x => x));
             Assert.Equal(7, gridRows);
-        }
-
-        private static System.Collections.Generic.IEnumerable<Control> Controls(Control parent)
-        {
-            foreach (Control c in parent.Controls)
-            {
-                yield return c;
-                foreach (Control d in Controls(c)) yield return d;
-            }
         }
     }
 }

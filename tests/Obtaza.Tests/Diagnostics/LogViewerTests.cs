@@ -1,5 +1,4 @@
 using System;
-using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -7,6 +6,7 @@ using System.Windows.Forms;
 using Obtaza.Diagnostics.v2;
 using Obtaza.Diagnostics.v2.Forms;
 using Obtaza.Diagnostics.v2.LogFile;
+using Obtaza.Tests.Core;
 using Xunit;
 
 namespace Obtaza.Tests.Diagnostics
@@ -49,7 +49,7 @@ namespace Obtaza.Tests.Diagnostics
                 Timer closer = new Timer { Interval = 200 };
                 closer.Tick += delegate { foreach (Form box in Application.OpenForms.Cast<Form>().Where(f => f.Modal).ToList()) box.Close(); };
                 closer.Start();
-                DataGridView view = Descendants(form).OfType<DataGridView>().Single();
+                DataGridView view = FormControls.All(form).OfType<DataGridView>().Single();
                 typeof(DataGridView).GetMethod("OnCellDoubleClick", BindingFlags.NonPublic | BindingFlags.Instance)
                     .Invoke(view, new object[] { new DataGridViewCellEventArgs(view.Columns.Cast<DataGridViewColumn>().First(c => c.Visible).Index, 0) });
                 foreach (string label in new[] { "fileNameLabel", "fileLocationLabel" })
@@ -63,11 +63,6 @@ namespace Obtaza.Tests.Diagnostics
             {
                 form.Close();
             }
-        }
-
-        private static IEnumerable<Control> Descendants(Control parent)
-        {
-            return parent.Controls.Cast<Control>().SelectMany(c => new[] { c }.Concat(Descendants(c)));
         }
     }
 }

@@ -5,6 +5,7 @@ using Obtaza.PrideLia.Franchise.BusinessObjects;
 using Obtaza.PrideLia.Franchise.UI.Forms;
 using Obtaza.PrideLia.UI.Controls;
 using Obtaza.PrideLia.UI.Forms;
+using Obtaza.Tests.Core;
 using Xunit;
 using FranchiseManager = Obtaza.PrideLia.Franchise.ComponentManager;
 
@@ -47,7 +48,7 @@ namespace Obtaza.Tests.Franchise
                 FCProductCategory sundry = FranchiseManager.FCProductCategorys.AddNew();
                 sundry.CategoryCode = "SUNDRY";
                 sundry.CategoryName = "Sundry";
-                DialogButtonPanel buttons = Descendants(form).OfType<DialogButtonPanel>().Single();
+                DialogButtonPanel buttons = FormControls.All(form).OfType<DialogButtonPanel>().Single();
 
                 // The failed save's message is a dialog: the timer closes it.
                 string message = null;
@@ -57,7 +58,7 @@ namespace Obtaza.Tests.Franchise
                     {
                         foreach (AdvancedErrorMessageForm shown in Application.OpenForms.OfType<AdvancedErrorMessageForm>().ToList())
                         {
-                            message = Descendants(shown).OfType<TextBox>().Single().Text;
+                            message = FormControls.All(shown).OfType<TextBox>().Single().Text;
                             shown.Close();
                         }
                     };
@@ -73,11 +74,6 @@ namespace Obtaza.Tests.Franchise
             FranchiseManager.RefreshSettings();
             Assert.Equal("FR", FranchiseManager.ParameterInfo.NarrativePrefix);
             Assert.Equal(new[] { "FOOD 5000", "SUNDRY 5010" }, FranchiseManager.FCProductCategorys.Select(c => c.CategoryCode + " " + c.SageNominalCode).OrderBy(c => c));
-        }
-
-        private static System.Collections.Generic.IEnumerable<Control> Descendants(Control parent)
-        {
-            return parent.Controls.Cast<Control>().SelectMany(c => new[] { c }.Concat(Descendants(c)));
         }
     }
 }

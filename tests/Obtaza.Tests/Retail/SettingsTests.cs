@@ -9,6 +9,7 @@ using Obtaza.PrideLia.Retail.UI.Forms;
 using Obtaza.PrideLia.Retail.UI.Grids;
 using Obtaza.PrideLia.UI.Controls;
 using Obtaza.PrideLia.UI.Forms;
+using Obtaza.Tests.Core;
 using Xunit;
 using RetailManager = Obtaza.PrideLia.Retail.ComponentManager;
 
@@ -50,7 +51,7 @@ namespace Obtaza.Tests.Retail
         {
             SettingForm form = new SettingForm();
             form.InitializeControl();
-            TransactionTypeLinkGrid grid = AllControls(form).OfType<TransactionTypeLinkGrid>().Single();
+            TransactionTypeLinkGrid grid = FormControls.All(form).OfType<TransactionTypeLinkGrid>().Single();
             Assert.Equal(4, grid.DataRows.Count);
             Assert.Same(grid.DataRows[0].SourceObject, grid.CurrentTransactionTypeLink);
 
@@ -70,7 +71,7 @@ namespace Obtaza.Tests.Retail
             {
                 form.InitializeControl();
                 form.Show();
-                List<Control> controls = AllControls(form);
+                List<Control> controls = FormControls.All(form);
                 controls.OfType<TabControl>().Single().SelectedIndex = 2;
                 TextBox address = controls.OfType<TextBox>().Single(t => t.Text == @"\\127.0.0.1\c$");
                 controls.OfType<Button>().Single(b => b.Text == "Add Restaurant").PerformClick();
@@ -92,7 +93,7 @@ namespace Obtaza.Tests.Retail
                     {
                         foreach (AdvancedErrorMessageForm shown in Application.OpenForms.OfType<AdvancedErrorMessageForm>().ToList())
                         {
-                            messages.Add(AllControls(shown).OfType<TextBox>().Single().Text);
+                            messages.Add(FormControls.All(shown).OfType<TextBox>().Single().Text);
                             shown.Close();
                         }
                     };
@@ -107,17 +108,6 @@ namespace Obtaza.Tests.Retail
                 Assert.Equal("Kensington", SysShops.Fetch(shop.ShopID).ShopName);
                 Assert.Equal(@"\\127.0.0.2\c$", RCParameters.Fetch().McDVPNIPAddress);
             }
-        }
-
-        private static List<Control> AllControls(Control parent)
-        {
-            List<Control> controls = new List<Control>();
-            foreach (Control control in parent.Controls)
-            {
-                controls.Add(control);
-                controls.AddRange(AllControls(control));
-            }
-            return controls;
         }
     }
 }
