@@ -616,6 +616,7 @@ namespace Xceed.Grid
                 return;
             }
             _viewRefreshPosted = false;
+            Cell editing = _editorCell;
             Row current = CurrentRow;
             int currentColumn = _view.CurrentCell == null ? -1 : _view.CurrentCell.ColumnIndex;
             object currentItem = current is DataRow ? ((DataRow)current).SourceObject : null;
@@ -652,6 +653,7 @@ namespace Xceed.Grid
             if (again == null) again = _shown.FirstOrDefault(r => r is DataRow);
             if (again != null) SetCurrentCell(again, currentColumn);
             else OnViewCurrentCellChanged();
+            if (editing != null && editing.ParentRow == CurrentRow) ReopenEditor(editing);
         }
 
         private void AddGroups(GroupList groups)
@@ -784,7 +786,7 @@ namespace Xceed.Grid
             _view.CellMouseDown += View_CellMouseDown;
             _view.ColumnHeaderMouseClick += View_ColumnHeaderMouseClick;
             _view.ColumnWidthChanged += View_ColumnWidthChanged;
-            _view.Scroll += (s, e) => HideEditor();
+            _view.Scroll += (s, e) => ReopenEditor(_editorCell);
             _view.DataError += (s, e) => { e.ThrowException = false; };
             _view.Click += (s, e) => OnClick(e);
             _view.DoubleClick += (s, e) => OnDoubleClick(e);
@@ -960,7 +962,7 @@ namespace Xceed.Grid
             _filling = true;
             try { column.Width = e.Column.Width; }
             finally { _filling = false; }
-            HideEditor();
+            ReopenEditor(_editorCell);
         }
         #endregion
 
@@ -998,6 +1000,18 @@ namespace Xceed.Grid
             _inViewEvent = true;
             try { _editorCell.Value = value; }
             finally { _inViewEvent = false; }
+        }
+
+        /// <summary>Places the editor over its cell again once the view has moved it (a refresh, a
+        /// column resized, a scroll); it stays hidden when the cell is out of view.</summary>
+        private void ReopenEditor(Cell cell)
+        {
+            HideEditor();
+            int row = cell == null ? -1 : _shown.IndexOf(cell.ParentRow);
+            DataGridViewColumn viewColumn = row < 0 ? null : _view.Columns.Cast<DataGridViewColumn>().FirstOrDefault(c => ((Column)c.Tag).FieldName == cell.FieldName);
+            if (viewColumn == null || cell.ReadOnly || ((Column)viewColumn.Tag).CellEditorManager == null) return;
+            Rectangle bounds = _view.GetCellDisplayRectangle(viewColumn.Index, row, false);
+            if (!bounds.IsEmpty) ShowEditor(cell, ((Column)viewColumn.Tag).CellEditorManager, bounds);
         }
 
         private void HideEditor()
