@@ -43,9 +43,10 @@ namespace Obtaza.Tests.Diagnostics
                 Assert.Equal("Posting failed", entries.Items.Cast<ListViewItem>().Single().SubItems[3].Text);
 
                 // The double-clicked log, and the file name and folder shown beside it, open with
-                // the system's program (the xdg-open stand-in records what it was asked to open).
+                // the system's program (the xdg-open stand-in records what it was asked to open; other
+                // tests may write there too, so only the lines of this folder count).
                 string opened = Environment.GetEnvironmentVariable("OBTAZA_OPENED") ?? "/tmp/obtaza-opened.log";
-                File.Delete(opened);
+                Func<string[]> mine = () => File.Exists(opened) ? File.ReadAllLines(opened).Where(l => l.Contains(folder)).ToArray() : new string[0];
                 Timer closer = new Timer { Interval = 200 };
                 closer.Tick += delegate { foreach (Form box in Application.OpenForms.Cast<Form>().Where(f => f.Modal).ToList()) box.Close(); };
                 closer.Start();
@@ -54,10 +55,11 @@ namespace Obtaza.Tests.Diagnostics
                     .Invoke(view, new object[] { new DataGridViewCellEventArgs(view.Columns.Cast<DataGridViewColumn>().First(c => c.Visible).Index, 0) });
                 foreach (string label in new[] { "fileNameLabel", "fileLocationLabel" })
                     typeof(Control).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form.Controls.Find(label, true).Single(), new object[] { EventArgs.Empty });
-                for (int i = 0; i < 50 && (!File.Exists(opened) || File.ReadAllLines(opened).Length < 3); i++) System.Threading.Thread.Sleep(100);
+                for (int i = 0; i < 50 && mine().Length < 3; i++) System.Threading.Thread.Sleep(100);
                 string log = "xdg-open " + Directory.GetFiles(folder, "*.html").Single();
                 closer.Dispose();
-                Assert.Equal(new[] { log, log, "xdg-open " + folder }, File.ReadAllLines(opened));
+                // The three stand-in processes run side by side, so their lines come in any order.
+                Assert.Equal(new[] { "xdg-open " + folder, log, log }, mine().OrderBy(l => l.Length));
             }
             finally
             {
