@@ -73,14 +73,13 @@ namespace Obtaza.PrideLia.DTS {
                 //Load the file into a .Net datatable
                 try {
                     string[] readValues = this.SplitValues(lines[index]);
-                    // When validation is off, a short row can still fail below because readValues
-                    // has fewer entries than dt.Columns.
+                    // A short row leaves the columns beyond its last field unset in the new row.
                     if (validateFieldCount && readValues.Length < _expectedColumnCount)
                         throw new Exception(string.Format(
                             Properties.Resources.MsgValidationError_InvalidColumnNumberInFile, _expectedColumnCount));
 
                     DataRow myDataRow = dt.NewRow();
-                    for (int columnIndex = 0; columnIndex <= dt.Columns.Count - 1; columnIndex++) {
+                    for (int columnIndex = 0; columnIndex <= dt.Columns.Count - 1 && columnIndex < readValues.Length; columnIndex++) {
                         //Make sure we remove " # and then do our '#comma#' magic
                         myDataRow[columnIndex] =
                             readValues[columnIndex].Replace('\"', ' ').Replace("#comma#", ",").Trim();

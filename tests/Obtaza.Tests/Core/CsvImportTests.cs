@@ -35,5 +35,18 @@ namespace Obtaza.Tests.Core
             Assert.False(File.Exists(file));
             Assert.True(File.Exists(Path.Combine(archive, "Sales.csv")));
         }
+
+        [Fact]
+        public void RowShorterThanTheHeaderLeavesItsLastColumnsEmpty()
+        {
+            string archive = Directory.CreateDirectory(Path.Combine(_folder, "Archive")).FullName;
+            string file = Path.Combine(_folder, "Sales.csv");
+            File.WriteAllText(file, "Shop,Name,Amount,Note\nCAM,Camden,12.50\nSOH,Soho,3,Late\n");
+
+            LineImport import = new LineImport(file, archive);
+
+            Assert.True(import.ReadFile());
+            Assert.Equal(new[] { "CAM|Camden|12.50|", "SOH|Soho|3|Late" }, import.Lines);
+        }
     }
 }
