@@ -112,7 +112,15 @@ namespace Obtaza.PrideLia.DTS {
             // folder, then read the temp table.
             CopyForProcessing();
             OpenDBFFileConnection();
-            BuildCSVFile(ReadDBFFile());
+            DataTable tbl;
+            try {
+                tbl = ReadDBFFile();
+            }
+            finally {
+                _connection.Dispose();
+                _connection = null;
+            }
+            BuildCSVFile(tbl);
 
             return CsvFilePath;
         }
@@ -208,10 +216,10 @@ namespace Obtaza.PrideLia.DTS {
 
                 //Then, write all the data
                 foreach(DataRow rw in tbl.Rows) {
-                    output.Append(rw[0].ToString());
+                    output.Append(EscapeCsvValue(rw[0].ToString()));
                     //Count starts at 1, since we did the first column already
                     for(int col=1; col<tbl.Columns.Count; col++) {
-                        string value = rw[col].ToString();
+                        string value = EscapeCsvValue(rw[col].ToString());
                         
                         output.Append(string.Format(",{0}", value));
                     }
@@ -227,6 +235,12 @@ namespace Obtaza.PrideLia.DTS {
             catch (Exception ex) {
                 throw new Exception(string.Format("Unable to build CSV file. Error Details:{0}{0}{1}", Environment.NewLine, ex.Message));
             }
+        }
+
+        private static string EscapeCsvValue(string value) {
+            if (value.IndexOfAny(new char[] { ',', '"', '\r', '\n' }) < 0)
+                return value;
+            return "\"" + value.Replace("\"", "\"\"") + "\"";
         }
 
         /// <summary>

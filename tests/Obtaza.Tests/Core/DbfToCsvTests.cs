@@ -13,13 +13,14 @@ namespace Obtaza.Tests.Core
         public void DbfFileBecomesCsv()
         {
             string dbf = Path.Combine(_folder, "CSHICAP0.dbf");
-            File.WriteAllBytes(dbf, DbaseFile(new[] { "CAM   12.50", "SOH    3.00" }));
+            File.WriteAllBytes(dbf, DbaseFile(new[] { "CAM   12.50", "SOH    3.00", "C,M    1.00" }));
 
             string csv = DBFFileConverterToCSV.ConvertDBFFile(dbf);
 
             Assert.Equal(Path.Combine(_folder, "CSHICAP0.csv"), csv);
             Assert.False(File.Exists(dbf));
-            Assert.Equal(new[] { "SHOP,AMOUNT", "CAM,12.5", "SOH,3" }, File.ReadAllLines(csv));
+            // A value holding a comma is quoted, so it stays one field.
+            Assert.Equal(new[] { "SHOP,AMOUNT", "CAM,12.5", "SOH,3", "\"C,M\",1" }, File.ReadAllLines(csv));
         }
 
         /// <summary>A dBase III file with the fields SHOP C(6) and AMOUNT N(5,2), one record per text.</summary>
