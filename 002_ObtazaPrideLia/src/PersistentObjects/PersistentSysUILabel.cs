@@ -230,7 +230,7 @@ namespace Obtaza.PrideLia.PersistentObjects
 					{
 						// A string made only of blanks counts as missing, so a value of "   "
 						// fails the same way as an empty string.
-						if (field.CurrentValue.ToString().Trim() == string.Empty)
+						if (Convert.ToString(field.CurrentValue).Trim() == string.Empty)
 						{
 							isError = true;
 						    exceptions.Add(new AvMissingDataException(field));
@@ -250,7 +250,7 @@ namespace Obtaza.PrideLia.PersistentObjects
 				if(field.DataType == typeof(string) && field.MaxLength != -1)
 				{
 					// maxlength is defined in the database and will be checked against the current data values
-					if(field.CurrentValue.ToString().Length > field.MaxLength)
+					if(Convert.ToString(field.CurrentValue).Length > field.MaxLength)
 					{
 						isError = true;
 						exceptions.Add(new AvDataOverflowException(field));
