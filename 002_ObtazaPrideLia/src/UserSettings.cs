@@ -40,6 +40,7 @@ namespace Obtaza.PrideLia
 
             set
             {
+                LoadIfNeeded();
                 _lastCOADataRefreshRequest = value;
                 SaveUserSettings();
             }
@@ -57,6 +58,7 @@ namespace Obtaza.PrideLia
 
             set
             {
+                LoadIfNeeded();
                 _lastCOADataRefreshRequestByDep = value;
                 SaveUserSettings();
             }
@@ -74,9 +76,16 @@ namespace Obtaza.PrideLia
             }
             set
             {
+                LoadIfNeeded();
                 _excelProgramPath = value;
                 SaveUserSettings();
             }
+        }
+
+        private static void LoadIfNeeded()
+        {
+            if (_lastCOADataRefreshRequest == DateTime.MinValue || _lastCOADataRefreshRequestByDep == DateTime.MinValue || _excelProgramPath == null)
+                LoadUserSettings();
         }
 
         public static void LoadUserSettings()
