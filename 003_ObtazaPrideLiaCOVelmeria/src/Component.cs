@@ -56,6 +56,10 @@ namespace Obtaza.PrideLia.COVelmeria
             // filled.
             SageServiceSilent.ValidateNotRunning();
             ValidateDataAge();
+            if (ObjectStore.BusinessObjects.NLBudgetInfos.CountRecords() == 0)
+            {
+                return;
+            }
             ReportViewForm form = new ReportViewForm();
             form.InitializeForm(reportType);
             form.ShowDialog();
@@ -64,6 +68,10 @@ namespace Obtaza.PrideLia.COVelmeria
         {
             SageServiceSilent.ValidateNotRunning();
             ValidateDataAge();
+            if (ObjectStore.BusinessObjects.NLBudgetInfos.CountRecords() == 0)
+            {
+                return;
+            }
             ReportRunForm form = new ReportRunForm();
             form.InitializeForm(ReportTypeEnum.ProfitAndLoss, true);
             if (form.ShowDialog() == DialogResult.OK)
@@ -91,8 +99,8 @@ namespace Obtaza.PrideLia.COVelmeria
                 {
                     MyMessageBox.ErrorBox("No report can be run without data from Sage!");
                 }
-                // After an empty-store prompt the report still opens, whether or not loading was
-                // requested.
+                // After an empty-store prompt the callers do not open the report, whether or not
+                // loading was requested.
                 return;
             }
             if (UserSettings.LastCOADataRefreshRequest < DateTime.Today)
