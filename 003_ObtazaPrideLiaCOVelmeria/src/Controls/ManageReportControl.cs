@@ -94,6 +94,7 @@ namespace Obtaza.PrideLia.COVelmeria.Controls
 
             //hide the link to pl report panel.
             linkedPLReportPanel.Visible = false;     //only becomes visible for balance sheets
+            this.splitContainer2.Panel2Collapsed = false;
 
             //configure the panels/buttons according to the report type
             if (_reportType == ReportTypeEnum.BalanceSheet)
