@@ -90,6 +90,11 @@ namespace Obtaza.PrideLia.COVelmeria.Controls
             }
 
             String fileExcel = MyFile.Join(options.ReportFolder, today);
+            for (int n = 2; File.Exists(fileExcel); n++)
+            {
+                fileExcel = MyFile.Join(options.ReportFolder, String.Format("{0} ({1}).xml",
+                    Path.GetFileNameWithoutExtension(today), n));
+            }
 
             ExcelExporter exporter = new ExcelExporter();
 
@@ -128,13 +133,14 @@ namespace Obtaza.PrideLia.COVelmeria.Controls
                 {
                     worksheetName = String.Format("{0} ({1})", prefix, i++);                    
                 }
+                workSheetNames.Add(worksheetName);
 
 
                 // Each extra sheet is renamed before the merge, so the later Sheet1 replacement
                 // only hits the first sheet.
                 worksheetExtra.AppendLine(aWorkSheet.OuterXml.Replace(
                     "<ss:Worksheet ss:Name=\"Sheet1\"",
-                    String.Format("<ss:Worksheet ss:Name=\"{0}\"", worksheetName)));
+                    String.Format("<ss:Worksheet ss:Name=\"{0}\"", HttpUtility.HtmlEncode(worksheetName))));
             }
 
             string s = xmlDoc.OuterXml;
@@ -144,7 +150,7 @@ namespace Obtaza.PrideLia.COVelmeria.Controls
 
             s = s.Replace(
                 "<ss:Worksheet ss:Name=\"Sheet1\">",
-                String.Format("<ss:Worksheet ss:Name=\"{0}\">", GetWorksehetName(reportView, options)));
+                String.Format("<ss:Worksheet ss:Name=\"{0}\">", HttpUtility.HtmlEncode(GetWorksehetName(reportView, options))));
 
             File.WriteAllText(fileExcel, s);
 

@@ -1,6 +1,8 @@
 using System.IO;
+using System.Linq;
 using System.Xml;
 using Obtaza.PrideLia;
+using Obtaza.PrideLia.BusinessObjects;
 using Obtaza.PrideLia.COVelmeria;
 using Obtaza.PrideLia.COVelmeria.Forms;
 using Obtaza.PrideLia.COVelmeria.Report;
@@ -27,6 +29,17 @@ namespace Obtaza.Tests.COVelmeria
             File.WriteAllText(excel, "#!/bin/sh\necho \"$1\" > '" + opened + "'\n");
             System.Diagnostics.Process.Start("chmod", "+x " + excel).WaitForExit();
             UserSettings.ExcelProgramPath = excel;
+            // Soho and Leeds are run by shops also named Camden, so three sheets want that name.
+            foreach (string department in new[] { "2", "3" })
+            {
+                SysShop shop = Obtaza.PrideLia.ComponentManager.Shops.AddNew();
+                shop.ShopCode = "CAM0" + department;
+                shop.ShopName = "Camden";
+                shop.SageDepartment = department;
+                shop.McDVPNSetDefaults();
+                shop.McDVPNDataFolder = "McData";
+            }
+            Assert.True(Obtaza.PrideLia.ComponentManager.Shops.UpdateAll());
 
             EvdeViaReportGenerator generator = new EvdeViaReportGenerator(criteria);
 
@@ -39,6 +52,8 @@ namespace Obtaza.Tests.COVelmeria
             ns.AddNamespace("ss", "urn:schemas-microsoft-com:office:spreadsheet");
             Assert.Equal(SageService.SageDepartments.Count, xml.SelectNodes("//ss:Worksheet", ns).Count);
             Assert.NotNull(xml.SelectSingleNode("//ss:Worksheet[@ss:Name='Camden']", ns));
+            Assert.NotNull(xml.SelectSingleNode("//ss:Worksheet[@ss:Name='Camden (3)']", ns));
+            Assert.Equal(SageService.SageDepartments.Count, xml.SelectNodes("//ss:Worksheet/@ss:Name", ns).Cast<XmlNode>().Select(n => n.Value).Distinct().Count());
         }
     }
 }
