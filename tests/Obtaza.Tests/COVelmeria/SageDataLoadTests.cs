@@ -25,6 +25,9 @@ namespace Obtaza.Tests.COVelmeria
             // Sales are credits, so the nominal balance is minus the net amount of the splits.
             Assert.Equal(-SumOfSplits("4010", null, period), drinkSales.CurrentActual);
             Assert.Contains(departmental, i => i.Department == "1" && i.NominalCode == 4010 && i.CurrentBudget == 9000m);
+            // Each nominal row is dated at the start of its period, also in the months after December.
+            foreach (NLBudgetInfo info in nominal)
+                if (info.Period < 13) Assert.Equal(SageService.Periods.GetPeriod(info.Period).PeriodStartDate, info.TranDate);
         }
     }
 }

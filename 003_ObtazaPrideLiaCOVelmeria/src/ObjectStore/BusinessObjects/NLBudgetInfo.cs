@@ -345,11 +345,13 @@ namespace Obtaza.PrideLia.COVelmeria.ObjectStore.BusinessObjects
             // Only for New Instance.
             if (TranDate <= new DateTime(1901, 1, 1))
             {
-                // When the financial year does not start in January, the year comes from the
-                // financial year start date rather than from the record's own year.
-                if (SageService.FinancialYearMonthStart != 1 && Period < 13)
+                // When the financial year does not start in January, a budget row's year is its
+                // financial year, so the year comes from the period's start date, moved by the
+                // record's year relative to the current financial year; nominal rows carry the
+                // period's own calendar year.
+                if (SageService.FinancialYearMonthStart != 1 && Period < 13 && BudgetTypeID == 1)
                 {
-                    TranDate = new DateTime(SageService.FinancialYearStartDate.Year, 
+                    TranDate = new DateTime(SageService.Periods.GetPeriod(Period).PeriodStartDate.Year + (Year - SageService.FinancialYearStartDate.Year), 
                         SageService.Periods.GetPeriod(Period).PeriodStartDate.Month, 1);
                 }
                 else
