@@ -417,9 +417,9 @@ namespace Obtaza.PrideLia.COVelmeria
 					}
 
 					// B.S - CAPITAL AND RESERVE: insert profit and loss
-					if(reportGroup.GroupType == BSReportGroupType.CapitalAndReserve)
+					if(reportGroup.GroupType == BSReportGroupType.CapitalAndReserve && !reportGroup.Items.HasType(ReportItemType.ProfitAndLoss))
 					{
-						// This adds an item to the report's own group list every time the report
+						// This adds an item to the report's own group list the first time the report
 						// is built. The inserted row takes the linked P&L value in every column.
 						NLReportGroupItem newItem = reportGroup.Items.AddNew();
 						newItem.ParentGroup = reportGroup;
