@@ -82,10 +82,9 @@ namespace Obtaza.PrideLia.COVelmeria
         {
             get
             {
-                // Builds text like "01/4/2023" and parses it with the current culture, so the
-                // result depends on the culture reading day first; under a month-first culture the
-                // same text parses as 4 January.
-                return Convert.ToDateTime(string.Format("01/{0}/{1}", FinancialYearMonthStart.ToString(), FinancialYear.ToString()));
+                // Builds the first day of the start month directly, e.g. month 4 of 2023 gives
+                // 1 April 2023, whatever the current culture.
+                return new DateTime(FinancialYear, FinancialYearMonthStart, 1);
             }
         }
 
