@@ -15,6 +15,7 @@ namespace Obtaza.PrideLia.COVelmeria
         private static System.Threading.Thread _serviceThread;
         private bool _isRunning;
         private static SageServiceSilent _service;
+        private static readonly object _startLock = new object();
         private Exception _error;
         private string _logFileName;
         private bool _enableLogging;
@@ -86,12 +87,17 @@ namespace Obtaza.PrideLia.COVelmeria
         {
             try
             {
-                if (Service.IsRunning) { return; }
-                _serviceThread = new System.Threading.Thread(Service.LoadBudgetInfos);
-                _serviceThread.Start();
+                lock (_startLock)
+                {
+                    if (Service.IsRunning) { return; }
+                    Service._isRunning = true;
+                    _serviceThread = new System.Threading.Thread(Service.LoadBudgetInfos);
+                    _serviceThread.Start();
+                }
             }
             catch (Exception ex)
             {
+                Service._isRunning = false;
                 ComponentManager.HandleErrorOfLastResort(String.Format("{0}.StartLoadingTherad", typeof(SageServiceSilent).Namespace), ex);
             }
         }
@@ -127,8 +133,8 @@ namespace Obtaza.PrideLia.COVelmeria
             {
                 OnProcessStarted(new SageServiceSilentEventArgs("P&L Report Data Gathering Started..."));
                 LogEntry("P&L Report Data Gathering Started...");
-                // The check runs before _isRunning is set, so a failure here reports an error
-                // through the finally block while IsRunning never becomes true.
+                // The check runs before _isRunning is set here, so a failure reports an error
+                // through the finally block, which clears IsRunning.
                 if (!Obtaza.PrideLia.SageLink.SageService.IsDepartmentAndNominalBudgetSet() && ComponentManager.ParameterInfo.ReportingDataSourceID == 0)
                 {
                     throw new Exception("The departmental budgeting in Sage is not set but the report settings are set to get data from Budgeting info, please enable the departmental budgeting in Sage or change the settings in PrideLiaions!");
@@ -163,9 +169,9 @@ namespace Obtaza.PrideLia.COVelmeria
             catch (Exception ex)
             {
                 LogEntry(String.Format("ERROR: {0}", ex.Message));
+                _error = ex;
                 // A failed or cancelled run leaves the store empty rather than partially loaded.
                 ClearBudgetInfo();
-                _error = ex;
             }
             finally
             {
