@@ -248,6 +248,7 @@ namespace Obtaza.PrideLia.Franchise.BusinessObjects
         public void RefreshQueryInfo()
         {
             _queryTransactionLines = null;
+            _invoiceCredit = null;
         }
         public void AppendErrorMessage(string errorMessage)
         {
