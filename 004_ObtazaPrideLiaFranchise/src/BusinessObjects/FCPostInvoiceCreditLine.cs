@@ -138,9 +138,10 @@ namespace Obtaza.PrideLia.Franchise.BusinessObjects
 
         public void RefreshQueryInfo()
         {
-            // Only this line's cache is cleared; the parent's queries are cached separately on
-            // FCPostInvoiceCredit.
+            // This line's cache and its cached parent copy are cleared, so both are reloaded on
+            // next use.
             _queryTransactionLines = null;
+            _invoiceCredit = null;
         }
 
         #endregion Utility Methods
