@@ -124,10 +124,15 @@ namespace Obtaza.PrideLia.Franchise
                 return false;
             }
 
-            // Every query in the collection is stamped logged, including ones already closed or
-            // logged that the body left out.
+            // Only the queries included in the body are stamped logged; ones already closed or
+            // logged keep their existing details.
             foreach (FCQueryTransaction queryTransaction in supplierInvoice.QueryTransactions)
             {
+                if (queryTransaction.IsClosed || queryTransaction.IsLogged)
+                {
+                    continue;
+                }
+
                 queryTransaction.IsLogged = true;
                 queryTransaction.LoggedBy = SageApplication.SageUserName;
                 queryTransaction.LoggedDate = DateTime.Now;

@@ -47,12 +47,12 @@ namespace Obtaza.Tests.Franchise
 
             invoice.QueryTransactions.First(q => q.DocumentNumber == "INV1001").CloseQuery("Credited by phone");
             invoice.RefreshQueryInfo();
-            // Logging mails the open request only, and stamps every request logged.
+            // Logging mails the open request only, and stamps only that one logged.
             Assert.True(DocumentQueryEMailService.SendMartinBrowerSupportMail(invoice));
 
             invoice.RefreshQueryInfo();
             Assert.Equal(0, invoice.QueryTransactions.PendingCount);
-            Assert.Equal(new[] { "CRN2001 logged open", "INV1001 logged closed" },
+            Assert.Equal(new[] { "CRN2001 logged open", "INV1001 closed" },
                 invoice.QueryTransactions.Select(q => q.DocumentNumber + (q.IsLogged ? " logged" : "") + (q.IsClosed ? " closed" : " open")).OrderBy(s => s));
             string mailbox = Path.Combine(Environment.GetEnvironmentVariable("SMTP_MAILBOX") ?? "/tmp/obtaza-mailbox", "new");
             string mail = Directory.GetFiles(mailbox).Select(File.ReadAllText).Single(m => m.Contains(note + " CRN2001"));
