@@ -1,5 +1,6 @@
 using System;
 using System.Data;
+using System.Globalization;
 using System.Text;
 
 using Obtaza.CodeBase;
@@ -242,20 +243,20 @@ namespace Obtaza.PrideLia.Franchise.DrillDown
                     // format string must stay month-first. Between includes both ends.
                     sqls.AppendLine(string.Format("and b.{0} between #{1}# and #{2}#",
                             "DocumentDate",
-                            _dateFrom.ToString("MM/dd/yyyy"),
-                            _dateTo.ToString("MM/dd/yyyy")));
+                            _dateFrom.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture),
+                            _dateTo.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
                 }
                 else if (_dateFrom > MyDateTime.MinValue)
                 {
                     sqls.AppendLine(string.Format("and b.{0} >= #{1}# ",
                             "DocumentDate",
-                            _dateFrom.ToString("MM/dd/yyyy")));
+                            _dateFrom.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
                 }
                 else if (_dateTo > MyDateTime.MinValue)
                 {
                     sqls.AppendLine(string.Format("and b.{0} <= #{1}# ",
                             "DocumentDate",
-                            _dateTo.ToString("MM/dd/yyyy")));
+                            _dateTo.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
                 }
             }
             else
@@ -264,20 +265,20 @@ namespace Obtaza.PrideLia.Franchise.DrillDown
                 {
                     sqls.AppendLine(string.Format("and a.{0} between #{1}# and #{2}#",
                             "DocumentDate",
-                            _dateFrom.ToString("MM/dd/yyyy"),
-                            _dateTo.ToString("MM/dd/yyyy")));
+                            _dateFrom.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture),
+                            _dateTo.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
                 }
                 else if (_dateFrom > MyDateTime.MinValue)
                 {
                     sqls.AppendLine(string.Format("and a.{0} >= #{1}# ",
                             "DocumentDate",
-                            _dateFrom.ToString("MM/dd/yyyy")));
+                            _dateFrom.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
                 }
                 else if (_dateTo > MyDateTime.MinValue)
                 {
                     sqls.AppendLine(string.Format("and a.{0} <= #{1}# ",
                             "DocumentDate",
-                            _dateTo.ToString("MM/dd/yyyy")));
+                            _dateTo.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
                 }
             }
             return sqls.ToString();
@@ -425,7 +426,7 @@ namespace Obtaza.PrideLia.Franchise.DrillDown
             sqls.AppendLine(string.Format("from      {0} ", "[FCPendInvoiceCredit]"));
             sqls.AppendLine(string.Format("where     {0} = {1}", FIELD_SupplierInvoiceID, posting.SupplierInvoiceID));
             sqls.AppendLine(string.Format("and       {0} = {1}", "DocumentTypeID", posting.DocumentTypeID));
-            sqls.AppendLine(string.Format("and       {0} between #{1}# and #{2}# ", "DocumentDate", _dateFrom.ToString("MM/dd/yyyy"), _dateTo.ToString("MM/dd/yyyy")));
+            sqls.AppendLine(string.Format("and       {0} between #{1}# and #{2}# ", "DocumentDate", _dateFrom.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), _dateTo.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
             return sqls.ToString();
         }
 
@@ -441,7 +442,7 @@ namespace Obtaza.PrideLia.Franchise.DrillDown
             sqls.AppendLine(string.Format("from      {0} ", "[FCPendInvoiceCredit]"));
             sqls.AppendLine(string.Format("where     {0} = {1}", FIELD_SupplierInvoiceID, posting.SupplierInvoiceID));
             sqls.AppendLine(string.Format("and       {0} = {1}", "DocumentTypeID", posting.DocumentTypeID));
-            sqls.AppendLine(string.Format("and       {0} between #{1}# and #{2}# ", "DocumentDate", _dateFrom.ToString("MM/dd/yyyy"), _dateTo.ToString("MM/dd/yyyy")));
+            sqls.AppendLine(string.Format("and       {0} between #{1}# and #{2}# ", "DocumentDate", _dateFrom.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), _dateTo.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
             return sqls.ToString();
         }
 
@@ -460,7 +461,7 @@ namespace Obtaza.PrideLia.Franchise.DrillDown
             sqls.AppendLine(string.Format("where     a.{0} = b.{0}", FCPendInvoiceCreditLine.FIELD_InvoiceCreditID));
             sqls.AppendLine(string.Format("and       a.{0} = {1}", FIELD_SupplierInvoiceID, posting.SupplierInvoiceID));
             sqls.AppendLine(string.Format("and       a.{0} = {1}", "DocumentTypeID", posting.DocumentTypeID));
-            sqls.AppendLine(string.Format("and       a.{0} between #{1}# and #{2}# ", "DocumentDate", _dateFrom.ToString("MM/dd/yyyy"), _dateTo.ToString("MM/dd/yyyy")));
+            sqls.AppendLine(string.Format("and       a.{0} between #{1}# and #{2}# ", "DocumentDate", _dateFrom.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), _dateTo.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
             return sqls.ToString();
         }
 
@@ -477,7 +478,7 @@ namespace Obtaza.PrideLia.Franchise.DrillDown
             sqls.AppendLine(string.Format("where     a.{0} = b.{0}", FCPendInvoiceCreditLine.FIELD_InvoiceCreditID));
             sqls.AppendLine(string.Format("and       a.{0} = {1}", FIELD_SupplierInvoiceID, posting.SupplierInvoiceID));
             sqls.AppendLine(string.Format("and       a.{0} = {1}", "DocumentTypeID", posting.DocumentTypeID));
-            sqls.AppendLine(string.Format("and       a.{0} between #{1}# and #{2}# ", "DocumentDate", _dateFrom.ToString("MM/dd/yyyy"), _dateTo.ToString("MM/dd/yyyy")));
+            sqls.AppendLine(string.Format("and       a.{0} between #{1}# and #{2}# ", "DocumentDate", _dateFrom.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), _dateTo.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
             return sqls.ToString();
         }
         #endregion
