@@ -345,7 +345,7 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
 					{
 						// Fields that are not nullable must hold more than whitespace; each
 						// failure is collected so one exception reports every bad field together.
-						if(field.CurrentValue.ToString().Trim()==string.Empty)
+						if(Convert.ToString(field.CurrentValue).Trim()==string.Empty)
 						{
 							res=true;
 							listErrs.Add(new AvMissingDataException(field));
@@ -366,7 +366,7 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
 				// -1 means no limit.
 				if(field.DataType==typeof(string) && field.MaxLength != -1)
 				{
-					if (field.CurrentValue.ToString().Length > field.MaxLength)
+					if (Convert.ToString(field.CurrentValue).Length > field.MaxLength)
 					{
 						res=true;
 						listErrs.Add(new AvDataOverflowException(field));
