@@ -392,7 +392,7 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
                     {
                         // A string made only of spaces counts as missing. For example, "   "
                         // trimmed is empty.
-                        if(df.CurrentValue.ToString().Trim() == string.Empty)
+                        if(Convert.ToString(df.CurrentValue).Trim() == string.Empty)
                         {
                             hasError = true;
                             Exceptions.Add(new AvMissingDataException(df));
@@ -413,7 +413,7 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
                 {
                     // A MaxLength of -1 means there is no limit. Nullable strings are still
                     // length-checked.
-                    if(df.MaxLength != -1 && df.CurrentValue.ToString().Length > df.MaxLength)
+                    if(df.MaxLength != -1 && Convert.ToString(df.CurrentValue).Length > df.MaxLength)
                     {
             	        hasError = true;
                         Exceptions.Add(new AvDataOverflowException(df));
