@@ -428,7 +428,7 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
                     if (field.DataType == typeof(string))
                     {
                         // A string of only spaces counts as missing.
-                        if (field.CurrentValue.ToString().Trim() == string.Empty)
+                        if (Convert.ToString(field.CurrentValue).Trim() == string.Empty)
                         {
                             hasError = true;
                             exceptions.Add(new AvMissingDataException(field));
@@ -449,7 +449,7 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
                 // Length is checked on every string, nullable or not; -1 means no limit. For
                 // example a 9 character SupplierCode exceeds its limit of 8.
                 if (field.DataType == typeof(string))
-                    if (field.MaxLength != -1 && field.CurrentValue.ToString().Length > field.MaxLength)
+                    if (field.MaxLength != -1 && Convert.ToString(field.CurrentValue).Length > field.MaxLength)
                     {
                         hasError = true;
                         exceptions.Add(new AvDataOverflowException(field));
