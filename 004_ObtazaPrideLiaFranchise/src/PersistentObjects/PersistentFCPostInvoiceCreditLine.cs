@@ -599,7 +599,7 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
 					{
 						// Whitespace counts as missing. For example, "   " trims to empty and
 						// fails for ProductCode.
-						if (df.CurrentValue.ToString().Trim() == string.Empty)
+						if (Convert.ToString(df.CurrentValue).Trim() == string.Empty)
 						{
 							hasError = true;
 							avMasterException.Add(new AvMissingDataException(df));
@@ -625,7 +625,7 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
 					{
 						// Length is measured before trimming, so trailing spaces count. A
 						// 4-character SageTaxCode such as "T1  " fails the limit of 3.
-						if (df.CurrentValue.ToString().Length > df.MaxLength)
+						if (Convert.ToString(df.CurrentValue).Length > df.MaxLength)
 						{
 							hasError = true;
 							avMasterException.Add(new AvDataOverflowException(df));
