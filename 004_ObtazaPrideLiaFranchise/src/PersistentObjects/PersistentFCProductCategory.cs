@@ -296,7 +296,7 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
 					if (field.DataType == typeof(string))
 					{
 						// Whitespace-only text counts as missing, e.g. "  " in CategoryCode fails.
-						if (field.CurrentValue.ToString().Trim() == String.Empty)
+						if (Convert.ToString(field.CurrentValue).Trim() == String.Empty)
 						{
 							exceptionOccurred = true;
 							exceptionList.Add(new AvMissingDataException(field));
@@ -318,7 +318,7 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
 				// SageNominalCode fails against the limit of 8.
 				if (field.DataType == typeof(string) && field.MaxLength != -1)
 				{
-					if (field.CurrentValue.ToString().Length > field.MaxLength)
+					if (Convert.ToString(field.CurrentValue).Length > field.MaxLength)
 					{
 						exceptionOccurred = true;
 						exceptionList.Add(new AvDataOverflowException(field));
