@@ -331,7 +331,7 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
                     {
                         // An empty or all-whitespace value counts as missing; PostedBy starts as
                         // an empty string, so it must be set before any insert or update.
-                        if (field.CurrentValue.ToString().Trim(  ) == String.Empty ) 
+                        if (Convert.ToString(field.CurrentValue).Trim(  ) == String.Empty ) 
                         {
                             isError = true;
                             validationExceptions.Add(new AvMissingDataException(field));
@@ -356,7 +356,7 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
                     // set one in SetDefaults.
                     if (field.MaxLength != -1)
                     {
-                        if (field.CurrentValue.ToString().Length > field.MaxLength)
+                        if (Convert.ToString(field.CurrentValue).Length > field.MaxLength)
                         {
                             isError = true;
                             validationExceptions.Add(new AvDataOverflowException(field));
