@@ -308,7 +308,7 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
                 {
                     if (field.DataType == typeof(string))
                     {
-                        if (field.CurrentValue.ToString().Trim() == String.Empty)
+                        if (Convert.ToString(field.CurrentValue).Trim() == String.Empty)
                         {
                             invalidData = true;
                             exList.Add(new AvMissingDataException(field));
@@ -327,7 +327,7 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
                 // "ABCD", 4 characters, exceeds MaxLength 3 and is reported as overflow.
                 if ((field.DataType == typeof(string)) && (field.MaxLength != -1))
                 {
-                    if (field.CurrentValue.ToString().Length > field.MaxLength)
+                    if (Convert.ToString(field.CurrentValue).Length > field.MaxLength)
                     {
                         invalidData = true;
                         exList.Add(new AvDataOverflowException(field));
