@@ -160,7 +160,7 @@ namespace Obtaza.PrideLia.Franchise.UI.Forms
 
 				if(_pendingOnly)
 				{
-					_objects.LoadPending(transactionFilterControl1.DateFrom, transactionFilterControl1.DateTo, transactionFilterControl1.DocumentNumber);
+					_objects.LoadPending(transactionFilterControl1.DateFrom, transactionFilterControl1.DateTo, transactionFilterControl1.DocumentNumber, true);
 				}
 				else
 				{
