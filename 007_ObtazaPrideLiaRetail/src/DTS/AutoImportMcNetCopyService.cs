@@ -148,6 +148,11 @@ namespace Obtaza.PrideLia.Retail.DTS
 			finally
 			{
 				OnProcessEnded();
+
+				if (_connection != null && _connection.ActiveConnection != null)
+				{
+					_connection.ActiveConnection.Dispose();
+				}
 			}
 		}
 
