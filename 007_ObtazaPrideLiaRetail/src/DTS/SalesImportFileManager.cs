@@ -540,10 +540,10 @@ namespace Obtaza.PrideLia.Retail.DTS
 
             DateTime value;
 
-            // The value is reordered from yyyyMMdd into day/month/year text and parsed with the
-            // current culture. For example, "20240315" becomes "15/03/2024". A non-numeric or
-            // impossible value fails TryParse and gives null.
-            if (!DateTime.TryParse(String.Format("{0}/{1}/{2}", dateValue.Substring(6, 2), dateValue.Substring(4, 2), dateValue.Substring(0, 4)), out value))
+            // The value is reordered from yyyyMMdd into day/month/year text and parsed as
+            // dd/MM/yyyy with the invariant culture. For example, "20240315" becomes "15/03/2024". A non-numeric or
+            // impossible value fails TryParseExact and gives null.
+            if (!DateTime.TryParseExact(String.Format("{0}/{1}/{2}", dateValue.Substring(6, 2), dateValue.Substring(4, 2), dateValue.Substring(0, 4)), "dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, out value))
             {
                 return null;
             }
