@@ -312,7 +312,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
                     if (field.DataType == typeof(System.String))
                     {
                         // A required string that is empty or only whitespace counts as missing.
-                        if (field.CurrentValue.ToString().Trim() == string.Empty)
+                        if (Convert.ToString(field.CurrentValue).Trim() == string.Empty)
                         {
                             hasErrors = true;
                             exceptionList.Add(new AvMissingDataException(field));
@@ -337,7 +337,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
                     // ResponseMessage 255.
                     if (field.MaxLength != -1)
                     {
-                        if (field.CurrentValue.ToString().Length > field.MaxLength)
+                        if (Convert.ToString(field.CurrentValue).Length > field.MaxLength)
                         {
                             hasErrors = true;
                             exceptionList.Add(new AvDataOverflowException(field));
