@@ -377,7 +377,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
                     {
                         // A required string that holds only spaces counts as missing. For example,
                         // "   " fails, while "a" passes.
-                        if (field.CurrentValue.ToString().Trim() == String.Empty)
+                        if (Convert.ToString(field.CurrentValue).Trim() == String.Empty)
                         {
                             foundError = true;
                             dataExceptions.Add(new AvMissingDataException(field));
@@ -402,7 +402,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
                     // limit.
                     if (field.MaxLength != -1)
                     {
-                        if (field.CurrentValue.ToString().Length > field.MaxLength)
+                        if (Convert.ToString(field.CurrentValue).Length > field.MaxLength)
                         {
                             foundError = true;
                             dataExceptions.Add(new AvDataOverflowException(field));
