@@ -266,7 +266,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
                     {
                         // Whitespace-only counts as missing. A null CurrentValue would throw here
                         // rather than be reported.
-                        if (field.CurrentValue.ToString().Trim() == string.Empty)
+                        if (Convert.ToString(field.CurrentValue).Trim() == string.Empty)
                         {
                             bExceptions = true;
                             dataExceptions.Add(new AvMissingDataException(field));
@@ -283,7 +283,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
                 }
 
                 // MaxLength Check
-                if (field.DataType == typeof (string) && (field.MaxLength != -1 && field.CurrentValue.ToString().Length > field.MaxLength))
+                if (field.DataType == typeof (string) && (field.MaxLength != -1 && Convert.ToString(field.CurrentValue).Length > field.MaxLength))
                 {
                     bExceptions = true;
                     dataExceptions.Add(new AvDataOverflowException(field));
