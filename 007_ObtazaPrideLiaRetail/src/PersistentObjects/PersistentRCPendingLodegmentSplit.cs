@@ -379,7 +379,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
 	        	{
 	            	if( field.DataType == typeof( string ) )
 	            	{
-	                	if( field.CurrentValue.ToString().Trim() == string.Empty )
+	                	if( Convert.ToString(field.CurrentValue).Trim() == string.Empty )
 	                	{
 	                    	valid = true;
 	                    	exceptions.Add( new AvMissingDataException( field ) );
@@ -399,7 +399,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
 	            // limited to 20 characters, and ModifiedBy and LoginName to 30.
 	            if( field.DataType == typeof( string )  && 
 	                    field.MaxLength != -1 && 
-	                        field.CurrentValue.ToString().Length > field.MaxLength)
+	                        Convert.ToString(field.CurrentValue).Length > field.MaxLength)
 	            {
 	                    valid = true;
 	                    exceptions.Add( new AvDataOverflowException(field ) );
