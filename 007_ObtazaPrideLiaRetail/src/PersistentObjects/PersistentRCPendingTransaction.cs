@@ -232,7 +232,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
                 {
                     this.DataStateChanged(DataRowState.Modified, FIELD_SAGETAXCODE);
                 }
-                this._sageTaxCode.CurrentValue = Convert.ToString(value);
+                this._sageTaxCode.CurrentValue = Convert.ToString((object)value);
                 this._sageTaxCode.IsDirty = true;
             }
         }
@@ -245,7 +245,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
                 {
                     this.DataStateChanged(DataRowState.Modified, FIELD_SAGENOMINALCODE);
                 }
-                this._sageNominalCode.CurrentValue = Convert.ToString(value);
+                this._sageNominalCode.CurrentValue = Convert.ToString((object)value);
                 this._sageNominalCode.IsDirty = true;
             }
         }
@@ -258,7 +258,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
                 {
                     this.DataStateChanged(DataRowState.Modified, FIELD_SAGENOMINALDESCR);
                 }
-                this._sageNominalDescr.CurrentValue = Convert.ToString(value);
+                this._sageNominalDescr.CurrentValue = Convert.ToString((object)value);
                 this._sageNominalDescr.IsDirty = true;
             }
         }
@@ -271,7 +271,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
                 {
                     this.DataStateChanged(DataRowState.Modified, FIELD_SAGEDEPARTMENT);
                 }
-                this._sageDepartment.CurrentValue = Convert.ToString(value);
+                this._sageDepartment.CurrentValue = Convert.ToString((object)value);
                 this._sageDepartment.IsDirty = true;
             }
         }
@@ -284,7 +284,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
                 {
                     this.DataStateChanged(DataRowState.Modified, FIELD_SAGEBANKACCOUNTNUMBER);
                 }
-                this._sageBankAccountNumber.CurrentValue = Convert.ToString(value);
+                this._sageBankAccountNumber.CurrentValue = Convert.ToString((object)value);
                 this._sageBankAccountNumber.IsDirty = true;
             }
         }
@@ -313,7 +313,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
                 {
                     this.DataStateChanged(DataRowState.Modified, FIELD_MODIFIEDBY);
                 }
-                this._modifiedBy.CurrentValue = Convert.ToString(value);
+                this._modifiedBy.CurrentValue = Convert.ToString((object)value);
                 this._modifiedBy.IsDirty = true;
             }
         }
@@ -326,7 +326,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
                 {
                     this.DataStateChanged(DataRowState.Modified, FIELD_LOGINNAME);
                 }
-                this._loginName.CurrentValue = Convert.ToString(value);
+                this._loginName.CurrentValue = Convert.ToString((object)value);
                 this._loginName.IsDirty = true;
             }
         }
