@@ -477,7 +477,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
                     if (field.DataType == typeof (System.String))
                     {
                         // Whitespace-only text counts as missing, so "  " fails a required field.
-                        if (field.CurrentValue.ToString().Trim() == string.Empty)
+                        if (Convert.ToString(field.CurrentValue).Trim() == string.Empty)
                         {
                             isFieldValidationError = true;
                             errors.Add(new AvMissingDataException(field));
@@ -499,7 +499,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
                 // MaxLength of -1 means unlimited; numeric, date and boolean fields are never
                 // length checked. Example: an IntegrationCode of 11 characters exceeds the limit
                 // of 10.
-                if (field.DataType == typeof (System.String) && ((field.MaxLength != -1) && (field.CurrentValue.ToString().Length > field.MaxLength)))
+                if (field.DataType == typeof (System.String) && ((field.MaxLength != -1) && (Convert.ToString(field.CurrentValue).Length > field.MaxLength)))
                 {
                     isFieldValidationError = true;
                     errors.Add(new AvDataOverflowException(field));
