@@ -310,7 +310,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
                         // Strings that are empty or only whitespace count as missing, but only for
                         // fields that are not nullable; of the string fields here that is only
                         // LoginName.
-                        if (field.CurrentValue.ToString().Trim() == string.Empty)
+                        if (Convert.ToString(field.CurrentValue).Trim() == string.Empty)
                         {
                             hasError = true;
                              errorList.Add(new AvMissingDataException(field));
@@ -332,7 +332,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
                 // BankAccountNumber fails against its limit of 8.
                 if (field.DataType == typeof(System.String) && field.MaxLength != -1)
                 {
-                    if (field.CurrentValue.ToString().Length > field.MaxLength)
+                    if (Convert.ToString(field.CurrentValue).Length > field.MaxLength)
                     {
                         hasError = true;
                         errorList.Add(new AvDataOverflowException(field));
