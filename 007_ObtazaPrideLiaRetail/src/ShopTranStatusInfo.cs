@@ -42,9 +42,8 @@ namespace Obtaza.PrideLia.Retail
             _month = month;
             
             DateTime monthStart = TransactionManager.GetMonthCalendarStart(month);
-            // The snapshot covers only 35 days from the start, so days 36 to 42 of the grid have
-            // no data and show as missing if past.
-            _dataSource = TransactionManager.GetTransactionStatusSnapShot(monthStart, monthStart.AddDays(35));
+            // The snapshot covers all 42 days of the grid from the start.
+            _dataSource = TransactionManager.GetTransactionStatusSnapShot(monthStart, monthStart.AddDays(42));
             for (Int32 daycount = 0; daycount < 42; daycount++)
             {
                 this.Add(new DayTranStatusInfo(monthStart, _dataSource, Month));

@@ -26,5 +26,18 @@ namespace Obtaza.Tests.Retail
             Assert.NotEqual(pending.GetDescription(), posted.GetDescription());
             Assert.True(month.First(d => d.TransactionDate == _day1.AddDays(-1)).HasMissingShops);
         }
+
+        [Fact]
+        public void CalendarShowsTheLastDayOfItsSixWeeks()
+        {
+            DateTime monthStart = new DateTime(_day1.Year, _day1.Month, 1).AddMonths(-1);
+            DateTime lastDay = TransactionManager.GetMonthCalendarStart(monthStart).AddDays(41);
+            Import(new[] { lastDay }, 20);
+
+            DayTranStatusInfos month = new DayTranStatusInfos(monthStart);
+
+            Assert.Equal(lastDay, month[41].TransactionDate);
+            Assert.Equal(4, month[41].ShopDays.Find(_shop).PendingCount);
+        }
     }
 }
