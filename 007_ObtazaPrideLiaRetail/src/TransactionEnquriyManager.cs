@@ -1,6 +1,7 @@
 using System;
 using System.Text;
 using System.Data;
+using System.Globalization;
 using Obtaza.PrideLia.Retail.BusinessObjects;
 using Obtaza.PrideLia.BusinessObjects;
 
@@ -271,7 +272,7 @@ namespace Obtaza.PrideLia.Retail
             strSQL.AppendLine(String.Format("select    sum({0})", amountColumnName));
             strSQL.AppendLine(String.Format("from      {0}", "[RCPendingTransaction]"));
             strSQL.AppendLine(String.Format("where     {0} = {1} ", "TransactionTypeLinkID", tranTypeLink.TransactionTypeLinkID));
-            strSQL.AppendLine(String.Format("and       {0} between #{1}# and #{2}#", "TransactionDate", tranDate.ToString("MM/dd/yyyy"), tranDate2.ToString("MM/dd/yyyy")));
+            strSQL.AppendLine(String.Format("and       {0} between #{1}# and #{2}#", "TransactionDate", tranDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), tranDate2.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
             strSQL.AppendLine(String.Format("and       {0} = {1}", "ShopID", shopID));
             return Obtaza.PrideLia.ComponentManager.ExecuteScalarAsDouble(Obtaza.PrideLia.ComponentManager.PrepareSPCommand(strSQL.ToString()));
         }
@@ -285,7 +286,7 @@ namespace Obtaza.PrideLia.Retail
             strSQL.AppendLine(String.Format("select    sum({0})", amountColumnName));
             strSQL.AppendLine(String.Format("from      {0}", "[RCPostedTransaction]"));
             strSQL.AppendLine(String.Format("where     {0} = {2} and {1} = '{3}'", "TransactionTypeID", "IntegrationCode", tranTypeLink.TransactionTypeID, EscapeSqlText(tranTypeLink.IntegrationCode)));
-            strSQL.AppendLine(String.Format("and       {0} between #{1}# and #{2}#", "TransactionDate", tranDate.ToString("MM/dd/yyyy"), tranDate2.ToString("MM/dd/yyyy")));
+            strSQL.AppendLine(String.Format("and       {0} between #{1}# and #{2}#", "TransactionDate", tranDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), tranDate2.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
             strSQL.AppendLine(String.Format("and       {0} = {1}", "ShopID", shopID));
             return Obtaza.PrideLia.ComponentManager.ExecuteScalarAsDouble(Obtaza.PrideLia.ComponentManager.PrepareSPCommand(strSQL.ToString()));
         }
