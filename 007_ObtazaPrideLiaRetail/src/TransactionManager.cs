@@ -119,12 +119,13 @@ namespace Obtaza.PrideLia.Retail
             // Placeholders: {0} shop column, {1} date column, {2} literal Posted flag, {3} table,
             // {4} and {5} output column names. The same template serves both tables, so the column
             // layouts stay identical for the union.
-            string sqlPending = "select {0}, {1}, count({0}) as [{4}], {2} as {5} from {3} where {1} between @{1}1 and @{1}2 group by {0}, {1} order by {0}, {1}";
+            string sqlPending = "select {0}, {1}, count({0}) as [{4}], {2} as {5} from {3} where {1} between @{1}1 and @{1}2 group by {0}, {1}";
 
             StringBuilder sql = new StringBuilder();
             sql.AppendLine(String.Format(sqlPending, "ShopID", "TransactionDate", "false", "[RCPendingTransaction]", FIELD_TranSnapShot_TranCount, FIELD_TranSnapShot_Posted));
             sql.AppendLine("union");
             sql.AppendLine(String.Format(sqlPending, "ShopID", "TransactionDate", "true", "[RCPostedTransaction]", FIELD_TranSnapShot_TranCount, FIELD_TranSnapShot_Posted));
+            sql.AppendLine("order by ShopID, TransactionDate");
 
             OleDbCommand command = Obtaza.PrideLia.ComponentManager.PrepareSPCommand(sql.ToString());
 

@@ -28,8 +28,6 @@ namespace System.Data.OleDb
             var literals = new List<string>();
             Func<string, string> keep = text => { literals.Add(text); return "\u0001" + (literals.Count - 1) + "\u0001"; };
             string s = Regex.Replace(sql, "'(?:[^']|'')*'", m => keep(Regex.IsMatch(m.Value, @"^'\d{1,2}/\d{1,2}/\d{4}( \d{1,2}:\d{2}(:\d{2})?)?'$") ? "'" + DateTime.Parse(m.Value.Trim('\''), CultureInfo.CurrentCulture).ToString(DateFormat, CultureInfo.InvariantCulture) + "'" : m.Value));
-            // Jet takes an ORDER BY in the first part of a UNION; SQLite only at its end.
-            s = Regex.Replace(s, @"\s+order\s+by\s+[^()]*?(?=\s+union\b)", " ", Options);
             s = Regex.Replace(s, @"#([^#\r\n]+)#", m => keep("'" + DateTime.Parse(m.Groups[1].Value, CultureInfo.InvariantCulture).ToString(DateFormat, CultureInfo.InvariantCulture) + "'"));
 
             // Concatenation: "&", and "+" next to a string literal.
