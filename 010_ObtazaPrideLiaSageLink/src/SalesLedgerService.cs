@@ -175,7 +175,7 @@ namespace Obtaza.PrideLia.SageLink
 								if (dataRecord.GoodsValue == decimal.Zero) throw new Exception("Amount cannot be zero");
 								if (!string.IsNullOrEmpty(dataRecord.NominalCode)) ValidateNominalCode(dataRecord.NominalCode);
 								if (!string.IsNullOrEmpty(dataRecord.Department)) MySage.GetDepartment(dataRecord.Department);
-								if (!string.IsNullOrEmpty(dataRecord.TaxCode)) throw new Exception("VAT code must be provided!");
+								if (!string.IsNullOrEmpty(dataRecord.TaxCode)) MySage.GetTaxRate(dataRecord.TaxCode);
 								break;
 
 							case (TransactionTypeEnum.SalesPayment):
