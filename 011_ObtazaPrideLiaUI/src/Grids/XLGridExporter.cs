@@ -2,6 +2,7 @@ using System;
 using System.IO;
 using System.Xml;
 using System.Collections.Generic;
+using System.Globalization;
 using System.Windows.Forms;
 
 using Xceed.Grid;
@@ -469,12 +470,16 @@ namespace Obtaza.PrideLia.UI.Grids
             // WriteEndWorkSheet closes it.
             _writer.WriteStartElement("Table");
 
+            int index = 0;
             foreach (Column col in _grid.Columns)
             {
-                if (col.Visible)
+                // Widths are written in visible order, as the titles and cells are.
+                Column column = GetColumnAtVisibleIndex(index++);
+
+                if (column.Visible)
                 {
                     _writer.WriteStartElement("Column");
-                    _writer.WriteAttributeString("ss", "Width", null, col.Width.ToString());
+                    _writer.WriteAttributeString("ss", "Width", null, column.Width.ToString());
                     _writer.WriteEndElement();
                 }
             }
@@ -497,7 +502,7 @@ namespace Obtaza.PrideLia.UI.Grids
 
                     // When a column has a Tag, its title is rotated by the xTitleProduct style and
                     // its FieldName is shown instead of its Title.
-                    if (col.Tag != null)
+                    if (column.Tag != null)
                         _writer.WriteAttributeString("ss", "StyleID", null, "xTitleProduct");
                     else
                         _writer.WriteAttributeString("ss", "StyleID", null, "xTitle");
@@ -506,7 +511,7 @@ namespace Obtaza.PrideLia.UI.Grids
 
                     _writer.WriteAttributeString("ss", "Type", null, "String");
 
-                    if (col.Tag != null)
+                    if (column.Tag != null)
                         _writer.WriteString(column.FieldName);
                     else
                         _writer.WriteString(column.Title);
@@ -629,8 +634,8 @@ namespace Obtaza.PrideLia.UI.Grids
 
                         if (column.Visible)
                         {
-                            // Cells with a statistic are written as Number, so the value's
-                            // ToString() must give text Excel reads as a number.
+                            // Cells with a statistic are written as Number in invariant-culture
+                            // text, or as an empty String when the statistic has no value.
                             if (valueCell.StatFunction != StatFunction.None)
                             {
                                 _writer.WriteStartElement("ss", "Cell", null);
@@ -640,11 +645,10 @@ namespace Obtaza.PrideLia.UI.Grids
                                     _writer.WriteAttributeString("ss", "StyleID", null, "xSummary");
 
                                 _writer.WriteStartElement("ss", "Data", null);
-                                _writer.WriteAttributeString("ss", "Type", null, "Number");
-
                                 object value = valueRow.Cells[column.FieldName].Value;
+                                _writer.WriteAttributeString("ss", "Type", null, value == null ? "String" : "Number");
 
-                                _writer.WriteString(value.ToString());
+                                _writer.WriteString(Convert.ToString(value, CultureInfo.InvariantCulture));
 
                                 _writer.WriteEndElement();
                                 _writer.WriteEndElement();
@@ -728,10 +732,10 @@ namespace Obtaza.PrideLia.UI.Grids
 
                         _writer.WriteStartElement("ss", "Data", null);
 
-                        // A DateTime column holding a value that isn't a DateTime, such as the
-                        // empty string that stands in for null, is typed String. A non-date text
-                        // under a DateTime type would not be a valid DateTime cell.
-                        if (valueIsDateColumn && !valueIsDateType)
+                        // A DateTime or Number column holding the empty string that stands in for
+                        // null is typed String. A non-date text under a DateTime type, or an empty
+                        // text under a Number type, would not be a valid cell.
+                        if ((valueIsDateColumn && !valueIsDateType) || (this.GetExcelDataType(column) == "Number" && value is string))
                         {
                             _writer.WriteAttributeString("ss", "Type", null, "String");
                         }
@@ -743,7 +747,9 @@ namespace Obtaza.PrideLia.UI.Grids
                         if (value == null)
                             _writer.WriteString(string.Empty);
                         else if (valueIsDateType)
-                            _writer.WriteString(Convert.ToDateTime(value).ToString("yyyy-MM-dd"));
+                            _writer.WriteString(Convert.ToDateTime(value).ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture));
+                        else if (this.GetExcelDataType(column) == "Number")
+                            _writer.WriteString(Convert.ToString(value, CultureInfo.InvariantCulture));
                         else
                             _writer.WriteString(value.ToString());
 
