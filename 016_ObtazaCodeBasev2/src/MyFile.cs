@@ -75,6 +75,7 @@ namespace Obtaza.CodeBase.v2
                 if (!File.Exists(filePath))
                 {
                     if (!create) throw new AvFileNotFoundException(filePath);
+                    return;
                 }
 
                 this._fileInfo = new FileInfo(filePath);
