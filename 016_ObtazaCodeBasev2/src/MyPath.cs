@@ -38,7 +38,9 @@ namespace Obtaza.CodeBase.v2
 
                 // GetTempFileName creates an empty file in the system temp folder; only its unique
                 // name is reused here.
-                tempFile = Obtaza.CodeBase.MyFile.Join(folderPath, Path.GetFileName(Path.GetTempFileName()));
+                string systemTempFile = Path.GetTempFileName();
+                DeleteFileSafe(systemTempFile);
+                tempFile = Obtaza.CodeBase.MyFile.Join(folderPath, Path.GetFileName(systemTempFile));
                 System.IO.File.WriteAllText(tempFile, $"Envisage Test File");
             }
             catch (Exception exec)
