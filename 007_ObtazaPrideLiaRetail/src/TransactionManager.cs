@@ -3,6 +3,7 @@ namespace Obtaza.PrideLia.Retail
     using System;
     using System.Data;
     using System.Data.OleDb;
+    using System.Globalization;
     using System.Text;
     using Obtaza.PrideLia;
     using Obtaza.PrideLia.Retail.BusinessObjects;
@@ -315,7 +316,7 @@ namespace Obtaza.PrideLia.Retail
             // Jet date literals inside #...# are read as month/day/year whatever the machine
             // culture, so the format must stay MM/dd/yyyy. For example, 5 March is written
             // #03/05/yyyy#.
-            query.AppendLine(String.Format("and\tTransactionDate between #{0}# and #{1}#", fromDate.ToString("MM/dd/yyyy"), toDate.ToString("MM/dd/yyyy")));
+            query.AppendLine(String.Format("and\tTransactionDate between #{0}# and #{1}#", fromDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), toDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
 
             // Shop id 0 means all shops; any other value filters to that shop.
             if (shopID != 0)
@@ -341,7 +342,7 @@ namespace Obtaza.PrideLia.Retail
             query.AppendLine("\tsum(ReceiptValue) as ReceiptValue, -(( sum(SalesNetValue)+sum(SalesTaxValue)) - sum(ReceiptValue)) as TillDifference, b.ShopCode");
             query.AppendLine("from\tRCPostedTransaction a, SysShop b");
             query.AppendLine("where\ta.ShopID = b.ShopID");
-            query.AppendLine(String.Format("and\tTransactionDate between #{0}# and #{1}#", fromDate.ToString("MM/dd/yyyy"), toDate.ToString("MM/dd/yyyy")));
+            query.AppendLine(String.Format("and\tTransactionDate between #{0}# and #{1}#", fromDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), toDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
 
             if (shopID != 0)
             {
@@ -374,7 +375,7 @@ namespace Obtaza.PrideLia.Retail
             query.AppendLine("from\tRCPendingTransaction a, RCTransactionTypeLink b, SysShop c");
             query.AppendLine("where   a.TransactionTypeLinkID = b.TransactionTypeLinkID");
             query.AppendLine("and     a.ShopID = c.ShopID");
-            query.AppendLine(String.Format("and\tTransactionDate between #{0}# and #{1}#", fromDate.ToString("MM/dd/yyyy"), toDate.ToString("MM/dd/yyyy")));
+            query.AppendLine(String.Format("and\tTransactionDate between #{0}# and #{1}#", fromDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), toDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
 
             // TransactionTypeEnum.None applies no type filter. Any other value is compared with
             // TransactionTypeID by its integer value.
@@ -405,7 +406,7 @@ namespace Obtaza.PrideLia.Retail
             query.AppendLine();
             query.AppendLine("from\tRCPostedTransaction a, SysShop c");
             query.AppendLine("where   a.ShopID = c.ShopID");
-            query.AppendLine(String.Format("and\tTransactionDate between #{0}# and #{1}#", fromDate.ToString("MM/dd/yyyy"), toDate.ToString("MM/dd/yyyy")));
+            query.AppendLine(String.Format("and\tTransactionDate between #{0}# and #{1}#", fromDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), toDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
 
             if (tranType != TransactionTypeEnum.None)
             {
@@ -425,7 +426,7 @@ namespace Obtaza.PrideLia.Retail
         private static string BuildDataAlreadyImportedQuery(string tableName, int shopID, System.DateTime date)
         {
             // Matches one exact day for one shop; any count above zero means the day is present.
-            return string.Format("select count(*) from {0} where {1}={2} and {3}=#{4}#", tableName, "ShopID", shopID.ToString(), "TransactionDate", date.ToString("MM/dd/yyyy"));
+            return string.Format("select count(*) from {0} where {1}={2} and {3}=#{4}#", tableName, "ShopID", shopID.ToString(), "TransactionDate", date.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture));
         }
         #endregion
 
@@ -448,13 +449,13 @@ namespace Obtaza.PrideLia.Retail
                     tranSql = "delete from {0} where {1}=#{2}#";
                     splitSql = "delete from {0} where {1}=#{2}#";
 
-                    tranSql = String.Format(tranSql, "[RCPendingTransaction]", "TransactionDate", transactionDate.ToString("MM/dd/yyyy"));
-                    splitSql = String.Format(splitSql, "[RCPendingLodegmentSplit]", "TransactionDate", transactionDate.ToString("MM/dd/yyyy"));
+                    tranSql = String.Format(tranSql, "[RCPendingTransaction]", "TransactionDate", transactionDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture));
+                    splitSql = String.Format(splitSql, "[RCPendingLodegmentSplit]", "TransactionDate", transactionDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture));
                 }
                 else
                 {
-                    tranSql = String.Format(tranSql, "[RCPendingTransaction]", "ShopID", shopID.ToString(), "TransactionDate", transactionDate.ToString("MM/dd/yyyy"));
-                    splitSql = String.Format(splitSql, "[RCPendingLodegmentSplit]", "ShopID", shopID.ToString(), "TransactionDate", transactionDate.ToString("MM/dd/yyyy"));
+                    tranSql = String.Format(tranSql, "[RCPendingTransaction]", "ShopID", shopID.ToString(), "TransactionDate", transactionDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture));
+                    splitSql = String.Format(splitSql, "[RCPendingLodegmentSplit]", "ShopID", shopID.ToString(), "TransactionDate", transactionDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture));
                 }
 
                 // Transactions and lodgement splits for the same shop and day are removed
@@ -493,13 +494,13 @@ namespace Obtaza.PrideLia.Retail
                     tranSql = "delete from {0} where {1}=#{2}#";
                     splitSql = "delete from {0} where {1}=#{2}#";
 
-                    tranSql = String.Format(tranSql, "[RCPostedTransaction]", "TransactionDate", transactionDate.ToString("MM/dd/yyyy"));
-                    splitSql = String.Format(splitSql, "[RCPostedLodegmentSplit]", "TransactionDate", transactionDate.ToString("MM/dd/yyyy"));
+                    tranSql = String.Format(tranSql, "[RCPostedTransaction]", "TransactionDate", transactionDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture));
+                    splitSql = String.Format(splitSql, "[RCPostedLodegmentSplit]", "TransactionDate", transactionDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture));
                 }
                 else
                 {
-                    tranSql = String.Format(tranSql, "[RCPostedTransaction]", "ShopID", shopID.ToString(), "TransactionDate", transactionDate.ToString("MM/dd/yyyy"));
-                    splitSql = String.Format(splitSql, "[RCPostedLodegmentSplit]", "ShopID", shopID.ToString(), "TransactionDate", transactionDate.ToString("MM/dd/yyyy"));
+                    tranSql = String.Format(tranSql, "[RCPostedTransaction]", "ShopID", shopID.ToString(), "TransactionDate", transactionDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture));
+                    splitSql = String.Format(splitSql, "[RCPostedLodegmentSplit]", "ShopID", shopID.ToString(), "TransactionDate", transactionDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture));
                 }
 
                 Obtaza.PrideLia.ComponentManager.PrepareSPCommand(tranSql).ExecuteNonQuery();
@@ -576,7 +577,7 @@ namespace Obtaza.PrideLia.Retail
                 query.AppendLine(String.Format("and\ta.ShopID = {0}", shopID.ToString()));
 
             // Exactly one day is posted per call; shop id 0 posts that day for all shops.
-            query.AppendLine(String.Format("and\ta.TransactionDate = #{0}#", transactionDate.ToString("MM/dd/yyyy")));
+            query.AppendLine(String.Format("and\ta.TransactionDate = #{0}#", transactionDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
 
             return query.ToString();
         }
@@ -596,7 +597,7 @@ namespace Obtaza.PrideLia.Retail
             query.AppendLine("from\tRCPendingLodegmentSplit a, RCTransactionTypeLink b");
             query.AppendLine("where   a.TransactionTypeLinkID = b.TransactionTypeLinkID");
 
-            query.AppendLine(String.Format("and\ta.TransactionDate = #{0}#", transactionDate.ToString("MM/dd/yyyy")));
+            query.AppendLine(String.Format("and\ta.TransactionDate = #{0}#", transactionDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
 
             if (shopID != 0)
                 query.AppendLine(String.Format("and\ta.ShopID = {0}", shopID.ToString()));
@@ -692,7 +693,7 @@ namespace Obtaza.PrideLia.Retail
             else
                 query.AppendLine("and \ta.ReceiptValue > 0");
 
-            query.AppendLine(String.Format("and\ta.TransactionDate = #{0}#", transactionDate.ToString("MM/dd/yyyy")));
+            query.AppendLine(String.Format("and\ta.TransactionDate = #{0}#", transactionDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
             query.AppendLine("group by a.ShopID, a.TransactionDate, b.TransactionTypeLinkID, a.SageBankAccountNumber, b.Description, c.ShopCode");
             query.AppendLine("order by a.ShopID, a.TransactionDate, b.TransactionTypeLinkID");
             return query.ToString();
@@ -724,7 +725,7 @@ namespace Obtaza.PrideLia.Retail
             else
                 query.AppendLine("and \ta.SalesNetValue > 0");
 
-            query.AppendLine(String.Format("and\ta.TransactionDate = #{0}#", transactionDate.ToString("MM/dd/yyyy")));
+            query.AppendLine(String.Format("and\ta.TransactionDate = #{0}#", transactionDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
             query.AppendLine("group by a.ShopID, a.TransactionDate, b.TransactionTypeID, a.SageTaxCode, a.SageNominalCode, a.SageDepartment, b.Description");
             query.AppendLine("order by a.ShopID, a.SageNominalCode, a.SageDepartment, a.SageTaxCode");
             return query.ToString();
@@ -748,7 +749,7 @@ namespace Obtaza.PrideLia.Retail
 
             if (shopID != 0)
                 query.AppendLine(String.Format("and\ta.ShopID = {0}", shopID.ToString()));
-            query.AppendLine(String.Format("and\ta.TransactionDate = #{0}#", transactionDate.ToString("MM/dd/yyyy")));
+            query.AppendLine(String.Format("and\ta.TransactionDate = #{0}#", transactionDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
             // Grouped per shop and department, so each department's difference is posted
             // separately.
             query.AppendLine("group by  b.ShopCode, a.SageDepartment");

@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using System.Linq;
 using System.Text;
 using Obtaza.PrideLia.Franchise.PersistentObjects;
@@ -54,7 +55,7 @@ namespace Obtaza.PrideLia.Franchise.BusinessObjects
             sb.AppendLine(string.Format("select a.*"));
             sb.AppendLine(string.Format("from {0} a, {1} b", FCPendInvoiceCredit.TableName, FCSupplierInvoice.TableName));
             sb.AppendLine(string.Format("where a.{0} = b.{0}", FCPendInvoiceCredit.FIELD_SupplierInvoiceID));
-            sb.AppendLine(string.Format("and a.{0} between #{1}# and #{2}#", FCPendInvoiceCredit.FIELD_DocumentDate, dateFrom.ToString("MM/dd/yyyy"), dateTo.ToString("MM/dd/yyyy")));
+            sb.AppendLine(string.Format("and a.{0} between #{1}# and #{2}#", FCPendInvoiceCredit.FIELD_DocumentDate, dateFrom.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), dateTo.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
             // The document number filter is skipped when the value is null or empty. Otherwise it
             // is a substring match with single quotes doubled, so "O'Neil" becomes 'O''Neil'.
             if (!string.IsNullOrEmpty(documentNumber))

@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using Obtaza.PrideLia.Franchise.PersistentObjects;
 using SageL50Shell.Core;
 using Obtaza.PrideLia;
@@ -53,7 +54,7 @@ namespace Obtaza.PrideLia.Franchise.BusinessObjects
             sb.AppendLine(string.Format("select a.*"));
             sb.AppendLine(string.Format("from {0} a, {1} b", FCPostInvoiceCredit.TableName, FCSupplierInvoice.TableName));
             sb.AppendLine(string.Format("where a.{0} = b.{0}", FCPostInvoiceCredit.FIELD_SupplierInvoiceID));
-            sb.AppendLine(string.Format("and a.{0} between #{1}# and #{2}#", FCPostInvoiceCredit.FIELD_DocumentDate, dateFrom.ToString("MM/dd/yyyy"), dateTo.ToString("MM/dd/yyyy")));
+            sb.AppendLine(string.Format("and a.{0} between #{1}# and #{2}#", FCPostInvoiceCredit.FIELD_DocumentDate, dateFrom.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), dateTo.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
             if (!string.IsNullOrEmpty(documentNumber))
                 sb.AppendLine(string.Format("and b.{0} like '%{1}%'", FCPostInvoiceCredit.FIELD_DocumentNumber, documentNumber.Trim().Replace("'", "''")));
             sb.AppendLine(string.Format("order by    a.{0} desc, a.{1}, a.{2}", FCPostInvoiceCredit.FIELD_DocumentDate, FCPostInvoiceCredit.FIELD_DocumentTypeID, FCPostInvoiceCredit.FIELD_DocumentNumber));

@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using System.Text;
 using System.IO;
 
@@ -84,7 +85,7 @@ namespace Obtaza.PrideLia.Franchise.BusinessObjects
 
             // Dates are written as #MM/dd/yyyy# literals, so any time of day in dateFrom and
             // dateTo is dropped.
-            sbSQL.AppendLine(string.Format("and a.{0} between #{1}# and #{2}#", FCPendInvoiceCredit.FIELD_DocumentDate, dateFrom.ToString("MM/dd/yyyy"), dateTo.ToString("MM/dd/yyyy")));
+            sbSQL.AppendLine(string.Format("and a.{0} between #{1}# and #{2}#", FCPendInvoiceCredit.FIELD_DocumentDate, dateFrom.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), dateTo.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
             sbSQL.AppendLine("union");
             sbSQL.AppendLine("select distinct b.*");
             sbSQL.AppendLine(string.Format("from {0} a, {1} b", TABLE_FCPostInvoiceCredit, TABLE_FCSupplierInvoice));
@@ -94,7 +95,7 @@ namespace Obtaza.PrideLia.Franchise.BusinessObjects
             {
                 sbSQL.AppendLine(string.Format("and b.{0} like ?", FCSupplierInvoice.FIELD_DocumentNumber));
             }
-            sbSQL.AppendLine(string.Format("and a.{0} between #{1}# and #{2}#", FCPendInvoiceCredit.FIELD_DocumentDate, dateFrom.ToString("MM/dd/yyyy"), dateTo.ToString("MM/dd/yyyy")));
+            sbSQL.AppendLine(string.Format("and a.{0} between #{1}# and #{2}#", FCPendInvoiceCredit.FIELD_DocumentDate, dateFrom.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), dateTo.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
 
             sbSQL.AppendLine(string.Format("order by b.{0} desc", FCSupplierInvoice.FIELD_DocumentDate));
 
@@ -130,7 +131,7 @@ namespace Obtaza.PrideLia.Franchise.BusinessObjects
             sbSQL.AppendLine(string.Format("where a.{0} = b.{0}", FCPendInvoiceCredit.FIELD_SupplierInvoiceID));
             // The range is tested against the pending document's date, while results are ordered
             // by the invoice's own date.
-            sbSQL.AppendLine(string.Format("and a.{0} between #{1}# and #{2}#", FCPendInvoiceCredit.FIELD_DocumentDate, dateFrom.ToString("MM/dd/yyyy"), dateTo.ToString("MM/dd/yyyy")));
+            sbSQL.AppendLine(string.Format("and a.{0} between #{1}# and #{2}#", FCPendInvoiceCredit.FIELD_DocumentDate, dateFrom.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), dateTo.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
             if (!string.IsNullOrEmpty(documentNumber))
             {
                 sbSQL.AppendLine(string.Format("and b.{0} like ?", FCSupplierInvoice.FIELD_DocumentNumber));
@@ -157,7 +158,7 @@ namespace Obtaza.PrideLia.Franchise.BusinessObjects
             sbSQL.AppendLine("select distinct b.*");
             sbSQL.AppendLine(string.Format("from {0} a, {1} b", TABLE_FCPostInvoiceCredit, TABLE_FCSupplierInvoice));
             sbSQL.AppendLine(string.Format("where a.{0} = b.{0}", FCPostInvoiceCredit.FIELD_SupplierInvoiceID));
-            sbSQL.AppendLine(string.Format("and a.{0} between #{1}# and #{2}#", FCPostInvoiceCredit.FIELD_DocumentDate, dateFrom.ToString("MM/dd/yyyy"), dateTo.ToString("MM/dd/yyyy")));
+            sbSQL.AppendLine(string.Format("and a.{0} between #{1}# and #{2}#", FCPostInvoiceCredit.FIELD_DocumentDate, dateFrom.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), dateTo.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
             if (!string.IsNullOrEmpty(documentNumber))
             {
                 sbSQL.AppendLine(string.Format("and b.{0} like ?", FCPostInvoiceCredit.FIELD_DocumentNumber));

@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using System.Linq;
 using System.Text;
 using Obtaza.PrideLia.Retail.PersistentObjects;
@@ -39,7 +40,7 @@ namespace Obtaza.PrideLia.Retail.BusinessObjects
         public bool Load(int shopID, DateTime transactionDate, int transactionTypeID)
         {
             string query = "select * from {0} where {1}={2} and {3}=#{4}# and {5}={6} order by {7}";
-            query = string.Format(query, _tableName, RCPendingTransaction.FIELD_ShopID, shopID, RCPendingTransaction.FIELD_TransactionDate, transactionDate.ToString("MM/dd/yyyy"), RCPendingTransaction.FIELD_TransactionTypeLinkID, transactionTypeID, "PendingLodgementSplitID");
+            query = string.Format(query, _tableName, RCPendingTransaction.FIELD_ShopID, shopID, RCPendingTransaction.FIELD_TransactionDate, transactionDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), RCPendingTransaction.FIELD_TransactionTypeLinkID, transactionTypeID, "PendingLodgementSplitID");
             return base.Load(PrepareTextCommand(query));
         }
 
@@ -60,13 +61,13 @@ namespace Obtaza.PrideLia.Retail.BusinessObjects
 
             // With both bounds set, "between" includes both end days.
             if (transactionDateFrom > DateTime.MinValue && transactionDateTo > DateTime.MinValue)
-                sb.AppendLine(string.Format("and {0} between #{1}# and #{2}#", RCPendingTransaction.FIELD_TransactionDate, transactionDateFrom.ToString("MM/dd/yyyy"), transactionDateTo.ToString("MM/dd/yyyy")));
+                sb.AppendLine(string.Format("and {0} between #{1}# and #{2}#", RCPendingTransaction.FIELD_TransactionDate, transactionDateFrom.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), transactionDateTo.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
             else
                 if (transactionDateFrom > DateTime.MinValue)
-                    sb.AppendLine(string.Format("and {0} >= #{1}#", RCPendingTransaction.FIELD_TransactionDate, transactionDateFrom.ToString("MM/dd/yyyy")));
+                    sb.AppendLine(string.Format("and {0} >= #{1}#", RCPendingTransaction.FIELD_TransactionDate, transactionDateFrom.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
                 else
                     if (transactionDateTo > DateTime.MinValue)
-                        sb.AppendLine(string.Format("and {0} <= #{1}#", RCPendingTransaction.FIELD_TransactionDate, transactionDateTo.ToString("MM/dd/yyyy")));
+                        sb.AppendLine(string.Format("and {0} <= #{1}#", RCPendingTransaction.FIELD_TransactionDate, transactionDateTo.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
 
             if (shopID > 0)
                 sb.AppendLine(string.Format("and {0} = {1}", RCPendingTransaction.FIELD_ShopID, shopID));

@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using System.Linq;
 using System.Text;
 using static SageL50Shell.Core.Component;
@@ -58,7 +59,7 @@ namespace Obtaza.PrideLia.Retail.BusinessObjects
             var sb = new System.Text.StringBuilder();
             sb.AppendLine(string.Format("select * from {0}", _tableName));
             sb.AppendLine(string.Format("where {0} = {1}", RCPendingTransaction.FIELD_ShopID, shopID));
-            sb.AppendLine(string.Format("and {0} = #{1}#", RCPendingTransaction.FIELD_TransactionDate, transactionDate.ToString("MM/dd/yyyy")));
+            sb.AppendLine(string.Format("and {0} = #{1}#", RCPendingTransaction.FIELD_TransactionDate, transactionDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)));
             sb.AppendLine(string.Format("and {0} = {1}", RCPendingTransaction.FIELD_TransactionTypeLinkID, transactionTypeLinkID));
             
             return base.Load(PrepareTextCommand(sb.ToString()));

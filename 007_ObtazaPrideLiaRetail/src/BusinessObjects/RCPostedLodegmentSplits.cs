@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using System.Linq;
 using static SageL50Shell.Core.Component;
 using Obtaza.Data.Core;
@@ -34,7 +35,7 @@ namespace Obtaza.PrideLia.Retail.BusinessObjects
         public bool Load(int shopID, DateTime transactionDate, string integrationCode)
         {
             string query = "select * from {0} where {1}={2} and {3}=#{4}# and {5}=@{5} order by {6}";
-            query = string.Format(query, _tableName, RCPendingTransaction.FIELD_ShopID, shopID, RCPendingTransaction.FIELD_TransactionDate, transactionDate.ToString("MM/dd/yyyy"), "IntegrationCode", "PostedLodgementSplitID");
+            query = string.Format(query, _tableName, RCPendingTransaction.FIELD_ShopID, shopID, RCPendingTransaction.FIELD_TransactionDate, transactionDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), "IntegrationCode", "PostedLodgementSplitID");
             var command = PrepareTextCommand(query);
             command.Parameters.Add(new OleDbParameter("IntegrationCode", integrationCode ?? string.Empty));
             return base.Load(command);
