@@ -63,6 +63,9 @@ namespace Obtaza.PrideLia.Retail.DTS
         {
             try
             {
+                // The service marks itself running only once its thread has started, so a thread
+                // still starting counts as running too.
+                if (_serviceThread != null && _serviceThread.IsAlive) throw new Exception("The service is currently running!");
                 Service.ValidateNotRunning();
                 _serviceThread = new System.Threading.Thread(new ThreadStart(Service.StartDownload));
                 _serviceThread.Start();
