@@ -258,6 +258,7 @@ namespace Obtaza.PrideLia.COVelmeria.Controls
             // No resolver, so loading never fetches external DTDs or entities.
             xml.XmlResolver = null;
             xml.Load(tempFile);
+            File.Delete(tempFile);
 
             return xml;
         }
