@@ -288,7 +288,7 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
 					if (field.DataType == typeof(string)) {
 						// Non-nullable strings fail when they are blank after trimming, so a value
 						// of "   " counts as missing.
-						if (field.CurrentValue.ToString().Trim() == String.Empty) {
+						if (Convert.ToString(field.CurrentValue).Trim() == String.Empty) {
 							IsInvalid = true;
 							errors.Add(new AvMissingDataException(field));
 						}
@@ -303,7 +303,7 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
 				}
 				// The length check applies to every string field, nullable or not, and is skipped
 				// when MaxLength is -1.
-				if (field.DataType == typeof(string) && field.MaxLength != -1 && field.CurrentValue.ToString().Length > field.MaxLength) {
+				if (field.DataType == typeof(string) && field.MaxLength != -1 && Convert.ToString(field.CurrentValue).Length > field.MaxLength) {
 					IsInvalid = true;
 					errors.Add(new AvDataOverflowException(field));
 				}

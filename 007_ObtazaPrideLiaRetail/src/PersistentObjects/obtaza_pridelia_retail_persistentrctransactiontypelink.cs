@@ -460,7 +460,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
 						// Text is trimmed before the emptiness test, so a required field holding
 						// only spaces fails as missing. Required int, bool and double fields are
 						// not checked, so a value of 0 or false passes.
-						if (field.CurrentValue.ToString().Trim() == string.Empty)
+						if (Convert.ToString(field.CurrentValue).Trim() == string.Empty)
 						{
 							blnThrowException = true;
 							exceptions.Add(new AvMissingDataException(field));
@@ -481,7 +481,7 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
 				// Max length
 				if (field.DataType == typeof(string) && field.MaxLength != -1)
 				{
-					if (field.CurrentValue.ToString().Length > field.MaxLength)
+					if (Convert.ToString(field.CurrentValue).Length > field.MaxLength)
 					{
 						blnThrowException = true;
 						exceptions.Add(new AvDataOverflowException(field));
