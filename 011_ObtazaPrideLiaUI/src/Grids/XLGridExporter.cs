@@ -728,6 +728,8 @@ namespace Obtaza.PrideLia.UI.Grids
 
                         bool valueIsDateColumn = (column.DataType.FullName == "System.DateTime");
 
+                        string excelDataType = this.GetExcelDataType(column);
+
                         _writer.WriteAttributeString("ss", "StyleID", null, this.GetStyleID(column));
 
                         _writer.WriteStartElement("ss", "Data", null);
@@ -735,20 +737,20 @@ namespace Obtaza.PrideLia.UI.Grids
                         // A DateTime or Number column holding the empty string that stands in for
                         // null is typed String. A non-date text under a DateTime type, or an empty
                         // text under a Number type, would not be a valid cell.
-                        if ((valueIsDateColumn && !valueIsDateType) || (this.GetExcelDataType(column) == "Number" && value is string))
+                        if ((valueIsDateColumn && !valueIsDateType) || (excelDataType == "Number" && value is string))
                         {
                             _writer.WriteAttributeString("ss", "Type", null, "String");
                         }
                         else
                         {
-                            _writer.WriteAttributeString("ss", "Type", null, this.GetExcelDataType(column));
+                            _writer.WriteAttributeString("ss", "Type", null, excelDataType);
                         }
 
                         if (value == null)
                             _writer.WriteString(string.Empty);
                         else if (valueIsDateType)
                             _writer.WriteString(Convert.ToDateTime(value).ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture));
-                        else if (this.GetExcelDataType(column) == "Number")
+                        else if (excelDataType == "Number")
                             _writer.WriteString(Convert.ToString(value, CultureInfo.InvariantCulture));
                         else
                             _writer.WriteString(value.ToString());
