@@ -237,8 +237,10 @@ namespace Obtaza.PrideLia.DTS {
             }
         }
 
+        private static readonly char[] CsvSpecialChars = { ',', '"', '\r', '\n' };
+
         private static string EscapeCsvValue(string value) {
-            if (value.IndexOfAny(new char[] { ',', '"', '\r', '\n' }) < 0)
+            if (value.IndexOfAny(CsvSpecialChars) < 0)
                 return value;
             return "\"" + value.Replace("\"", "\"\"") + "\"";
         }
