@@ -130,10 +130,11 @@ Partial Public Class BaseForm
     Protected Overridable Sub OnCreateEventEntry(ByVal entryInfo As SysEventEntry)
         Try
             ' The entry is persisted only here, so an override that does not call the base
-            ' leaves it unsaved. Any failure is swallowed.
+            ' leaves it unsaved. Any failure is passed on to the caller.
             CType(entryInfo, PersistentSysEventEntry).Update()
         Catch ex As Exception
-            ' if event entry cannot be logged, then give up
+            ' if event entry cannot be logged, let the caller fall back to the system event log
+            Throw
         End Try
     End Sub
 
@@ -157,7 +158,7 @@ Partial Public Class BaseForm
                 .EventType = EventEntryType.Error
                 .ProcessName = ex1.Source
                 .Source = ex1.Source
-                .ScreenState = MyDrawing.GetCurrentScreenAsByte()
+                If EnableScreenCaptureForEventEntry Then .ScreenState = MyDrawing.GetCurrentScreenAsByte()
                 .UserName = My.User.Name
                 ' Called after every field is filled, so overrides can read or replace any of
                 ' them before the entry is saved.
