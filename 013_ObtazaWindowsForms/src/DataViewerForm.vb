@@ -35,7 +35,7 @@ Public Class DataViewerForm
 
         ' By default, just hide all DB related columns
         If Not (TypeOf dataSource Is DataTable _
-            And TypeOf dataSource Is DataView) Then
+            OrElse TypeOf dataSource Is DataView) Then
             ' Any failure while hiding columns is swallowed, so the grid still opens, keeping any
             ' columns not yet hidden.
             Try
