@@ -483,7 +483,7 @@ Public Class PersistentSysProgram : Inherits BaseDataObject
         ' Message gets a length limit but no Nullable setting, so it keeps the nullability its
         ' DataField was created with.
         _message.MaxLength = 255
-        _recordTimeStamp.CurrentValue = Date.Now.ToString("dd/MM/yyyy HH:mm:ss")
+        _recordTimeStamp.CurrentValue = Date.Now
         _recordTimeStamp.OriginalValue = _recordTimeStamp.CurrentValue
         _recordTimeStamp.Nullable = False
     End Sub
@@ -521,7 +521,7 @@ Public Class PersistentSysProgram : Inherits BaseDataObject
         cmd.Parameters.Add(FIELD_RECORDTIMESTAMP, SqlDbType.DateTime)
         ' The insert always stamps the current time here, so whatever RecordTimeStamp holds is
         ' not sent. The update command sends no timestamp at all.
-        cmd.Parameters(FIELD_RECORDTIMESTAMP).Value = Date.Now.ToString("dd/MM/yyyy HH:mm:ss")
+        cmd.Parameters(FIELD_RECORDTIMESTAMP).Value = Date.Now
         cmd.Parameters.Add("ReturnValue", SqlDbType.Int)
         cmd.Parameters("ReturnValue").Direction = ParameterDirection.ReturnValue
     End Sub
