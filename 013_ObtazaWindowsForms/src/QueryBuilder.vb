@@ -218,6 +218,7 @@ Public Class QueryBuilder
         End If
 
         reader.Close()
+        cn.Close()
         Return items
     End Function
     Private Sub cboOperator_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboOperator.SelectedIndexChanged
@@ -269,7 +270,7 @@ Public Class QueryBuilder
     Private Sub ResetSelection()
         Me.cboFields.Focus()
         Me.cboFields.SelectedIndex = -1
-        Me.cboOperator.SelectedIndex = -1
+        Me.cboOperator.SelectedIndex = 0
         Me.cboValue1.DataSource = Nothing
         Me.cboValue2.DataSource = Nothing
         Me.cboValue1.Text = ""
@@ -390,13 +391,13 @@ Public Class QueryBuilder
 
         Dim qf As QueryField = CType(Me.cboFields.SelectedItem, QueryField)
         Dim valueItem As DataValueItem = CType(valueCombo.SelectedItem, DataValueItem)
-        ' LIKE string values get quotes wrapped around the item key, without doubling embedded
+        ' String values get quotes wrapped around the item key, without doubling embedded
         ' quotes.
         If field.DataType Is GetType(System.String) Then
             If field.SelectedOperator = "LIKE" Then
                 Return String.Format("'{0}'", valueItem.ItemKey)
             Else
-                Return valueItem.ItemKey
+                Return String.Format("'{0}'", valueItem.ItemKey)
             End If
         Else
             Return valueItem.ItemKey
@@ -535,7 +536,7 @@ Public Class QueryBuilder
             RefreshCriteria()
 
         Catch ex As Exception
-            Throw ex
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
 
         Finally
 
