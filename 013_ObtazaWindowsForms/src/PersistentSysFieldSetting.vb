@@ -216,6 +216,10 @@ Public Class PersistentSysFieldSetting
             InitDeleteParameters(cmd)
         End If
         Dim recCnt As Integer = cmd.ExecuteNonQuery()
+        If _dataRowState = DataRowState.Added Then
+            _sysFieldSettingID.CurrentValue = CLng(cmd.Parameters("ReturnValue").Value)
+            _sysFieldSettingID.OriginalValue = _sysFieldSettingID.CurrentValue
+        End If
         ' Reached only when the command did not throw, so a failed save keeps its state and can be
         ' retried.
         _dataRowState = DataRowState.Unchanged

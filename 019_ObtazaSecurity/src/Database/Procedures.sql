@@ -900,6 +900,7 @@ BEGIN
     IF @SysFieldSettingID IS NULL SET @SysFieldSettingID = (SELECT ISNULL(MAX([SysFieldSettingID]), 0) + 1 FROM [dbo].[SysFieldSetting]);
     INSERT INTO [dbo].[SysFieldSetting] ([SysFieldSettingID], [TableName], [FieldName], [UserLabel], [PreferredWidth], [VisibleIndex], [RecordTimeStamp])
     VALUES (@SysFieldSettingID, @TableName, @FieldName, @UserLabel, @PreferredWidth, @VisibleIndex, @RecordTimeStamp);
+    RETURN @SysFieldSettingID;
 END
 GO
 
