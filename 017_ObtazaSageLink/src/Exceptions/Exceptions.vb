@@ -88,7 +88,7 @@ Namespace Exceptions
         Inherits SageException
 
         Public Sub New(ByVal companyName As String)
-            MyBase.New("Unable to connect to sage without company")
+            MyBase.New(String.Empty)
             Me._companyName = companyName
         End Sub
 
