@@ -303,13 +303,13 @@ Namespace ObjectStore.SalesOrderProcesing
             Set(ByVal value As Boolean)
                 ' Setting True on a Proforma throws. Setting False is always accepted. The other
                 ' payment properties carry no such check and accept any value for any order type.
-                _paymentWithOrder = value
                 'CP-112. We cannot post Proforma Order with payment, 
                 ' it leads to stack overflow (forgot stack trace), 
                 'bring platform down in some cases
                 If value AndAlso OrderType = OrderTypeEnum.Proforma Then
                     Throw New Exception("Proforma Orders cannot be posted with Payment!")
                 End If
+                _paymentWithOrder = value
             End Set
         End Property
 
