@@ -45,9 +45,9 @@ Public Class LoggedInUsersForm
             Dim login As SysLogin = CType(BindingSource1.Current, SysLogin)
             If login.LogOutUser() = True Then
                 Me.btnLogout.Enabled = False
+                Obtaza.Windows.Forms.MyMessageBox.Show("Account is now logged out")
             End If
 
-            Obtaza.Windows.Forms.MyMessageBox.Show("Account is now logged out")
             RefreshData()
 
         Catch ex As Exception
