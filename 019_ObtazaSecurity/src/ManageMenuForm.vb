@@ -67,14 +67,13 @@ Public Class ManageMenuForm
     End Sub
 
     Private Function IsNodeExists(ByVal nodeName As String) As Boolean
-        ' Searches every level of tvSelected, so a key is matched whether it belongs to a group or
-        ' an item.
-        Dim ss() As TreeNode = Me.tvSelected.Nodes.Find(nodeName, True)
-        If ss.Length = 0 Then
-            Return False
-        Else
-            Return True
-        End If
+        ' Searches the items under every group of tvSelected; group keys are not matched.
+        For Each groupNode As TreeNode In Me.tvSelected.Nodes
+            If groupNode.Nodes.ContainsKey(nodeName) Then
+                Return True
+            End If
+        Next
+        Return False
     End Function
 
     ''' <summary>
@@ -86,7 +85,7 @@ Public Class ManageMenuForm
         Dim parentNode As TreeNode = Nothing
 
         If sourceNode.Parent Is Nothing Then
-            If Not IsNodeExists(sourceNode.Name) Then
+            If Not Me.tvSelected.Nodes.ContainsKey(sourceNode.Name) Then
                 parentNode = Me.tvSelected.Nodes.Add(sourceNode.Name, sourceNode.Text, sourceNode.ImageIndex, sourceNode.SelectedImageIndex)
                 For Each childNode As TreeNode In sourceNode.Nodes
                     parentNode.Nodes.Add(childNode.Name, childNode.Text, childNode.ImageIndex, childNode.SelectedImageIndex)
@@ -103,7 +102,7 @@ Public Class ManageMenuForm
             parentNode.ExpandAll()
         Else
             Dim pe As TreeNode = sourceNode.Parent
-            If Not IsNodeExists(pe.Name) Then
+            If Not Me.tvSelected.Nodes.ContainsKey(pe.Name) Then
                 If Not IsNodeExists(sourceNode.Name) Then
                     parentNode = Me.tvSelected.Nodes.Add(pe.Name, pe.Text, pe.ImageIndex, pe.SelectedImageIndex)
                     parentNode.Nodes.Add(sourceNode.Name, sourceNode.Text, sourceNode.ImageIndex, sourceNode.SelectedImageIndex)

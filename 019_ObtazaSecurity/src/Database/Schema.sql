@@ -247,8 +247,8 @@ VALUES (1, 'mnuAdministration', 'Administration', 'Users, roles and menu rights'
 INSERT INTO [dbo].[SysMenuGroup] ([SysMenuGroupNo], [MenuName], [MenuText], [ToolTipText], [OrderNo], [ImageIndex])
 VALUES (2, 'mnuTools', 'Tools', 'Queries, log files and mail', 2, 0);
 
--- The menu-rights form keys its tree nodes by group and by item number alike, so each item's number
--- differs from every group's number and from every other item's (group n holds items n01, n02 ...).
+-- The menu-rights form looks an item up by its number across all groups, so each item's number
+-- differs from every other item's (group n holds items n01, n02 ...).
 INSERT INTO [dbo].[SysMenuGroupItem] ([SysMenuGroupNo], [SysMenuGroupItemNo], [MenuName], [MenuText], [ToolTipText], [OrderNo], [MenuLevel], [ImageIndex])
 VALUES (1, 101, 'mnuUsers', 'Users', 'Add and change users', 1, 1, 0);
 
