@@ -347,31 +347,32 @@ Inherits BaseDataObject
             Exit Sub
         End If
 
-        Dim cmd As New SqlCommand
+        Using cmd As New SqlCommand
 
-        cmd.Connection = _serverConnection.ActiveConnection
-        cmd.CommandType = CommandType.StoredProcedure
-        cmd.Transaction = _serverConnection.ActiveTransaction
+            cmd.Connection = _serverConnection.ActiveConnection
+            cmd.CommandType = CommandType.StoredProcedure
+            cmd.Transaction = _serverConnection.ActiveTransaction
 
-        If _dataRowState = DataRowState.Added Then
-            ValidateField()
-            cmd.CommandText = "syscompany_Insert"
-            InitAddParameters(cmd)
-        ElseIf _dataRowState = DataRowState.Modified Then
-            ValidateField()
-            cmd.CommandText = "syscompany_Update"
-            InitUpdateParameters(cmd)
-        ElseIf _dataRowState = DataRowState.Deleted Then
-            cmd.CommandText = "syscompany_DeleteByDbKey"
-            InitDeleteParameters(cmd)
-        End If
+            If _dataRowState = DataRowState.Added Then
+                ValidateField()
+                cmd.CommandText = "syscompany_Insert"
+                InitAddParameters(cmd)
+            ElseIf _dataRowState = DataRowState.Modified Then
+                ValidateField()
+                cmd.CommandText = "syscompany_Update"
+                InitUpdateParameters(cmd)
+            ElseIf _dataRowState = DataRowState.Deleted Then
+                cmd.CommandText = "syscompany_DeleteByDbKey"
+                InitDeleteParameters(cmd)
+            End If
 
-        cmd.ExecuteNonQuery()
+            cmd.ExecuteNonQuery()
 
-        If _dataRowState = DataRowState.Added Then
-            _sysCompanyID.CurrentValue = cmd.Parameters("ReturnValue").Value
-            _sysCompanyID.OriginalValue = _sysCompanyID.CurrentValue
-        End If
+            If _dataRowState = DataRowState.Added Then
+                _sysCompanyID.CurrentValue = cmd.Parameters("ReturnValue").Value
+                _sysCompanyID.OriginalValue = _sysCompanyID.CurrentValue
+            End If
+        End Using
 
         _dataRowState = DataRowState.Unchanged
     End Sub
