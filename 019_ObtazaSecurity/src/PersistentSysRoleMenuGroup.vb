@@ -139,6 +139,8 @@ Public Class PersistentSysRoleMenuGroup
         ' State resets only after ExecuteNonQuery succeeds. If it throws, the row keeps its
         ' pending state.
         _dataRowState = DataRowState.Unchanged
+        _sysRoleId.OriginalValue = _sysRoleId.CurrentValue
+        _sysMenuGroupNo.OriginalValue = _sysMenuGroupNo.CurrentValue
     End Sub
 
 #Region "Collection Manipulation"
@@ -238,14 +240,14 @@ Public Class PersistentSysRoleMenuGroup
     End Sub
 
     ''' <summary>
-    ''' Both key parameters carry CurrentValue, not OriginalValue.
+    ''' Both key parameters carry OriginalValue, so the row that was loaded or last saved is the one updated.
     ''' </summary>
     Private Sub InitUpdateParameters(ByVal cmd As SqlCommand)
         cmd.Parameters.Add(FIELD_SYSROLEID, SqlDbType.Int)
-        cmd.Parameters(FIELD_SYSROLEID).Value = _sysRoleId.CurrentValue
+        cmd.Parameters(FIELD_SYSROLEID).Value = _sysRoleId.OriginalValue
 
         cmd.Parameters.Add(FIELD_SYSMENUGROUPNO, SqlDbType.Int)
-        cmd.Parameters(FIELD_SYSMENUGROUPNO).Value = _sysMenuGroupNo.CurrentValue
+        cmd.Parameters(FIELD_SYSMENUGROUPNO).Value = _sysMenuGroupNo.OriginalValue
 
         cmd.Parameters.Add(FIELD_ADDEDBY, SqlDbType.VarChar, 30)
         cmd.Parameters(FIELD_ADDEDBY).Value = _addedBy.CurrentValue
