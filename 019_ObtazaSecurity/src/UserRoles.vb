@@ -68,6 +68,7 @@ Public Class UserRoles
         cmd.Parameters("RoleId").Value = roleID
 
         cmd.ExecuteNonQuery()
+        Return True
     End Function
 #End Region
 
