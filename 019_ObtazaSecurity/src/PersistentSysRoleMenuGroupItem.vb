@@ -163,6 +163,9 @@ Public Class PersistentSysRoleMenuGroupItem
         ' second Update does nothing.
         cmd.ExecuteNonQuery()
         _dataRowState = DataRowState.Unchanged
+        _sysRoleId.OriginalValue = _sysRoleId.CurrentValue
+        _sysMenuGroupNo.OriginalValue = _sysMenuGroupNo.CurrentValue
+        _sysMenuGroupItemNo.OriginalValue = _sysMenuGroupItemNo.CurrentValue
     End Sub
     Protected Overridable Sub OnAddingDataFieldToCollection(ByVal field As DataField)
         _fields.Add(field)
@@ -267,11 +270,11 @@ Public Class PersistentSysRoleMenuGroupItem
     Private Sub InitUpdateParameters(ByVal cmd As SqlCommand)
 
         cmd.Parameters.Add(FIELD_SYSROLEID, SqlDbType.Int)
-        cmd.Parameters(FIELD_SYSROLEID).Value = _sysRoleId.CurrentValue
+        cmd.Parameters(FIELD_SYSROLEID).Value = _sysRoleId.OriginalValue
         cmd.Parameters.Add(FIELD_SYSMENUGROUPNO, SqlDbType.Int)
-        cmd.Parameters(FIELD_SYSMENUGROUPNO).Value = _sysMenuGroupNo.CurrentValue
+        cmd.Parameters(FIELD_SYSMENUGROUPNO).Value = _sysMenuGroupNo.OriginalValue
         cmd.Parameters.Add(FIELD_SYSMENUGROUPITEMNO, SqlDbType.Int)
-        cmd.Parameters(FIELD_SYSMENUGROUPITEMNO).Value = _sysMenuGroupItemNo.CurrentValue
+        cmd.Parameters(FIELD_SYSMENUGROUPITEMNO).Value = _sysMenuGroupItemNo.OriginalValue
         cmd.Parameters.Add(FIELD_ADDEDBY, SqlDbType.VarChar, 30)
         cmd.Parameters(FIELD_ADDEDBY).Value = _addedBy.CurrentValue
         cmd.Parameters.Add(FIELD_DATEADDED, SqlDbType.DateTime)

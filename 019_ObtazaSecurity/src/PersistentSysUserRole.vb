@@ -202,6 +202,8 @@ Public Class PersistentSysUserRole
         End If
         cmd.ExecuteNonQuery
         _dataRowState = DataRowState.Unchanged
+        _sysUserID.OriginalValue = _sysUserID.CurrentValue
+        _sysRoleID.OriginalValue = _sysRoleID.CurrentValue
     End Sub
     
     #End Region
@@ -323,9 +325,9 @@ Public Class PersistentSysUserRole
     ''' </summary>
     Private Sub InitUpdateParameters(cmd As SqlClient.SqlCommand) 
         cmd.Parameters.Add(FIELD_SYSUSERID, SqlDbType.Int)
-        cmd.Parameters(FIELD_SYSUSERID).Value = _sysUserID.CurrentValue
+        cmd.Parameters(FIELD_SYSUSERID).Value = _sysUserID.OriginalValue
         cmd.Parameters.Add(FIELD_SYSROLEID, SqlDbType.Int)
-        cmd.Parameters(FIELD_SYSROLEID).Value = _sysRoleID.CurrentValue
+        cmd.Parameters(FIELD_SYSROLEID).Value = _sysRoleID.OriginalValue
         cmd.Parameters.Add(FIELD_BUILTIN, SqlDbType.Bit)
         cmd.Parameters(FIELD_BUILTIN).Value = _builtIn.CurrentValue
         cmd.Parameters.Add(FIELD_DATEADDED, SqlDbType.DateTime)
