@@ -107,17 +107,28 @@ Namespace Security
             SecurityDatabase.Connect()
             Dim userField As New QueryField("SysUserId", "User", GetType(Integer))
             userField.ValueItemSql = "SELECT Username AS ItemText, SysUserId AS ItemKey FROM SysUser"
+            Dim nameField As New QueryField("Username", "User name", GetType(String))
+            nameField.ValueItemSql = "SELECT Username AS ItemText, Username AS ItemKey FROM SysUser"
             Dim fields As New QueryFieldsCollection
             fields.Add(userField)
+            fields.Add(nameField)
 
-            Using form As New QueryBuilder
-                form.QueryFields = fields
-                form.InitializeForm()
-                form.Show()
-                CType(form.Controls.Find("cboFields", True)(0), System.Windows.Forms.ComboBox).SelectedIndex = 0
+            Dim form As New QueryBuilder
+            form.QueryFields = fields
+            form.InitializeForm()
+            Using driver As New WindowsForms.FormDriver(form)
+                Dim fieldList As System.Windows.Forms.ComboBox = driver.Find(Of System.Windows.Forms.ComboBox)("cboFields")
+                fieldList.SelectedIndex = 0
 
-                Dim values As System.Windows.Forms.ComboBox = CType(form.Controls.Find("cboValue1", True)(0), System.Windows.Forms.ComboBox)
+                Dim values As System.Windows.Forms.ComboBox = driver.Find(Of System.Windows.Forms.ComboBox)("cboValue1")
                 Assert.Contains(values.Items.Cast(Of DataValueItem)(), Function(v) v.ItemText = "admin")
+
+                ' A text key picked from the list is quoted in the clause.
+                fieldList.SelectedIndex = 1
+                values.SelectedItem = values.Items.Cast(Of DataValueItem)().Single(Function(v) v.ItemText = "admin")
+                driver.Leave(values)
+                driver.Find(Of System.Windows.Forms.Button)("btnOK").PerformClick()
+                Assert.Equal("WHERE (Username = 'admin')", form.WhereClause)
             End Using
         End Sub
 
