@@ -38,6 +38,18 @@ Namespace WindowsForms
                 Assert.Contains("Fail", reader.GetString(1))
                 Assert.NotEmpty(CType(reader(2), Byte()))
             End Using
+
+            ' With screen capture switched off, the entry is written without a screen image.
+            Dim plainMessage As String = "The shop file is locked " & Guid.NewGuid().ToString("N")
+            Dim plainForm As New FailingForm With {.EnableScreenCaptureForEventEntry = False}
+            Using driver As New FormDriver(plainForm)
+                plainForm.Fail(plainMessage)
+            End Using
+            cmd.Parameters("Description").Value = plainMessage
+            Using reader As SqlDataReader = cmd.ExecuteReader()
+                Assert.True(reader.Read())
+                Assert.True(reader.IsDBNull(2))
+            End Using
         End Sub
 
     End Class
