@@ -199,27 +199,28 @@ Public Class PersistentSysFieldSetting
             Exit Sub
         End If
 
-        Dim cmd As SqlCommand = New SqlCommand()
-        cmd.Connection = _serverConnection.ActiveConnection
-        cmd.CommandType = CommandType.StoredProcedure
-        cmd.Transaction = _serverConnection.ActiveTransaction
-        If _dataRowState = DataRowState.Added Then
-            ValidateField()
-            cmd.CommandText = "sysfieldsetting_Insert"
-            InitAddParameters(cmd)
-        ElseIf _dataRowState = DataRowState.Modified Then
-            ValidateField()
-            cmd.CommandText = "sysfieldsetting_Update"
-            InitUpdateParameters(cmd)
-        ElseIf _dataRowState = DataRowState.Deleted Then
-            cmd.CommandText = "sysfieldsetting_DeleteByDbKey"
-            InitDeleteParameters(cmd)
-        End If
-        Dim recCnt As Integer = cmd.ExecuteNonQuery()
-        If _dataRowState = DataRowState.Added Then
-            _sysFieldSettingID.CurrentValue = CLng(cmd.Parameters("ReturnValue").Value)
-            _sysFieldSettingID.OriginalValue = _sysFieldSettingID.CurrentValue
-        End If
+        Using cmd As SqlCommand = New SqlCommand()
+            cmd.Connection = _serverConnection.ActiveConnection
+            cmd.CommandType = CommandType.StoredProcedure
+            cmd.Transaction = _serverConnection.ActiveTransaction
+            If _dataRowState = DataRowState.Added Then
+                ValidateField()
+                cmd.CommandText = "sysfieldsetting_Insert"
+                InitAddParameters(cmd)
+            ElseIf _dataRowState = DataRowState.Modified Then
+                ValidateField()
+                cmd.CommandText = "sysfieldsetting_Update"
+                InitUpdateParameters(cmd)
+            ElseIf _dataRowState = DataRowState.Deleted Then
+                cmd.CommandText = "sysfieldsetting_DeleteByDbKey"
+                InitDeleteParameters(cmd)
+            End If
+            Dim recCnt As Integer = cmd.ExecuteNonQuery()
+            If _dataRowState = DataRowState.Added Then
+                _sysFieldSettingID.CurrentValue = CLng(cmd.Parameters("ReturnValue").Value)
+                _sysFieldSettingID.OriginalValue = _sysFieldSettingID.CurrentValue
+            End If
+        End Using
         ' Reached only when the command did not throw, so a failed save keeps its state and can be
         ' retried.
         _dataRowState = DataRowState.Unchanged

@@ -320,39 +320,40 @@ Public Class PersistentSysProgram : Inherits BaseDataObject
         ' An unchanged record never touches the database and skips validation.
         If _dataRowState = DataRowState.Unchanged Then Return
 
-        Dim cmd As New SqlCommand
+        Using cmd As New SqlCommand
 
-        ' The connection and transaction both come from _serverConnection, so it must hold an
-        ' open connection before Update is called. When a transaction is active, this write
-        ' commits or rolls back with it.
-        cmd.Connection = CType( _
-            _serverConnection.ActiveConnection, _
-            SqlConnection _
-        )
-        cmd.CommandType = CommandType.StoredProcedure
-        cmd.Transaction = _serverConnection.ActiveTransaction
-        If _dataRowState = DataRowState.Added Then
-            ' Validation runs before any parameter is built, so an invalid record throws
-            ' AvValidationException without the command executing. Deletes are not validated.
-            ValidateField()
-            cmd.CommandText = "sysprogram_Insert"
-            InitAddParameters(cmd)
-        ElseIf _dataRowState = DataRowState.Modified Then
-            ValidateField()
-            cmd.CommandText = "sysprogram_Update"
-            InitUpdateParameters(cmd)
-        ElseIf _dataRowState = DataRowState.Deleted Then
-            cmd.CommandText = "sysprogram_DeleteByDbKey"
-            InitDeleteParameters(cmd)
-        End If
+            ' The connection and transaction both come from _serverConnection, so it must hold an
+            ' open connection before Update is called. When a transaction is active, this write
+            ' commits or rolls back with it.
+            cmd.Connection = CType( _
+                _serverConnection.ActiveConnection, _
+                SqlConnection _
+            )
+            cmd.CommandType = CommandType.StoredProcedure
+            cmd.Transaction = _serverConnection.ActiveTransaction
+            If _dataRowState = DataRowState.Added Then
+                ' Validation runs before any parameter is built, so an invalid record throws
+                ' AvValidationException without the command executing. Deletes are not validated.
+                ValidateField()
+                cmd.CommandText = "sysprogram_Insert"
+                InitAddParameters(cmd)
+            ElseIf _dataRowState = DataRowState.Modified Then
+                ValidateField()
+                cmd.CommandText = "sysprogram_Update"
+                InitUpdateParameters(cmd)
+            ElseIf _dataRowState = DataRowState.Deleted Then
+                cmd.CommandText = "sysprogram_DeleteByDbKey"
+                InitDeleteParameters(cmd)
+            End If
 
-        cmd.ExecuteNonQuery()
-        If _dataRowState = DataRowState.Added Then
-            ' The insert procedure's RETURN value becomes the new identity. Copying it into
-            ' OriginalValue as well leaves the field looking unchanged.
-            _sysProgramID.CurrentValue = cmd.Parameters("ReturnValue").Value
-            _sysProgramID.OriginalValue = _sysProgramID.CurrentValue
-        End If
+            cmd.ExecuteNonQuery()
+            If _dataRowState = DataRowState.Added Then
+                ' The insert procedure's RETURN value becomes the new identity. Copying it into
+                ' OriginalValue as well leaves the field looking unchanged.
+                _sysProgramID.CurrentValue = cmd.Parameters("ReturnValue").Value
+                _sysProgramID.OriginalValue = _sysProgramID.CurrentValue
+            End If
+        End Using
         ' This is reached only after ExecuteNonQuery succeeds, for insert, update and delete
         ' alike. If the command throws, the row state stays as it was, so a later Update sends
         ' the same command again.

@@ -527,30 +527,31 @@ Public Class PersistentSysLogin
 		' An unchanged record sends nothing to the database.
 		If _dataRowState = DataRowState.Unchanged Then Exit Sub
 
-		Dim cmd As New SqlCommand
+		Using cmd As New SqlCommand
 
-		cmd.Connection = CType(_serverConnection.ActiveConnection, SqlConnection)
-		cmd.CommandType = CommandType.StoredProcedure
-		cmd.Transaction = _serverConnection.ActiveTransaction
+			cmd.Connection = CType(_serverConnection.ActiveConnection, SqlConnection)
+			cmd.CommandType = CommandType.StoredProcedure
+			cmd.Transaction = _serverConnection.ActiveTransaction
 
-		If _dataRowState = DataRowState.Added Then
-			' ValidateField throws before the command runs, so a record that fails validation
-			' is never sent. Deletes skip validation, since only the key is passed.
-			ValidateField()
-			cmd.CommandText = "syslogin_Insert"
-			InitAddParameters(cmd)
-		ElseIf _dataRowState = DataRowState.Modified Then
-			ValidateField()
-			cmd.CommandText = "syslogin_Update"
-			InitUpdateParameters(cmd)
-		ElseIf _dataRowState = DataRowState.Deleted Then
-			cmd.CommandText = "syslogin_DeleteByDbKey"
-			InitDeleteParameters(cmd)
-		End If
+			If _dataRowState = DataRowState.Added Then
+				' ValidateField throws before the command runs, so a record that fails validation
+				' is never sent. Deletes skip validation, since only the key is passed.
+				ValidateField()
+				cmd.CommandText = "syslogin_Insert"
+				InitAddParameters(cmd)
+			ElseIf _dataRowState = DataRowState.Modified Then
+				ValidateField()
+				cmd.CommandText = "syslogin_Update"
+				InitUpdateParameters(cmd)
+			ElseIf _dataRowState = DataRowState.Deleted Then
+				cmd.CommandText = "syslogin_DeleteByDbKey"
+				InitDeleteParameters(cmd)
+			End If
 
-		' The state is reset only after the call succeeds. If ExecuteNonQuery throws, the
-		' state is kept and a retry issues the same command again.
-		cmd.ExecuteNonQuery()
+			' The state is reset only after the call succeeds. If ExecuteNonQuery throws, the
+			' state is kept and a retry issues the same command again.
+			cmd.ExecuteNonQuery()
+		End Using
 		' Reset DataRowState
 		_dataRowState = DataRowState.Unchanged
 	End Sub

@@ -160,27 +160,28 @@ Public Class PersistentSysMenuGroup
 
 		' Updates this row to the current Database
 		If MyBase._dataRowState = DataRowState.Unchanged Then Return
-		Dim cmd As New SqlCommand
-		' The command joins whatever transaction _serverConnection has open, so it commits or
-		' rolls back with that work.
-		cmd.Connection = DirectCast(_serverConnection.ActiveConnection, SqlConnection)
-		cmd.CommandType = CommandType.StoredProcedure
-		cmd.Transaction = _serverConnection.ActiveTransaction
+		Using cmd As New SqlCommand
+			' The command joins whatever transaction _serverConnection has open, so it commits or
+			' rolls back with that work.
+			cmd.Connection = DirectCast(_serverConnection.ActiveConnection, SqlConnection)
+			cmd.CommandType = CommandType.StoredProcedure
+			cmd.Transaction = _serverConnection.ActiveTransaction
 
-		If MyBase._dataRowState = DataRowState.Added Then
-			ValidateField()
-			cmd.CommandText = "sysmenugroup_Insert"
-			Me.InitAddParameters(cmd)
-		ElseIf MyBase._dataRowState = DataRowState.Modified Then
-			ValidateField()
-			cmd.CommandText = "sysmenugroup_Update"
-			Me.InitUpdateParameters(cmd)
-		ElseIf MyBase._dataRowState = DataRowState.Deleted Then
-			cmd.CommandText = "sysmenugroup_DeleteByDbKey"
-			Me.InitDeleteParameters(cmd)
-		End If
+			If MyBase._dataRowState = DataRowState.Added Then
+				ValidateField()
+				cmd.CommandText = "sysmenugroup_Insert"
+				Me.InitAddParameters(cmd)
+			ElseIf MyBase._dataRowState = DataRowState.Modified Then
+				ValidateField()
+				cmd.CommandText = "sysmenugroup_Update"
+				Me.InitUpdateParameters(cmd)
+			ElseIf MyBase._dataRowState = DataRowState.Deleted Then
+				cmd.CommandText = "sysmenugroup_DeleteByDbKey"
+				Me.InitDeleteParameters(cmd)
+			End If
 
-		cmd.ExecuteNonQuery()
+			cmd.ExecuteNonQuery()
+		End Using
 		' If ExecuteNonQuery throws, this line is not reached, so the row keeps its state and
 		' can be saved again.
 		MyBase._dataRowState = DataRowState.Unchanged

@@ -219,35 +219,36 @@ Public Class PersistentSysMenuGroupItem
             Return
         End If
 
-        Dim cmd As New SqlCommand
-        ' The command joins the connection's active transaction, so the write commits or rolls
-        ' back with it.
-        cmd.Connection = CType(_serverConnection.ActiveConnection, SqlConnection)
-        cmd.CommandType = CommandType.StoredProcedure
-        cmd.Transaction = _serverConnection.ActiveTransaction
+        Using cmd As New SqlCommand
+            ' The command joins the connection's active transaction, so the write commits or rolls
+            ' back with it.
+            cmd.Connection = CType(_serverConnection.ActiveConnection, SqlConnection)
+            cmd.CommandType = CommandType.StoredProcedure
+            cmd.Transaction = _serverConnection.ActiveTransaction
 
-        If Me._dataRowState = DataRowState.Added Then
-            ' Validation runs only before an insert or update; a delete is sent without
-            ' checking the other fields.
-            ValidateField()
+            If Me._dataRowState = DataRowState.Added Then
+                ' Validation runs only before an insert or update; a delete is sent without
+                ' checking the other fields.
+                ValidateField()
 
-            cmd.CommandText = "sysmenugroupitem_Insert"
-            ' Insert passes both group and item numbers as given, so the caller must set them
-            ' first.
-            InitAddParameters(cmd)
-        ElseIf Me._dataRowState = DataRowState.Modified Then
-            ValidateField()
+                cmd.CommandText = "sysmenugroupitem_Insert"
+                ' Insert passes both group and item numbers as given, so the caller must set them
+                ' first.
+                InitAddParameters(cmd)
+            ElseIf Me._dataRowState = DataRowState.Modified Then
+                ValidateField()
 
-            cmd.CommandText = "sysmenugroupitem_Update"
-            ' Current values are sent for every field, keys included; OriginalValue is never
-            ' passed, so changing a key on a loaded item sends the new numbers.
-            InitUpdateParameters(cmd)
-        ElseIf Me._dataRowState = DataRowState.Deleted Then
-            cmd.CommandText = "sysmenugroupitem_DeleteByDbKey"
-            InitDeleteParameters(cmd)
-        End If
+                cmd.CommandText = "sysmenugroupitem_Update"
+                ' Current values are sent for every field, keys included; OriginalValue is never
+                ' passed, so changing a key on a loaded item sends the new numbers.
+                InitUpdateParameters(cmd)
+            ElseIf Me._dataRowState = DataRowState.Deleted Then
+                cmd.CommandText = "sysmenugroupitem_DeleteByDbKey"
+                InitDeleteParameters(cmd)
+            End If
 
-        cmd.ExecuteNonQuery()
+            cmd.ExecuteNonQuery()
+        End Using
         ' After a successful write the object counts as unchanged, so a second Update is a
         ' no-op until something changes again.
         _dataRowState = DataRowState.Unchanged

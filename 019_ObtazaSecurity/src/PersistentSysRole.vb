@@ -199,42 +199,43 @@ Public Class PersistentSysRole
 			Return
 		End If
 
-		Dim cmd As SqlCommand = New SqlCommand
-		cmd.Connection = _serverConnection.ActiveConnection
-		cmd.CommandType = CommandType.StoredProcedure
-		cmd.Transaction = _serverConnection.ActiveTransaction
+		Using cmd As SqlCommand = New SqlCommand
+			cmd.Connection = _serverConnection.ActiveConnection
+			cmd.CommandType = CommandType.StoredProcedure
+			cmd.Transaction = _serverConnection.ActiveTransaction
 
-		' Deleted rows skip ValidateField, so a role with empty or overlong text can still be
-		' deleted.
-		If _dataRowState = DataRowState.Added Then
-			' validate required fields
-			ValidateField()
-			' prepare command object with required parameters
-			cmd.CommandText = "sysrole_Insert"
-			InitAddParameters(cmd)
+			' Deleted rows skip ValidateField, so a role with empty or overlong text can still be
+			' deleted.
+			If _dataRowState = DataRowState.Added Then
+				' validate required fields
+				ValidateField()
+				' prepare command object with required parameters
+				cmd.CommandText = "sysrole_Insert"
+				InitAddParameters(cmd)
 
-		ElseIf _dataRowState = DataRowState.Modified Then
-			' validate required fields
-			ValidateField()
-			' prepare command object with required parameters
-			cmd.CommandText = "sysrole_Update"
-			InitUpdateParameters(cmd)
+			ElseIf _dataRowState = DataRowState.Modified Then
+				' validate required fields
+				ValidateField()
+				' prepare command object with required parameters
+				cmd.CommandText = "sysrole_Update"
+				InitUpdateParameters(cmd)
 
-		ElseIf _dataRowState = DataRowState.Deleted Then
-			' prepare command object with required parameters
-			cmd.CommandText = "sysrole_DeleteByDbKey"
-			InitDeleteParameters(cmd)
-		End If
+			ElseIf _dataRowState = DataRowState.Deleted Then
+				' prepare command object with required parameters
+				cmd.CommandText = "sysrole_DeleteByDbKey"
+				InitDeleteParameters(cmd)
+			End If
 
-		cmd.ExecuteNonQuery()
-		' if this operation was an INSERT, get the value of the autonumber
-		' field from the IDENTITY column on the SQL Server table
-		If _dataRowState = DataRowState.Added Then
-			' The "ReturnValue" parameter exists only when InitAddParameters ran, which is the
-			' Added branch. The stored procedure's return value becomes the new SysRoleID.
-			_sysRoleID.CurrentValue = cmd.Parameters("ReturnValue").Value
-			_sysRoleID.OriginalValue = _sysRoleID.CurrentValue
-		End If
+			cmd.ExecuteNonQuery()
+			' if this operation was an INSERT, get the value of the autonumber
+			' field from the IDENTITY column on the SQL Server table
+			If _dataRowState = DataRowState.Added Then
+				' The "ReturnValue" parameter exists only when InitAddParameters ran, which is the
+				' Added branch. The stored procedure's return value becomes the new SysRoleID.
+				_sysRoleID.CurrentValue = cmd.Parameters("ReturnValue").Value
+				_sysRoleID.OriginalValue = _sysRoleID.CurrentValue
+			End If
+		End Using
 		_dataRowState = DataRowState.Unchanged
 	End Sub
 

@@ -114,27 +114,28 @@ Public Class PersistentSysRoleMenuGroup
             Exit Sub
         End If
 
-        Dim cmd As New SqlCommand
-        cmd.Connection = CType(_serverConnection.ActiveConnection, SqlConnection)
-        cmd.CommandType = CommandType.StoredProcedure
-        ' Writes join the caller's active transaction, if there is one.
-        cmd.Transaction = _serverConnection.ActiveTransaction
+        Using cmd As New SqlCommand
+            cmd.Connection = CType(_serverConnection.ActiveConnection, SqlConnection)
+            cmd.CommandType = CommandType.StoredProcedure
+            ' Writes join the caller's active transaction, if there is one.
+            cmd.Transaction = _serverConnection.ActiveTransaction
 
-        If (_dataRowState = DataRowState.Added) Then
-            ' Only inserts and updates are validated. A delete needs just the two key values.
-            ValidateField()
-            cmd.CommandText = "sysrolemenugroup_Insert"
-            InitAddParameters(cmd)
-        ElseIf (_dataRowState = DataRowState.Modified) Then
-            ValidateField()
-            cmd.CommandText = "sysrolemenugroup_Update"
-            InitUpdateParameters(cmd)
-        ElseIf (_dataRowState = DataRowState.Deleted) Then
-            cmd.CommandText = "sysrolemenugroup_DeleteByDbKey"
-            InitDeleteParameters(cmd)
-        End If
+            If (_dataRowState = DataRowState.Added) Then
+                ' Only inserts and updates are validated. A delete needs just the two key values.
+                ValidateField()
+                cmd.CommandText = "sysrolemenugroup_Insert"
+                InitAddParameters(cmd)
+            ElseIf (_dataRowState = DataRowState.Modified) Then
+                ValidateField()
+                cmd.CommandText = "sysrolemenugroup_Update"
+                InitUpdateParameters(cmd)
+            ElseIf (_dataRowState = DataRowState.Deleted) Then
+                cmd.CommandText = "sysrolemenugroup_DeleteByDbKey"
+                InitDeleteParameters(cmd)
+            End If
 
-        cmd.ExecuteNonQuery()
+            cmd.ExecuteNonQuery()
+        End Using
 
         ' State resets only after ExecuteNonQuery succeeds. If it throws, the row keeps its
         ' pending state.

@@ -133,35 +133,34 @@ Public Class PersistentSysRoleMenuGroupItem
 
     End Sub
     Public Overrides Sub Update()
-        Dim cmd As SqlCommand
-
         If _dataRowState = DataRowState.Unchanged Then Exit Sub
         'Prepare command for updating database
-        cmd = New SqlCommand
-        cmd.Connection = _serverConnection.ActiveConnection
-        cmd.CommandType = CommandType.StoredProcedure
-        ' The command joins the connection's active transaction, if there is one, so it commits or
-        ' rolls back with it.
-        cmd.Transaction = _serverConnection.ActiveTransaction
+        Using cmd As New SqlCommand
+            cmd.Connection = _serverConnection.ActiveConnection
+            cmd.CommandType = CommandType.StoredProcedure
+            ' The command joins the connection's active transaction, if there is one, so it commits or
+            ' rolls back with it.
+            cmd.Transaction = _serverConnection.ActiveTransaction
 
-        If _dataRowState = DataRowState.Added Then
-            ' Validation runs before any database call. Deletes skip it and need only the key.
-            ValidateField()
-            cmd.CommandText = "sysrolemenugroupitem_Insert"
-            InitAddParameters(cmd)
-        ElseIf _dataRowState = DataRowState.Modified Then
-            ValidateField()
-            cmd.CommandText = "sysrolemenugroupitem_Update"
-            InitUpdateParameters(cmd)
-        ElseIf _dataRowState = DataRowState.Deleted Then
-            cmd.CommandText = "sysrolemenugroupitem_DeleteByDbKey"
-            InitDeleteParameters(cmd)
-        End If
+            If _dataRowState = DataRowState.Added Then
+                ' Validation runs before any database call. Deletes skip it and need only the key.
+                ValidateField()
+                cmd.CommandText = "sysrolemenugroupitem_Insert"
+                InitAddParameters(cmd)
+            ElseIf _dataRowState = DataRowState.Modified Then
+                ValidateField()
+                cmd.CommandText = "sysrolemenugroupitem_Update"
+                InitUpdateParameters(cmd)
+            ElseIf _dataRowState = DataRowState.Deleted Then
+                cmd.CommandText = "sysrolemenugroupitem_DeleteByDbKey"
+                InitDeleteParameters(cmd)
+            End If
 
-        ' The state is reset only after the command returns. If it throws, the row keeps its
-        ' pending state and Update can be retried. After a delete the row reads Unchanged, so a
-        ' second Update does nothing.
-        cmd.ExecuteNonQuery()
+            ' The state is reset only after the command returns. If it throws, the row keeps its
+            ' pending state and Update can be retried. After a delete the row reads Unchanged, so a
+            ' second Update does nothing.
+            cmd.ExecuteNonQuery()
+        End Using
         _dataRowState = DataRowState.Unchanged
         _sysRoleId.OriginalValue = _sysRoleId.CurrentValue
         _sysMenuGroupNo.OriginalValue = _sysMenuGroupNo.CurrentValue

@@ -540,42 +540,43 @@ Public Class PersistentSysUser
 			Return
 		End If
 
-		Dim commandPersistentSysUser As SqlCommand = New SqlCommand()
+		Using commandPersistentSysUser As SqlCommand = New SqlCommand()
 
-		' The command joins the connection's active transaction. SqlClient refuses to run a
-		' command without it while that connection has a local transaction open.
-		commandPersistentSysUser.Connection = _serverConnection.ActiveConnection
-		commandPersistentSysUser.CommandType = CommandType.StoredProcedure
-		commandPersistentSysUser.Transaction = _serverConnection.ActiveTransaction
+			' The command joins the connection's active transaction. SqlClient refuses to run a
+			' command without it while that connection has a local transaction open.
+			commandPersistentSysUser.Connection = _serverConnection.ActiveConnection
+			commandPersistentSysUser.CommandType = CommandType.StoredProcedure
+			commandPersistentSysUser.Transaction = _serverConnection.ActiveTransaction
 			
-		' Insert and update validate before any parameter is added. A failing check throws
-		' AvValidationException with nothing sent and the state still Added or Modified, so
-		' the caller can correct the values and call Update again. Delete skips validation
-		' because only the key is sent.
-		If _dataRowState = DataRowState.Added Then
-			ValidateField()
-			commandPersistentSysUser.CommandText = "sysuser_Insert"
-			Me.InitAddParameters(commandPersistentSysUser)
-		ElseIf _dataRowState = DataRowState.Modified Then
-			ValidateField()
-			commandPersistentSysUser.CommandText = "sysuser_Update"
-			Me.InitUpdateParameters(commandPersistentSysUser)
-		ElseIf _dataRowState = DataRowState.Deleted Then
-			commandPersistentSysUser.CommandText = "sysuser_DeleteByDbKey"
-			InitDeleteParameters(commandPersistentSysUser)
-		End If
+			' Insert and update validate before any parameter is added. A failing check throws
+			' AvValidationException with nothing sent and the state still Added or Modified, so
+			' the caller can correct the values and call Update again. Delete skips validation
+			' because only the key is sent.
+			If _dataRowState = DataRowState.Added Then
+				ValidateField()
+				commandPersistentSysUser.CommandText = "sysuser_Insert"
+				Me.InitAddParameters(commandPersistentSysUser)
+			ElseIf _dataRowState = DataRowState.Modified Then
+				ValidateField()
+				commandPersistentSysUser.CommandText = "sysuser_Update"
+				Me.InitUpdateParameters(commandPersistentSysUser)
+			ElseIf _dataRowState = DataRowState.Deleted Then
+				commandPersistentSysUser.CommandText = "sysuser_DeleteByDbKey"
+				InitDeleteParameters(commandPersistentSysUser)
+			End If
 
-		' If this throws, the state reset below is skipped, so a later Update repeats the same
-		' insert, update or delete.
-		commandPersistentSysUser.ExecuteNonQuery()
+			' If this throws, the state reset below is skipped, so a later Update repeats the same
+			' insert, update or delete.
+			commandPersistentSysUser.ExecuteNonQuery()
 
-		If _dataRowState = DataRowState.Added Then
-			' The insert procedure's RETURN value becomes the new key. OriginalValue is set
-			' too, so the key is not seen as changed afterwards. Other fields keep the
-			' OriginalValue they had before the save.
-			_sysUserId.CurrentValue = commandPersistentSysUser.Parameters("ReturnValue").Value
-			_sysUserId.OriginalValue = _sysUserId.CurrentValue
-		End If
+			If _dataRowState = DataRowState.Added Then
+				' The insert procedure's RETURN value becomes the new key. OriginalValue is set
+				' too, so the key is not seen as changed afterwards. Other fields keep the
+				' OriginalValue they had before the save.
+				_sysUserId.CurrentValue = commandPersistentSysUser.Parameters("ReturnValue").Value
+				_sysUserId.OriginalValue = _sysUserId.CurrentValue
+			End If
+		End Using
 
 		' Resetting to Unchanged makes a second Update call do nothing until a setter or
 		' delete changes the state again.

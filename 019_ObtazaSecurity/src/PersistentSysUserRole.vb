@@ -181,26 +181,26 @@ Public Class PersistentSysUserRole
             Return
         End If
         
-        Dim cmd As SqlClient.SqlCommand
-        cmd = New SqlClient.SqlCommand
-        cmd.Connection  = DirectCast(_serverConnection.ActiveConnection, SqlClient.SqlConnection)
-        cmd.CommandType = CommandType.StoredProcedure
-        ' Using the active transaction makes this write commit or roll back together with that
-        ' transaction.
-        cmd.Transaction = _serverConnection.ActiveTransaction
-        If _dataRowState = DataRowState.Added Then
-            ValidateField
-            cmd.CommandText = "sysuserrole_Insert"
-            InitAddParameters(cmd)
-        Else If _dataRowState = DataRowState.Modified Then
-            ValidateField
-            cmd.CommandText = "sysuserrole_Update"
-            InitUpdateParameters(cmd)
-        Else If _dataRowState = DataRowState.Deleted Then
-            cmd.CommandText = "sysuserrole_DeleteByDbKey"
-            InitDeleteParameters(cmd)
-        End If
-        cmd.ExecuteNonQuery
+        Using cmd As New SqlClient.SqlCommand
+            cmd.Connection  = DirectCast(_serverConnection.ActiveConnection, SqlClient.SqlConnection)
+            cmd.CommandType = CommandType.StoredProcedure
+            ' Using the active transaction makes this write commit or roll back together with that
+            ' transaction.
+            cmd.Transaction = _serverConnection.ActiveTransaction
+            If _dataRowState = DataRowState.Added Then
+                ValidateField
+                cmd.CommandText = "sysuserrole_Insert"
+                InitAddParameters(cmd)
+            Else If _dataRowState = DataRowState.Modified Then
+                ValidateField
+                cmd.CommandText = "sysuserrole_Update"
+                InitUpdateParameters(cmd)
+            Else If _dataRowState = DataRowState.Deleted Then
+                cmd.CommandText = "sysuserrole_DeleteByDbKey"
+                InitDeleteParameters(cmd)
+            End If
+            cmd.ExecuteNonQuery
+        End Using
         _dataRowState = DataRowState.Unchanged
         _sysUserID.OriginalValue = _sysUserID.CurrentValue
         _sysRoleID.OriginalValue = _sysRoleID.CurrentValue

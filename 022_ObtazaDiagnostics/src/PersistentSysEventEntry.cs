@@ -75,15 +75,17 @@ namespace Obtaza.Diagnostics
 		{
 			if (_dataRowState != DataRowState.Added) return;
 
-			SqlCommand cmd = new SqlCommand("sysevententry_Insert", _serverConnection.ActiveConnection, _serverConnection.ActiveTransaction);
-			cmd.CommandType = CommandType.StoredProcedure;
-			foreach (DataField field in _fields)
+			using (SqlCommand cmd = new SqlCommand("sysevententry_Insert", _serverConnection.ActiveConnection, _serverConnection.ActiveTransaction))
 			{
-				cmd.Parameters.AddWithValue(field.FieldName, field.CurrentValue ?? DBNull.Value);
+				cmd.CommandType = CommandType.StoredProcedure;
+				foreach (DataField field in _fields)
+				{
+					cmd.Parameters.AddWithValue(field.FieldName, field.CurrentValue ?? DBNull.Value);
+				}
+				// A null picture has no type to infer from, so the column type is given.
+				cmd.Parameters[FIELD_SCREENSTATE].SqlDbType = SqlDbType.Image;
+				cmd.ExecuteNonQuery();
 			}
-			// A null picture has no type to infer from, so the column type is given.
-			cmd.Parameters[FIELD_SCREENSTATE].SqlDbType = SqlDbType.Image;
-			cmd.ExecuteNonQuery();
 
 			_dataRowState = DataRowState.Unchanged;
 		}

@@ -147,35 +147,37 @@ namespace Obtaza.PrideLia.PersistentObjects
             // Nothing to save when Unchanged. Added and Modified rows are validated before their
             // SQL is built; deleted rows are not validated.
             if (_dataRowState == DataRowState.Unchanged) return;
-            OleDbCommand cmd = new OleDbCommand();
-            cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-            cmd.CommandType = System.Data.CommandType.Text;
-            cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
-            if (_dataRowState == DataRowState.Added)
+            using (OleDbCommand cmd = new OleDbCommand())
             {
-                ValidateField();
-                InitInsertCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Modified)
-            {
-                ValidateField();
-                InitUpdateCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Deleted)
-            {
-                InitDeleteCommand(cmd);
-            }
+                cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+                cmd.CommandType = System.Data.CommandType.Text;
+                cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
+                if (_dataRowState == DataRowState.Added)
+                {
+                    ValidateField();
+                    InitInsertCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Modified)
+                {
+                    ValidateField();
+                    InitUpdateCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Deleted)
+                {
+                    InitDeleteCommand(cmd);
+                }
 
-            // execute command
-            cmd.ExecuteNonQuery();
-            //# retrieve the IDENTITY value of the Auto Number field
-            if (_dataRowState == DataRowState.Added)
-            {
-                // The new identity is read on the same connection and transaction right after the
-                // insert. Running any other insert in between would change the value @@IDENTITY
-                // returns.
-                cmd.CommandText = "SELECT @@IDENTITY;";
-                _loginID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                // execute command
+                cmd.ExecuteNonQuery();
+                //# retrieve the IDENTITY value of the Auto Number field
+                if (_dataRowState == DataRowState.Added)
+                {
+                    // The new identity is read on the same connection and transaction right after the
+                    // insert. Running any other insert in between would change the value @@IDENTITY
+                    // returns.
+                    cmd.CommandText = "SELECT @@IDENTITY;";
+                    _loginID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                }
             }
             
             // Resetting the state makes a second Update a no-op.

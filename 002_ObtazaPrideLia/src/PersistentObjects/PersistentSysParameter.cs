@@ -404,43 +404,45 @@ namespace Obtaza.PrideLia.PersistentObjects
 				return;
 			}
 
-			OleDbCommand cmd = new OleDbCommand();
-			// The command joins the connection and transaction already open on the server
-			// connection, so the write commits or rolls back with the rest of that unit of work.
-			cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-			cmd.CommandType = CommandType.Text;
-			cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
-			switch(_dataRowState)
+			using (OleDbCommand cmd = new OleDbCommand())
 			{
-				case DataRowState.Added:
-					// Validation comes before the statement is built, so an invalid record throws
-					// and no SQL is executed.
-					ValidateField();
-					InitInsertCommand(cmd);
-					break;
-				case DataRowState.Modified:
-					ValidateField();
-					InitUpdateCommand(cmd);
-					break;
-				// Deletion skips validation, so a record with a blank login name can still be
-				// removed.
-				case DataRowState.Deleted:
-					InitDeleteCommand(cmd);
-					break;
-			}
-			// A state other than Added, Modified or Deleted leaves the command text empty when it
-			// is executed.
-			cmd.ExecuteNonQuery();
+				// The command joins the connection and transaction already open on the server
+				// connection, so the write commits or rolls back with the rest of that unit of work.
+				cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+				cmd.CommandType = CommandType.Text;
+				cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
+				switch(_dataRowState)
+				{
+					case DataRowState.Added:
+						// Validation comes before the statement is built, so an invalid record throws
+						// and no SQL is executed.
+						ValidateField();
+						InitInsertCommand(cmd);
+						break;
+					case DataRowState.Modified:
+						ValidateField();
+						InitUpdateCommand(cmd);
+						break;
+					// Deletion skips validation, so a record with a blank login name can still be
+					// removed.
+					case DataRowState.Deleted:
+						InitDeleteCommand(cmd);
+						break;
+				}
+				// A state other than Added, Modified or Deleted leaves the command text empty when it
+				// is executed.
+				cmd.ExecuteNonQuery();
 
-			/*	We should only call this SELECT @@IDENTITY; for new records...	*/
-			if(_dataRowState == DataRowState.Added)
-			{
-				// Reuses the same command, connection and transaction so the identity read back
-				// belongs to the row just inserted.
-				cmd.CommandText = "SELECT @@IDENTITY;";
-				// The identity is stored as a string, while the ParameterID getter converts it
-				// back with Convert.ToInt32, so a value such as "7" reads as 7.
-				_parameterID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+				/*	We should only call this SELECT @@IDENTITY; for new records...	*/
+				if(_dataRowState == DataRowState.Added)
+				{
+					// Reuses the same command, connection and transaction so the identity read back
+					// belongs to the row just inserted.
+					cmd.CommandText = "SELECT @@IDENTITY;";
+					// The identity is stored as a string, while the ParameterID getter converts it
+					// back with Convert.ToInt32, so a value such as "7" reads as 7.
+					_parameterID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+				}
 			}
 
 			/*	Always return to Unchanged no matter what type of Update prevails at the moment...	*/

@@ -336,41 +336,43 @@ namespace Obtaza.PrideLia.PersistentObjects
             if (_dataRowState==DataRowState.Unchanged)
                 return;
 
-            OleDbCommand cmd = new OleDbCommand();
-            // Commands run on the shared connection and inside its active transaction, so this
-            // write commits or rolls back together with the caller's other work.
-            cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-            cmd.CommandType = CommandType.Text;
-            cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;            
-
-            // Rows in the Unchanged state returned early above. Any other state that matches none
-            // of these branches leaves CommandText empty before execution.
-            if (_dataRowState==DataRowState.Added)
+            using (OleDbCommand cmd = new OleDbCommand())
             {
-                ValidateField();
-                InitInsertCommand(cmd);
-            }
-            else if(_dataRowState==DataRowState.Modified)
-            {
-                ValidateField();
-                InitUpdateCommand(cmd);
-            }
-            else if (_dataRowState==DataRowState.Deleted)
-                InitDeleteCommand(cmd);
+                // Commands run on the shared connection and inside its active transaction, so this
+                // write commits or rolls back together with the caller's other work.
+                cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+                cmd.CommandType = CommandType.Text;
+                cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;            
 
-            cmd.ExecuteNonQuery();
+                // Rows in the Unchanged state returned early above. Any other state that matches none
+                // of these branches leaves CommandText empty before execution.
+                if (_dataRowState==DataRowState.Added)
+                {
+                    ValidateField();
+                    InitInsertCommand(cmd);
+                }
+                else if(_dataRowState==DataRowState.Modified)
+                {
+                    ValidateField();
+                    InitUpdateCommand(cmd);
+                }
+                else if (_dataRowState==DataRowState.Deleted)
+                    InitDeleteCommand(cmd);
+
+                cmd.ExecuteNonQuery();
 
 
-	        // set the primary key if the object was newly added
-            if (_dataRowState==DataRowState.Added)
-            {	
-                // The identity is read back on the same command, connection and transaction as the
-                // INSERT, so the new ShopID is taken from the row just inserted. Changing the
-                // order or the connection here would change which identity is read.
-                cmd.CommandText = "SELECT @@IDENTITY;";	
-                // The identity arrives as a string. The ShopID getter converts it back to an
-                // Int32, so "17" reads as 17.
-                _shopID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);		
+		        // set the primary key if the object was newly added
+                if (_dataRowState==DataRowState.Added)
+                {	
+                    // The identity is read back on the same command, connection and transaction as the
+                    // INSERT, so the new ShopID is taken from the row just inserted. Changing the
+                    // order or the connection here would change which identity is read.
+                    cmd.CommandText = "SELECT @@IDENTITY;";	
+                    // The identity arrives as a string. The ShopID getter converts it back to an
+                    // Int32, so "17" reads as 17.
+                    _shopID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);		
+                }
             }
 
             // The row state is reset only after the statement has run. If ExecuteNonQuery throws,

@@ -139,37 +139,39 @@ namespace Obtaza.PrideLia.PersistentObjects
 				return;
 
 			// prepare SQL command Insert, Update, or Delete
-			OleDbCommand cmd = new OleDbCommand();
-			cmd.Connection = (System.Data.OleDb.OleDbConnection)_serverConnection.ActiveConnection;
-			cmd.CommandType = CommandType.Text;
-			cmd.Transaction = (System.Data.OleDb.OleDbTransaction)_serverConnection.ActiveTransaction;
-			if(_dataRowState == DataRowState.Added)
+			using (OleDbCommand cmd = new OleDbCommand())
 			{
-				ValidateField();
-				InitInsertCommand(cmd);
-			}
-			else if(_dataRowState == DataRowState.Modified)
-			{
-				ValidateField();
-				InitUpdateCommand(cmd);
-			}
-			else if(_dataRowState == DataRowState.Deleted)
-			{
-				InitDeleteCommand(cmd);
-			}
-			// The command runs on the active connection and transaction of the server connection,
-			// so a failed statement falls under that transaction.
-			cmd.ExecuteNonQuery();
+				cmd.Connection = (System.Data.OleDb.OleDbConnection)_serverConnection.ActiveConnection;
+				cmd.CommandType = CommandType.Text;
+				cmd.Transaction = (System.Data.OleDb.OleDbTransaction)_serverConnection.ActiveTransaction;
+				if(_dataRowState == DataRowState.Added)
+				{
+					ValidateField();
+					InitInsertCommand(cmd);
+				}
+				else if(_dataRowState == DataRowState.Modified)
+				{
+					ValidateField();
+					InitUpdateCommand(cmd);
+				}
+				else if(_dataRowState == DataRowState.Deleted)
+				{
+					InitDeleteCommand(cmd);
+				}
+				// The command runs on the active connection and transaction of the server connection,
+				// so a failed statement falls under that transaction.
+				cmd.ExecuteNonQuery();
 
-			// Retrieve the newly assigned key if new row was just inserted
-			if(_dataRowState == DataRowState.Added)
-			{
-			   // The same command object is reused on the same connection, so @@IDENTITY returns
-			   // the key created by the insert just above.
-			   cmd.CommandText = "SELECT @@IDENTITY;";
-			   // The key is stored as a string here; the UILabelID getter converts it back to an
-			   // integer.
-			   this._uILabelID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+				// Retrieve the newly assigned key if new row was just inserted
+				if(_dataRowState == DataRowState.Added)
+				{
+				   // The same command object is reused on the same connection, so @@IDENTITY returns
+				   // the key created by the insert just above.
+				   cmd.CommandText = "SELECT @@IDENTITY;";
+				   // The key is stored as a string here; the UILabelID getter converts it back to an
+				   // integer.
+				   this._uILabelID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+				}
 			}
 		
 			// reset the data row state

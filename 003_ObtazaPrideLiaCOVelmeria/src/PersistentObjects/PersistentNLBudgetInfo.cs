@@ -350,29 +350,30 @@ namespace Obtaza.PrideLia.COVelmeria.PersistentObjects {
     public override void Update() {
       if (_dataRowState == DataRowState.Unchanged)
         return;
-      OleDbCommand cmd = new OleDbCommand();
-      cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-      cmd.CommandType = CommandType.Text;
-      cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
-      if (_dataRowState == DataRowState.Added) {
-        ValidateField();
-        InitInsertCommand(cmd);
-      }
-      else if (_dataRowState == DataRowState.Modified) {
-        ValidateField();
-        InitUpdateCommand(cmd);
-      }
-      else if (_dataRowState == DataRowState.Deleted) {
-        InitDeleteCommand(cmd);
-      }
-      cmd.ExecuteNonQuery();
-      // find the new ID.
-      if (_dataRowState == DataRowState.Added) {
-        cmd.Parameters.Clear();
-        cmd.CommandText = "SELECT @@IDENTITY;";
-        // The key is stored in the form ExecuteScalarAsString returns it. BudgetInfoID converts it
-        // back to int when read, so a returned "42" reads as 42.
-        _budgetInfoID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+      using (OleDbCommand cmd = new OleDbCommand()) {
+        cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+        cmd.CommandType = CommandType.Text;
+        cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
+        if (_dataRowState == DataRowState.Added) {
+          ValidateField();
+          InitInsertCommand(cmd);
+        }
+        else if (_dataRowState == DataRowState.Modified) {
+          ValidateField();
+          InitUpdateCommand(cmd);
+        }
+        else if (_dataRowState == DataRowState.Deleted) {
+          InitDeleteCommand(cmd);
+        }
+        cmd.ExecuteNonQuery();
+        // find the new ID.
+        if (_dataRowState == DataRowState.Added) {
+          cmd.Parameters.Clear();
+          cmd.CommandText = "SELECT @@IDENTITY;";
+          // The key is stored in the form ExecuteScalarAsString returns it. BudgetInfoID converts it
+          // back to int when read, so a returned "42" reads as 42.
+          _budgetInfoID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+        }
       }
       // Resetting to Unchanged means a second Update call with no new changes does nothing. A
       // deleted record also ends up Unchanged, so calling Update again does not repeat the delete.

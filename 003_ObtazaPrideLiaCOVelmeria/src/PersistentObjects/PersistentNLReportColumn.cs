@@ -246,42 +246,44 @@ namespace Obtaza.PrideLia.COVelmeria.PersistentObjects
             // again without edits sends nothing to the database.
             if (_dataRowState == DataRowState.Unchanged) return;
 
-            OleDbCommand cmd = new OleDbCommand();
-            cmd.Connection = (OleDbConnection) _serverConnection.ActiveConnection;
-            cmd.CommandType = CommandType.Text;
-            cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
-
-            // Validation runs only for inserts and updates; a delete goes through with whatever
-            // values the fields hold.
-            if (_dataRowState == DataRowState.Added)
+            using (OleDbCommand cmd = new OleDbCommand())
             {
-                ValidateField();
-                this.InitInsertCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Modified)
-            {
-                ValidateField();
-                this.InitUpdateCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Deleted)
-            {
-                this.InitDeleteCommand(cmd);
-            }
+                cmd.Connection = (OleDbConnection) _serverConnection.ActiveConnection;
+                cmd.CommandType = CommandType.Text;
+                cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
 
-            cmd.ExecuteNonQuery();
+                // Validation runs only for inserts and updates; a delete goes through with whatever
+                // values the fields hold.
+                if (_dataRowState == DataRowState.Added)
+                {
+                    ValidateField();
+                    this.InitInsertCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Modified)
+                {
+                    ValidateField();
+                    this.InitUpdateCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Deleted)
+                {
+                    this.InitDeleteCommand(cmd);
+                }
 
-            if (_dataRowState == DataRowState.Added)
-    {
-        cmd.Parameters.Clear();
-        // The new key is read back on the same command so it runs on the same connection and
-        // transaction as the INSERT; reusing the command requires clearing the nine insert
-        // parameters first.
-        cmd.CommandText = "SELECT @@IDENTITY;";
-        // The identity comes back as a string from ExecuteScalarAsString, so CurrentValue holds a
-        // string after an insert; the ReportColumnID getter still works because Convert.ToInt32
-        // parses it.
-        _reportColumnID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
-    }
+                cmd.ExecuteNonQuery();
+
+                if (_dataRowState == DataRowState.Added)
+        {
+            cmd.Parameters.Clear();
+            // The new key is read back on the same command so it runs on the same connection and
+            // transaction as the INSERT; reusing the command requires clearing the nine insert
+            // parameters first.
+            cmd.CommandText = "SELECT @@IDENTITY;";
+            // The identity comes back as a string from ExecuteScalarAsString, so CurrentValue holds a
+            // string after an insert; the ReportColumnID getter still works because Convert.ToInt32
+            // parses it.
+            _reportColumnID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+        }
+            }
 
             // The state is reset only after ExecuteNonQuery returns; if the command or validation
             // throws, the object keeps its pending state and can be retried.

@@ -265,41 +265,43 @@ namespace Obtaza.PrideLia.COVelmeria.PersistentObjects
             // Only Added, Modified and Deleted rows reach the database. An object that has been
             // loaded and not changed since costs no round trip.
             if(_dataRowState==DataRowState.Unchanged)return; // exit if nothing has changed
-            OleDbCommand cmd = new OleDbCommand();
-            // The command uses the shared connection and transaction. This keeps the insert and
-            // the identity read that follows in the same session and the same unit of work.
-            cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-            cmd.CommandType = CommandType.Text;
-            cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
+            using (OleDbCommand cmd = new OleDbCommand())
+            {
+                // The command uses the shared connection and transaction. This keeps the insert and
+                // the identity read that follows in the same session and the same unit of work.
+                cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+                cmd.CommandType = CommandType.Text;
+                cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
 			
-            if(_dataRowState==DataRowState.Added) 
-            {
-                // Validation runs before the SQL is built. An invalid row therefore throws
-                // AvValidationException before anything is sent to the database.
-                ValidateField();
-                InitInsertCommand(cmd);
-            }
-            else if(_dataRowState==DataRowState.Modified)
-            {
-                ValidateField();
-                InitUpdateCommand(cmd);
-            }
-            else if(_dataRowState==DataRowState.Deleted)
-            {
-                // Deletes skip validation, because only the key is used to find the row.
-                InitDeleteCommand(cmd);
-            }
-            cmd.ExecuteNonQuery();
-            // The command object is reused here on purpose. SELECT @@IDENTITY is only meaningful
-            // on the connection that ran the INSERT.
-            if (_dataRowState == DataRowState.Added)
-            {
-                // retrieve & assign PK for subsequent UPDATE operations
-                cmd.CommandText = "SELECT @@IDENTITY;";
-                // The key is stored as the string the scalar call returns. The ReportGroupID
-                // getter turns it back into an int through Convert.ToInt32, so later UPDATE and
-                // DELETE statements address the new row.
-                _reportGroupID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                if(_dataRowState==DataRowState.Added) 
+                {
+                    // Validation runs before the SQL is built. An invalid row therefore throws
+                    // AvValidationException before anything is sent to the database.
+                    ValidateField();
+                    InitInsertCommand(cmd);
+                }
+                else if(_dataRowState==DataRowState.Modified)
+                {
+                    ValidateField();
+                    InitUpdateCommand(cmd);
+                }
+                else if(_dataRowState==DataRowState.Deleted)
+                {
+                    // Deletes skip validation, because only the key is used to find the row.
+                    InitDeleteCommand(cmd);
+                }
+                cmd.ExecuteNonQuery();
+                // The command object is reused here on purpose. SELECT @@IDENTITY is only meaningful
+                // on the connection that ran the INSERT.
+                if (_dataRowState == DataRowState.Added)
+                {
+                    // retrieve & assign PK for subsequent UPDATE operations
+                    cmd.CommandText = "SELECT @@IDENTITY;";
+                    // The key is stored as the string the scalar call returns. The ReportGroupID
+                    // getter turns it back into an int through Convert.ToInt32, so later UPDATE and
+                    // DELETE statements address the new row.
+                    _reportGroupID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                }
             }
             // The state is reset only after the statements succeed. If ExecuteNonQuery throws, the
             // row keeps its Added, Modified or Deleted state and can be saved again.

@@ -354,42 +354,44 @@ namespace Obtaza.PrideLia.COVelmeria.PersistentObjects
 				return;
 			}
 
-			OleDbCommand cmd = new OleDbCommand();
-			cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection; ;
-            cmd.CommandType = System.Data.CommandType.Text;
-            cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
-
-			if (_dataRowState == System.Data.DataRowState.Added)
-			{				
-				// Validation runs before the command is built, so an invalid row throws before
-				// anything reaches the database. Deletes skip validation.
-				ValidateField();
-				InitInsertCommand(cmd);
-			}
-			else if (_dataRowState == System.Data.DataRowState.Modified)
+			using (OleDbCommand cmd = new OleDbCommand())
 			{
-				ValidateField();
-				InitUpdateCommand(cmd);
-			}
-			else if (_dataRowState == System.Data.DataRowState.Deleted)
-			{	
-				InitDeleteCommand(cmd);
-			}
+				cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection; ;
+                cmd.CommandType = System.Data.CommandType.Text;
+                cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
 
-			// Any other row state reaches here with no CommandText set.
-			cmd.ExecuteNonQuery();
+				if (_dataRowState == System.Data.DataRowState.Added)
+				{				
+					// Validation runs before the command is built, so an invalid row throws before
+					// anything reaches the database. Deletes skip validation.
+					ValidateField();
+					InitInsertCommand(cmd);
+				}
+				else if (_dataRowState == System.Data.DataRowState.Modified)
+				{
+					ValidateField();
+					InitUpdateCommand(cmd);
+				}
+				else if (_dataRowState == System.Data.DataRowState.Deleted)
+				{	
+					InitDeleteCommand(cmd);
+				}
 
-			if (_dataRowState == System.Data.DataRowState.Added)
-			{				
-				// The insert parameters are cleared first. Otherwise they would be sent along with
-				// the identity query.
-				cmd.Parameters.Clear();
-				// Reads the identity the insert just generated on this same connection. It has to
-				// run before anything else inserts on the connection.
-				cmd.CommandText = "SELECT @@IDENTITY;";
-				// The new identity is stored as a string. The ReportGroupItemID getter converts it
-				// back to an int.
-				_reportGroupItemID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+				// Any other row state reaches here with no CommandText set.
+				cmd.ExecuteNonQuery();
+
+				if (_dataRowState == System.Data.DataRowState.Added)
+				{				
+					// The insert parameters are cleared first. Otherwise they would be sent along with
+					// the identity query.
+					cmd.Parameters.Clear();
+					// Reads the identity the insert just generated on this same connection. It has to
+					// run before anything else inserts on the connection.
+					cmd.CommandText = "SELECT @@IDENTITY;";
+					// The new identity is stored as a string. The ReportGroupItemID getter converts it
+					// back to an int.
+					_reportGroupItemID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+				}
 			}
 			
 			// A successful save of any kind leaves the row Unchanged. If the command throws, the

@@ -190,36 +190,38 @@ namespace Obtaza.PrideLia.COVelmeria.PersistentObjects
 			// is touched for them.
 			if (_dataRowState == DataRowState.Unchanged) return;
 		
-			OleDbCommand cmd = new OleDbCommand();
-			cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-			cmd.CommandType = CommandType.Text;
-			cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
+			using (OleDbCommand cmd = new OleDbCommand())
+			{
+				cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+				cmd.CommandType = CommandType.Text;
+				cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
 			
-			if (_dataRowState == DataRowState.Added)
-			{
-				// Only inserts and updates are validated. A delete needs only the key, so a record
-				// whose codes are empty can still be deleted.
-				this.ValidateField();
-				this.InitInsertCommand(cmd);
-			}
-			else if (_dataRowState == DataRowState.Modified)
-			{
-				this.ValidateField();
-				this.InitUpdateCommand(cmd);	
-			}
-			else if (_dataRowState == DataRowState.Deleted)
-				this.InitDeleteCommand(cmd);
+				if (_dataRowState == DataRowState.Added)
+				{
+					// Only inserts and updates are validated. A delete needs only the key, so a record
+					// whose codes are empty can still be deleted.
+					this.ValidateField();
+					this.InitInsertCommand(cmd);
+				}
+				else if (_dataRowState == DataRowState.Modified)
+				{
+					this.ValidateField();
+					this.InitUpdateCommand(cmd);	
+				}
+				else if (_dataRowState == DataRowState.Deleted)
+					this.InitDeleteCommand(cmd);
 
-			cmd.ExecuteNonQuery();
+				cmd.ExecuteNonQuery();
 			
-			if (_dataRowState == DataRowState.Added)
-			{
-				string sqlstmt = "SELECT @@IDENTITY;";
-				cmd.CommandText = sqlstmt;
-				// The new key is read back with SELECT @@IDENTITY on the same command, so it runs
-				// on the same connection and transaction as the insert. The value arrives as a
-				// string, and the ReportGroupItemRangeID getter turns it back into an int.
-				_reportGroupItemRangeID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+				if (_dataRowState == DataRowState.Added)
+				{
+					string sqlstmt = "SELECT @@IDENTITY;";
+					cmd.CommandText = sqlstmt;
+					// The new key is read back with SELECT @@IDENTITY on the same command, so it runs
+					// on the same connection and transaction as the insert. The value arrives as a
+					// string, and the ReportGroupItemRangeID getter turns it back into an int.
+					_reportGroupItemRangeID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+				}
 			}
 		
 			// Reset after every executed action, including a delete, so calling Update again does

@@ -268,36 +268,38 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
 			// save this object only 
 			if (_dataRowState==DataRowState.Unchanged) return;
 
-			OleDbCommand cmd=new OleDbCommand();
-			cmd.Connection=(OleDbConnection)_serverConnection.ActiveConnection;
-			cmd.CommandType=System.Data.CommandType.Text;
-			cmd.Transaction=(OleDbTransaction)_serverConnection.ActiveTransaction;
+			using (OleDbCommand cmd=new OleDbCommand())
+			{
+				cmd.Connection=(OleDbConnection)_serverConnection.ActiveConnection;
+				cmd.CommandType=System.Data.CommandType.Text;
+				cmd.Transaction=(OleDbTransaction)_serverConnection.ActiveTransaction;
 
-			if (_dataRowState==DataRowState.Added)
-			{
-				// Validation runs before the insert and update commands are built, so a failing
-				// field throws before any SQL is sent; a delete is never validated.
-				ValidateField();
-				InitInsertCommand(cmd);
-			}
-			else if (_dataRowState==DataRowState.Modified)
-			{
-				ValidateField();
-				InitUpdateCommand(cmd);
-			}
-			else if (_dataRowState==DataRowState.Deleted)
-			{
-				InitDeleteCommand(cmd);
-			}
-			// Any other row state, such as Detached, reaches this call with no command text set.
-			cmd.ExecuteNonQuery();
-			if (_dataRowState==DataRowState.Added)
-			{
-				cmd.CommandText="SELECT @@IDENTITY;";
-				// After an insert, the identity generated for the new row is read back on the same
-				// command, so the same connection and transaction, and stored as the ParameterID;
-				// the scalar comes back as a string, so the getter converts it back to an integer.
-				_parameterID.CurrentValue=_serverConnection.ExecuteScalarAsString(cmd);
+				if (_dataRowState==DataRowState.Added)
+				{
+					// Validation runs before the insert and update commands are built, so a failing
+					// field throws before any SQL is sent; a delete is never validated.
+					ValidateField();
+					InitInsertCommand(cmd);
+				}
+				else if (_dataRowState==DataRowState.Modified)
+				{
+					ValidateField();
+					InitUpdateCommand(cmd);
+				}
+				else if (_dataRowState==DataRowState.Deleted)
+				{
+					InitDeleteCommand(cmd);
+				}
+				// Any other row state, such as Detached, reaches this call with no command text set.
+				cmd.ExecuteNonQuery();
+				if (_dataRowState==DataRowState.Added)
+				{
+					cmd.CommandText="SELECT @@IDENTITY;";
+					// After an insert, the identity generated for the new row is read back on the same
+					// command, so the same connection and transaction, and stored as the ParameterID;
+					// the scalar comes back as a string, so the getter converts it back to an integer.
+					_parameterID.CurrentValue=_serverConnection.ExecuteScalarAsString(cmd);
+				}
 			}
 			// Every path ends as Unchanged, so a second Update call does nothing until a setter or
 			// the row state marks the record again; a deleted record is not kept as deleted.

@@ -309,38 +309,40 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
             if (_dataRowState == DataRowState.Unchanged)
                 return;
 
-            OleDbCommand cmd = new OleDbCommand();
-            cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-            cmd.CommandType = CommandType.Text;
-            cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
-            // Added and Modified rows are validated before any SQL is built, so a failed check
-            // throws before the command runs and the row state stays as it was.
-            if (_dataRowState == DataRowState.Added)
+            using (OleDbCommand cmd = new OleDbCommand())
             {
-                ValidateField();
-                InitInsertCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Modified)
-            {
-                ValidateField();
-                InitUpdateCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Deleted)
-                InitDeleteCommand(cmd);
+                cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+                cmd.CommandType = CommandType.Text;
+                cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
+                // Added and Modified rows are validated before any SQL is built, so a failed check
+                // throws before the command runs and the row state stays as it was.
+                if (_dataRowState == DataRowState.Added)
+                {
+                    ValidateField();
+                    InitInsertCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Modified)
+                {
+                    ValidateField();
+                    InitUpdateCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Deleted)
+                    InitDeleteCommand(cmd);
 
-            // A row in any other state (for example Detached) reaches this point with no command
-            // text set, so only Added, Modified and Deleted are expected here.
-            cmd.ExecuteNonQuery();
+                // A row in any other state (for example Detached) reaches this point with no command
+                // text set, so only Added, Modified and Deleted are expected here.
+                cmd.ExecuteNonQuery();
 
-            if (_dataRowState == DataRowState.Added)
-            {
-                // This reuses the same command, connection and transaction as the insert, so the
-                // identity read back belongs to this session's last insert. Running anything in
-                // between would return a different key.
-                cmd.CommandText = "SELECT @@IDENTITY;";
-                // The new key is stored as a string and is not copied to OriginalValue. The
-                // InvoiceCreditID getter converts it back to an int.
-                _invoiceCreditID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                if (_dataRowState == DataRowState.Added)
+                {
+                    // This reuses the same command, connection and transaction as the insert, so the
+                    // identity read back belongs to this session's last insert. Running anything in
+                    // between would return a different key.
+                    cmd.CommandText = "SELECT @@IDENTITY;";
+                    // The new key is stored as a string and is not copied to OriginalValue. The
+                    // InvoiceCreditID getter converts it back to an int.
+                    _invoiceCreditID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                }
             }
 
             // The state is reset only after the statement succeeds. If execution throws, the row

@@ -545,41 +545,43 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
 
 			// The command uses the shared connection's active transaction, so the write commits or
 			// rolls back together with the rest of that unit of work.
-			System.Data.OleDb.OleDbCommand cmd = new System.Data.OleDb.OleDbCommand();
-			cmd.Connection = (System.Data.OleDb.OleDbConnection )_serverConnection.ActiveConnection;
-			cmd.CommandType = System.Data.CommandType.Text;
-			cmd.Transaction = (System.Data.OleDb.OleDbTransaction)_serverConnection.ActiveTransaction;
+			using (System.Data.OleDb.OleDbCommand cmd = new System.Data.OleDb.OleDbCommand())
+			{
+				cmd.Connection = (System.Data.OleDb.OleDbConnection )_serverConnection.ActiveConnection;
+				cmd.CommandType = System.Data.CommandType.Text;
+				cmd.Transaction = (System.Data.OleDb.OleDbTransaction)_serverConnection.ActiveTransaction;
 
-			if (_dataRowState == System.Data.DataRowState.Added)
-			{
-				// ValidateField throws before any SQL is built. An invalid row leaves the database
-				// and the row state untouched.
-				ValidateField();
-				InitInsertCommand(cmd);
-			}
-			else if (_dataRowState == System.Data.DataRowState.Modified)
-			{
-				ValidateField();
-				InitUpdateCommand(cmd);
-			}
-			else if (_dataRowState == System.Data.DataRowState.Deleted)
-			{
-				InitDeleteCommand(cmd);
-			}
+				if (_dataRowState == System.Data.DataRowState.Added)
+				{
+					// ValidateField throws before any SQL is built. An invalid row leaves the database
+					// and the row state untouched.
+					ValidateField();
+					InitInsertCommand(cmd);
+				}
+				else if (_dataRowState == System.Data.DataRowState.Modified)
+				{
+					ValidateField();
+					InitUpdateCommand(cmd);
+				}
+				else if (_dataRowState == System.Data.DataRowState.Deleted)
+				{
+					InitDeleteCommand(cmd);
+				}
 
-			// Any other state falls through with no command text set.
-			cmd.ExecuteNonQuery();
+				// Any other state falls through with no command text set.
+				cmd.ExecuteNonQuery();
 
-			// This step must come after ExecuteNonQuery and reuse the same command, so the
-			// identity is read on the same connection and transaction as the insert that produced
-			// it.
-			if (_dataRowState == System.Data.DataRowState.Added)
-			{
-				cmd.CommandText = "SELECT @@IDENTITY;";
-				// The key is stored as the string returned by the scalar call. The
-				// InvoiceCreditLineID getter converts it back with Convert.ToInt32, so a later
-				// update or delete uses the new key.
-				_invoiceCreditLineID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+				// This step must come after ExecuteNonQuery and reuse the same command, so the
+				// identity is read on the same connection and transaction as the insert that produced
+				// it.
+				if (_dataRowState == System.Data.DataRowState.Added)
+				{
+					cmd.CommandText = "SELECT @@IDENTITY;";
+					// The key is stored as the string returned by the scalar call. The
+					// InvoiceCreditLineID getter converts it back with Convert.ToInt32, so a later
+					// update or delete uses the new key.
+					_invoiceCreditLineID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+				}
 			}
 
 			// State is reset only after the statement succeeds. If ExecuteNonQuery throws, the row

@@ -344,42 +344,44 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
             if (_dataRowState == DataRowState.Unchanged)
                 return;
 
-            OleDbCommand cmd = new OleDbCommand();
-            // The command joins the connection's active transaction, if any, so the write commits
-            // or rolls back with it.
-            cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-            cmd.CommandType = CommandType.Text;
-            cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
+            using (OleDbCommand cmd = new OleDbCommand())
+            {
+                // The command joins the connection's active transaction, if any, so the write commits
+                // or rolls back with it.
+                cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+                cmd.CommandType = CommandType.Text;
+                cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
 
-            if (_dataRowState == System.Data.DataRowState.Added)
-            {
-                // Validation runs before the statement is built; a failure throws and leaves the
-                // row state untouched.
-                ValidateField();
-                InitInsertCommand(cmd);
-            }
-            else if (_dataRowState == System.Data.DataRowState.Modified)
-            {
-                ValidateField();
-                InitUpdateCommand(cmd);
-            }
-            else if (_dataRowState == System.Data.DataRowState.Deleted)
-            {
-                // Deleted rows skip validation, since their values are not written.
-                InitDeleteCommand(cmd);
-            }
-            cmd.ExecuteNonQuery();
+                if (_dataRowState == System.Data.DataRowState.Added)
+                {
+                    // Validation runs before the statement is built; a failure throws and leaves the
+                    // row state untouched.
+                    ValidateField();
+                    InitInsertCommand(cmd);
+                }
+                else if (_dataRowState == System.Data.DataRowState.Modified)
+                {
+                    ValidateField();
+                    InitUpdateCommand(cmd);
+                }
+                else if (_dataRowState == System.Data.DataRowState.Deleted)
+                {
+                    // Deleted rows skip validation, since their values are not written.
+                    InitDeleteCommand(cmd);
+                }
+                cmd.ExecuteNonQuery();
 
-            // The state is still Added here because it is reset only afterwards; moving the reset
-            // above this would lose the new key.
-            if (_dataRowState == DataRowState.Added)
-            {
-                // @@IDENTITY returns the last identity on the connection, which can come from a
-                // trigger's insert rather than this table.
-                cmd.CommandText = "SELECT @@IDENTITY;";
-                // The key is stored as a string; the InvoiceCreditID getter converts it back with
-                // Convert.ToInt32.
-                this._invoiceCreditID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                // The state is still Added here because it is reset only afterwards; moving the reset
+                // above this would lose the new key.
+                if (_dataRowState == DataRowState.Added)
+                {
+                    // @@IDENTITY returns the last identity on the connection, which can come from a
+                    // trigger's insert rather than this table.
+                    cmd.CommandText = "SELECT @@IDENTITY;";
+                    // The key is stored as a string; the InvoiceCreditID getter converts it back with
+                    // Convert.ToInt32.
+                    this._invoiceCreditID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                }
             }
             _dataRowState = DataRowState.Unchanged;
             

@@ -221,39 +221,41 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
 				return;
 			}
 
-			OleDbCommand cmd = new OleDbCommand();
-			cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-			cmd.CommandType = CommandType.Text;
-			cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
+			using (OleDbCommand cmd = new OleDbCommand())
+			{
+				cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+				cmd.CommandType = CommandType.Text;
+				cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
 
-			// Validation runs only for insert and update; a delete of a row with empty required
-			// fields still goes through.
-			if (_dataRowState == DataRowState.Added)
-			{
-				ValidateField();
-				InitInsertCommand(cmd);
-			}
-			else if (_dataRowState == DataRowState.Modified)
-			{
-				ValidateField();
-				InitUpdateCommand(cmd);
-			}
-			else if (_dataRowState == DataRowState.Deleted)
-			{
-				InitDeleteCommand(cmd);
-			}
+				// Validation runs only for insert and update; a delete of a row with empty required
+				// fields still goes through.
+				if (_dataRowState == DataRowState.Added)
+				{
+					ValidateField();
+					InitInsertCommand(cmd);
+				}
+				else if (_dataRowState == DataRowState.Modified)
+				{
+					ValidateField();
+					InitUpdateCommand(cmd);
+				}
+				else if (_dataRowState == DataRowState.Deleted)
+				{
+					InitDeleteCommand(cmd);
+				}
 
-			cmd.ExecuteNonQuery();
+				cmd.ExecuteNonQuery();
 
-			// Reads the new key back on the same command, connection and transaction; @@IDENTITY
-			// returns the last identity made in the session, which can come from a trigger on
-			// another table.
-			if (_dataRowState == DataRowState.Added)
-			{
-				cmd.CommandText = "SELECT @@IDENTITY;";
-				// The id is stored as a string here, so ProductCategoryID relies on
-				// Convert.ToInt32 to turn it back into an int.
-				_productCategoryID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+				// Reads the new key back on the same command, connection and transaction; @@IDENTITY
+				// returns the last identity made in the session, which can come from a trigger on
+				// another table.
+				if (_dataRowState == DataRowState.Added)
+				{
+					cmd.CommandText = "SELECT @@IDENTITY;";
+					// The id is stored as a string here, so ProductCategoryID relies on
+					// Convert.ToInt32 to turn it back into an int.
+					_productCategoryID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+				}
 			}
 
 			// Reached only if the statement did not throw; on failure the row keeps its state and

@@ -510,41 +510,43 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
 			if(_dataRowState == DataRowState.Unchanged ) return;	// nothing to do
 
 			// Construct SQL statement based on the given condition
-            OleDbCommand cmd = new OleDbCommand();
-            cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-            cmd.CommandType = CommandType.Text;
-            // The command joins the connection's active transaction, so it commits or rolls back
-            // with the rest of that work.
-            cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
+            using (OleDbCommand cmd = new OleDbCommand())
+            {
+                cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+                cmd.CommandType = CommandType.Text;
+                // The command joins the connection's active transaction, so it commits or rolls back
+                // with the rest of that work.
+                cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
 
-            // Only Added and Modified rows are validated. A delete runs without checking field
-            // contents.
-            if (_dataRowState == DataRowState.Added)
-            {
-                ValidateField();
-                InitInsertCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Modified)
-            {
-                ValidateField();
-                InitUpdateCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Deleted)
-            {
-                InitDeleteCommand(cmd);
-            }
+                // Only Added and Modified rows are validated. A delete runs without checking field
+                // contents.
+                if (_dataRowState == DataRowState.Added)
+                {
+                    ValidateField();
+                    InitInsertCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Modified)
+                {
+                    ValidateField();
+                    InitUpdateCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Deleted)
+                {
+                    InitDeleteCommand(cmd);
+                }
 
-            // Execute the SQL command
-            cmd.ExecuteNonQuery();
+                // Execute the SQL command
+                cmd.ExecuteNonQuery();
 
-            // @@IDENTITY must be read on the same connection right after the INSERT, because it
-            // returns the last identity value generated on that connection.
-            if (_dataRowState == DataRowState.Added)
-            {
-                cmd.CommandText = "SELECT @@IDENTITY;";
-                // The new id is stored as the string returned by ExecuteScalarAsString. The
-                // QueryTransactionID getter converts it back to an int.
-                _queryTransactionID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                // @@IDENTITY must be read on the same connection right after the INSERT, because it
+                // returns the last identity value generated on that connection.
+                if (_dataRowState == DataRowState.Added)
+                {
+                    cmd.CommandText = "SELECT @@IDENTITY;";
+                    // The new id is stored as the string returned by ExecuteScalarAsString. The
+                    // QueryTransactionID getter converts it back to an int.
+                    _queryTransactionID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                }
             }
 			// After any successful command the row becomes Unchanged. This includes Deleted rows,
 			// which a later Update() will therefore not delete a second time.

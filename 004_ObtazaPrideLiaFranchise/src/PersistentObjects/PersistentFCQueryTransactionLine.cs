@@ -176,42 +176,44 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
 			}
 
 			// create command to execute;
-			OleDbCommand cmd = new OleDbCommand();
-			cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-			cmd.CommandType = CommandType.Text;
-			cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
-			if ( _dataRowState == DataRowState.Added )
+			using (OleDbCommand cmd = new OleDbCommand())
 			{
-				// Validation runs for inserts and updates only; a delete goes through even if
-				// required fields are empty.
-				ValidateField();
-				InitInsertCommand(cmd);
-			}
-			else if ( _dataRowState == DataRowState.Modified )
-			{
-				ValidateField();
-				InitUpdateCommand(cmd);
-			}
-			else if ( _dataRowState == DataRowState.Deleted )
-			{
-				InitDeleteCommand(cmd);
-			}
-			// Runs inside the connection's active transaction, if any, so a rollback also undoes
-			// this row.
-			cmd.ExecuteNonQuery();
-			// State is still Added here because it is reset only after this block; moving the
-			// reset above would lose the new identifier.
-			if ( _dataRowState == DataRowState.Added )
-			{
-				// The insert parameters must be cleared or they would be bound to the identity
-				// query.
-				cmd.Parameters.Clear();
-				// @@IDENTITY returns the last identity made on this connection, so it must run
-				// straight after the insert on the same connection.
-				cmd.CommandText = "SELECT @@IDENTITY;";
-				// The value comes back as a string; the QueryTransactionLineID getter converts it
-				// to an integer.
-				_queryTransactionLineID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+				cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+				cmd.CommandType = CommandType.Text;
+				cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
+				if ( _dataRowState == DataRowState.Added )
+				{
+					// Validation runs for inserts and updates only; a delete goes through even if
+					// required fields are empty.
+					ValidateField();
+					InitInsertCommand(cmd);
+				}
+				else if ( _dataRowState == DataRowState.Modified )
+				{
+					ValidateField();
+					InitUpdateCommand(cmd);
+				}
+				else if ( _dataRowState == DataRowState.Deleted )
+				{
+					InitDeleteCommand(cmd);
+				}
+				// Runs inside the connection's active transaction, if any, so a rollback also undoes
+				// this row.
+				cmd.ExecuteNonQuery();
+				// State is still Added here because it is reset only after this block; moving the
+				// reset above would lose the new identifier.
+				if ( _dataRowState == DataRowState.Added )
+				{
+					// The insert parameters must be cleared or they would be bound to the identity
+					// query.
+					cmd.Parameters.Clear();
+					// @@IDENTITY returns the last identity made on this connection, so it must run
+					// straight after the insert on the same connection.
+					cmd.CommandText = "SELECT @@IDENTITY;";
+					// The value comes back as a string; the QueryTransactionLineID getter converts it
+					// to an integer.
+					_queryTransactionLineID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+				}
 			}
 			_dataRowState = DataRowState.Unchanged;
 		}

@@ -289,39 +289,41 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
             if (_dataRowState == DataRowState.Unchanged)
                 return;
 
-            OleDbCommand cmd = new OleDbCommand();
-            cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-            cmd.CommandType = CommandType.Text;
-            // The command joins the connection's active transaction, if there is one, so the save
-            // commits or rolls back with the rest of that work.
-            cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
-
-            if (_dataRowState == DataRowState.Added)
+            using (OleDbCommand cmd = new OleDbCommand())
             {
-                // Inserts and updates are validated before any SQL is built; deletes are not
-                // validated.
-                ValidateField();
-                this.InitInsertCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Modified)
-            {
-                ValidateField();
-                this.InitUpdateCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Deleted)
-                this.InitDeleteCommand(cmd);
+                cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+                cmd.CommandType = CommandType.Text;
+                // The command joins the connection's active transaction, if there is one, so the save
+                // commits or rolls back with the rest of that work.
+                cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
 
-            cmd.ExecuteNonQuery();
+                if (_dataRowState == DataRowState.Added)
+                {
+                    // Inserts and updates are validated before any SQL is built; deletes are not
+                    // validated.
+                    ValidateField();
+                    this.InitInsertCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Modified)
+                {
+                    ValidateField();
+                    this.InitUpdateCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Deleted)
+                    this.InitDeleteCommand(cmd);
 
-            // SELECT @@IDENTITY reads the last identity value generated on this connection. It
-            // must run straight after the insert and on the same connection to return this row's
-            // new key.
-            if (_dataRowState == DataRowState.Added)
-            {
-                cmd.CommandText = "SELECT @@IDENTITY;";
-                // The key comes back as a string; the SupplierInvoiceID getter converts it to int
-                // when it is read.
-                _supplierInvoiceID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                cmd.ExecuteNonQuery();
+
+                // SELECT @@IDENTITY reads the last identity value generated on this connection. It
+                // must run straight after the insert and on the same connection to return this row's
+                // new key.
+                if (_dataRowState == DataRowState.Added)
+                {
+                    cmd.CommandText = "SELECT @@IDENTITY;";
+                    // The key comes back as a string; the SupplierInvoiceID getter converts it to int
+                    // when it is read.
+                    _supplierInvoiceID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                }
             }
             // Reaching this line means the write succeeded. If ExecuteNonQuery throws, the row
             // keeps its Added, Modified or Deleted state.

@@ -234,44 +234,46 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
             if (_dataRowState == DataRowState.Unchanged) { return; }
 
             // Updating a database row is a database command, so create the command
-            OleDbCommand cmdUpdate = new OleDbCommand();
-            // The command joins the shared connection and its current transaction, so the write
-            // commits or rolls back with the rest of that transaction.
-            cmdUpdate.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-            cmdUpdate.CommandType = CommandType.Text;
-            cmdUpdate.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
+            using (OleDbCommand cmdUpdate = new OleDbCommand())
+            {
+                // The command joins the shared connection and its current transaction, so the write
+                // commits or rolls back with the rest of that transaction.
+                cmdUpdate.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+                cmdUpdate.CommandType = CommandType.Text;
+                cmdUpdate.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
 
-            if(_dataRowState == DataRowState.Added)
-            {
-                ValidateField();
-                InitInsertCommand(cmdUpdate);
-            }
-            else if(_dataRowState == DataRowState.Modified)
-            {
-                ValidateField();
-                InitUpdateCommand(cmdUpdate);
-            }
-            else if(_dataRowState == DataRowState.Deleted)
-            {
-                // Deletes skip ValidateField, so a row can be removed even when its field values
-                // would fail validation.
-                InitDeleteCommand(cmdUpdate);
-            }
+                if(_dataRowState == DataRowState.Added)
+                {
+                    ValidateField();
+                    InitInsertCommand(cmdUpdate);
+                }
+                else if(_dataRowState == DataRowState.Modified)
+                {
+                    ValidateField();
+                    InitUpdateCommand(cmdUpdate);
+                }
+                else if(_dataRowState == DataRowState.Deleted)
+                {
+                    // Deletes skip ValidateField, so a row can be removed even when its field values
+                    // would fail validation.
+                    InitDeleteCommand(cmdUpdate);
+                }
 
-            //Execute command.
-            cmdUpdate.ExecuteNonQuery();
-            if(_dataRowState == DataRowState.Added)
-            {
-                // The insert parameters are cleared first because the identity query has no
-                // placeholders and leftover parameters would be sent with it.
-                cmdUpdate.Parameters.Clear();
-                // After an insert the same command and connection are reused to read the identity
-                // value generated for the new row, so the object carries its database key from
-                // here on.
-                cmdUpdate.CommandText = "SELECT @@IDENTITY;";
-                // The key comes back as a string here; the SupplierInvoicePostingID getter
-                // converts it with Convert.ToInt32 on each read.
-                _supplierInvoicePostingID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmdUpdate);
+                //Execute command.
+                cmdUpdate.ExecuteNonQuery();
+                if(_dataRowState == DataRowState.Added)
+                {
+                    // The insert parameters are cleared first because the identity query has no
+                    // placeholders and leftover parameters would be sent with it.
+                    cmdUpdate.Parameters.Clear();
+                    // After an insert the same command and connection are reused to read the identity
+                    // value generated for the new row, so the object carries its database key from
+                    // here on.
+                    cmdUpdate.CommandText = "SELECT @@IDENTITY;";
+                    // The key comes back as a string here; the SupplierInvoicePostingID getter
+                    // converts it with Convert.ToInt32 on each read.
+                    _supplierInvoicePostingID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmdUpdate);
+                }
             }
 
             // Every branch ends Unchanged, including Deleted, so calling Update again after a

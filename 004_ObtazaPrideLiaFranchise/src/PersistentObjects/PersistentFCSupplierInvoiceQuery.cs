@@ -360,40 +360,42 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
 			if(_dataRowState==DataRowState.Unchanged)
 				return;
 
-			System.Data.OleDb.OleDbCommand cmd = new System.Data.OleDb.OleDbCommand();
-			cmd.Connection = (System.Data.OleDb.OleDbConnection)_serverConnection.ActiveConnection;
-			cmd.CommandType = System.Data.CommandType.Text;
-			cmd.Transaction = (System.Data.OleDb.OleDbTransaction)_serverConnection.ActiveTransaction;
-			// Only inserts and updates are validated; a delete goes ahead whatever the field
-			// values are.
-			if(_dataRowState==DataRowState.Added)
+			using (System.Data.OleDb.OleDbCommand cmd = new System.Data.OleDb.OleDbCommand())
 			{
-				ValidateField();
-				InitInsertCommand(cmd);
-			}
-			else if(_dataRowState==DataRowState.Modified)
-			{
-				ValidateField();
-				InitUpdateCommand(cmd);
-			}
-			else if(_dataRowState==DataRowState.Deleted)
-			{
-				InitDeleteCommand(cmd);
-			}
-			// Runs inside the connection's active transaction when there is one, so the caller
-			// decides when the change is committed.
-			cmd.ExecuteNonQuery();
-			if(_dataRowState == DataRowState.Added)
-			{
+				cmd.Connection = (System.Data.OleDb.OleDbConnection)_serverConnection.ActiveConnection;
+				cmd.CommandType = System.Data.CommandType.Text;
+				cmd.Transaction = (System.Data.OleDb.OleDbTransaction)_serverConnection.ActiveTransaction;
+				// Only inserts and updates are validated; a delete goes ahead whatever the field
+				// values are.
+				if(_dataRowState==DataRowState.Added)
+				{
+					ValidateField();
+					InitInsertCommand(cmd);
+				}
+				else if(_dataRowState==DataRowState.Modified)
+				{
+					ValidateField();
+					InitUpdateCommand(cmd);
+				}
+				else if(_dataRowState==DataRowState.Deleted)
+				{
+					InitDeleteCommand(cmd);
+				}
+				// Runs inside the connection's active transaction when there is one, so the caller
+				// decides when the change is committed.
+				cmd.ExecuteNonQuery();
+				if(_dataRowState == DataRowState.Added)
+				{
 				
-				// The insert parameters are removed so that the identity query runs with none, on
-				// the same connection and transaction as the insert, which is needed for
-				// @@IDENTITY to return the key just created.
-				cmd.Parameters.Clear();
-				cmd.CommandText = "SELECT @@IDENTITY;";
-				// The new key is stored as a string; the SupplierInvoiceQuerytID getter converts
-				// it back with Convert.ToInt32. OriginalValue is left unchanged.
-				_supplierInvoiceQuerytID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+					// The insert parameters are removed so that the identity query runs with none, on
+					// the same connection and transaction as the insert, which is needed for
+					// @@IDENTITY to return the key just created.
+					cmd.Parameters.Clear();
+					cmd.CommandText = "SELECT @@IDENTITY;";
+					// The new key is stored as a string; the SupplierInvoiceQuerytID getter converts
+					// it back with Convert.ToInt32. OriginalValue is left unchanged.
+					_supplierInvoiceQuerytID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+				}
 			}
 			// Reached for every state, deletes included, so a deleted object looks unchanged
 			// afterwards and a second Update call does nothing.

@@ -236,36 +236,38 @@ namespace Obtaza.PrideLia.Franchise.PersistentObjects
             {
                 return;
             }
-            OleDbCommand cmd = new OleDbCommand();
-            cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-            cmd.CommandType = CommandType.Text;
-            cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
+            using (OleDbCommand cmd = new OleDbCommand())
+            {
+                cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+                cmd.CommandType = CommandType.Text;
+                cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
 
-            if (_dataRowState == DataRowState.Added)
-            {
-                ValidateField();
-                InitInsertCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Modified)
-            {
-                ValidateField();
-                InitUpdateCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Deleted)
-            {
-                InitDeleteCommand(cmd);
-            }
-            cmd.ExecuteNonQuery();
+                if (_dataRowState == DataRowState.Added)
+                {
+                    ValidateField();
+                    InitInsertCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Modified)
+                {
+                    ValidateField();
+                    InitUpdateCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Deleted)
+                {
+                    InitDeleteCommand(cmd);
+                }
+                cmd.ExecuteNonQuery();
 
-            // Reads the new key back with @@IDENTITY on the same command, and therefore the same
-            // connection and transaction, straight after the insert. Any other statement run
-            // between the two could change the value returned.
-            if (_dataRowState == DataRowState.Added)
-            {
-                cmd.CommandText = "SELECT @@IDENTITY;";
-                // Stores the identity as a string. The TaxCodeID getter converts it back to int
-                // through Convert.ToInt32.
-                this._taxCodeID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                // Reads the new key back with @@IDENTITY on the same command, and therefore the same
+                // connection and transaction, straight after the insert. Any other statement run
+                // between the two could change the value returned.
+                if (_dataRowState == DataRowState.Added)
+                {
+                    cmd.CommandText = "SELECT @@IDENTITY;";
+                    // Stores the identity as a string. The TaxCodeID getter converts it back to int
+                    // through Convert.ToInt32.
+                    this._taxCodeID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                }
             }
             // Resetting to Unchanged makes a second Update call a no-op until a setter changes
             // something again.

@@ -244,38 +244,40 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
 		        return;
 		    }
 
-		    OleDbCommand cmd = new OleDbCommand();
-		    cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-		    cmd.CommandType = CommandType.Text;
-		    cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
-
-		    // Inserts and updates are validated first; deletes skip validation so an invalid row
-		    // can still be removed.
-		    if (_dataRowState == DataRowState.Added)
+		    using (OleDbCommand cmd = new OleDbCommand())
 		    {
-		        ValidateField();
-		        InitInsertCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Modified)
-            {
-                ValidateField();
-                InitUpdateCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Deleted)
-            {
-                InitDeleteCommand(cmd);
-            }
+			    cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+			    cmd.CommandType = CommandType.Text;
+			    cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
 
-            cmd.ExecuteNonQuery();
-            // After an insert the new key is read back with @@IDENTITY on the same command,
-            // connection and transaction, which is what lets it return this insert's identity.
-            if (_dataRowState == DataRowState.Added)
-            {
-                cmd.CommandText = "SELECT @@IDENTITY;";
-                // The key is stored as the string the scalar call returns; the AutoImportID getter
-                // converts it back to int.
-                _autoImportID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
-            }
+			    // Inserts and updates are validated first; deletes skip validation so an invalid row
+			    // can still be removed.
+			    if (_dataRowState == DataRowState.Added)
+			    {
+			        ValidateField();
+			        InitInsertCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Modified)
+                {
+                    ValidateField();
+                    InitUpdateCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Deleted)
+                {
+                    InitDeleteCommand(cmd);
+                }
+
+                cmd.ExecuteNonQuery();
+                // After an insert the new key is read back with @@IDENTITY on the same command,
+                // connection and transaction, which is what lets it return this insert's identity.
+                if (_dataRowState == DataRowState.Added)
+                {
+                    cmd.CommandText = "SELECT @@IDENTITY;";
+                    // The key is stored as the string the scalar call returns; the AutoImportID getter
+                    // converts it back to int.
+                    _autoImportID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                }
+		    }
             _dataRowState = DataRowState.Unchanged;
 		}
 

@@ -291,41 +291,43 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
             if (_dataRowState == DataRowState.Unchanged)
                 return;
 
-            OleDbCommand cmd = new OleDbCommand();
-            cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-            cmd.CommandType = CommandType.Text;
-            // The command joins the active transaction, so the write and the identity read below
-            // commit or roll back together with the caller's other work.
-            cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
+            using (OleDbCommand cmd = new OleDbCommand())
+            {
+                cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+                cmd.CommandType = CommandType.Text;
+                // The command joins the active transaction, so the write and the identity read below
+                // commit or roll back together with the caller's other work.
+                cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
 
-            if (_dataRowState == DataRowState.Added)
-            {
-                // Validation runs before the SQL is built. A failure throws AvValidationException
-                // and no command is executed.
-                ValidateField();
-                InitInsertCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Modified)
-            {
-                ValidateField();
-                InitUpdateCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Deleted)
-            {
-                // Deletes skip validation, because only the key is used.
-                InitDeleteCommand(cmd);
-            }
+                if (_dataRowState == DataRowState.Added)
+                {
+                    // Validation runs before the SQL is built. A failure throws AvValidationException
+                    // and no command is executed.
+                    ValidateField();
+                    InitInsertCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Modified)
+                {
+                    ValidateField();
+                    InitUpdateCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Deleted)
+                {
+                    // Deletes skip validation, because only the key is used.
+                    InitDeleteCommand(cmd);
+                }
 
-            cmd.ExecuteNonQuery();
-            if (_dataRowState == DataRowState.Added)
-            {
-                // The same command object and connection are reused so that @@IDENTITY returns the
-                // key produced by the insert above. Running another insert in between on this
-                // connection would change that value.
-                cmd.CommandText = "SELECT @@IDENTITY;";
-                // The new key is stored as the string returned by ExecuteScalarAsString. The
-                // AutoImportLogShopID getter converts it back with Convert.ToInt32.
-                _autoImportLogShopID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                cmd.ExecuteNonQuery();
+                if (_dataRowState == DataRowState.Added)
+                {
+                    // The same command object and connection are reused so that @@IDENTITY returns the
+                    // key produced by the insert above. Running another insert in between on this
+                    // connection would change that value.
+                    cmd.CommandText = "SELECT @@IDENTITY;";
+                    // The new key is stored as the string returned by ExecuteScalarAsString. The
+                    // AutoImportLogShopID getter converts it back with Convert.ToInt32.
+                    _autoImportLogShopID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                }
             }
             // After any successful write the object counts as saved. A deleted row also ends up
             // Unchanged, so calling Update again does nothing.

@@ -176,43 +176,45 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
                 return;
             }
 
-            OleDbCommand cmd = new OleDbCommand();
-            // The command joins the connection's active transaction, so the insert and the
-            // identity read below run in the same session.
-            cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-            cmd.CommandType = CommandType.Text;
-            cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
+            using (OleDbCommand cmd = new OleDbCommand())
+            {
+                // The command joins the connection's active transaction, so the insert and the
+                // identity read below run in the same session.
+                cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+                cmd.CommandType = CommandType.Text;
+                cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
 
-            if (_dataRowState == DataRowState.Added)
-            {
-                // Validation runs only for insert and update; a delete goes ahead whatever the
-                // field values are.
-                ValidateField();
-                InitInsertCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Modified)
-            {
-                ValidateField();
-                InitUpdateCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Deleted)
-            {
-                InitDeleteCommand(cmd);
-            }
+                if (_dataRowState == DataRowState.Added)
+                {
+                    // Validation runs only for insert and update; a delete goes ahead whatever the
+                    // field values are.
+                    ValidateField();
+                    InitInsertCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Modified)
+                {
+                    ValidateField();
+                    InitUpdateCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Deleted)
+                {
+                    InitDeleteCommand(cmd);
+                }
 
-            // This runs with whatever command text the state set; a state other than Added,
-            // Modified or Deleted leaves the text empty.
-            cmd.ExecuteNonQuery();
+                // This runs with whatever command text the state set; a state other than Added,
+                // Modified or Deleted leaves the text empty.
+                cmd.ExecuteNonQuery();
 
-            // The command object is reused so that @@IDENTITY is read on the same connection that
-            // just did the insert.
-            if (_dataRowState == DataRowState.Added)
-            {
-                // Get Identity
-                cmd.CommandText = "SELECT @@IDENTITY;";
-                // The new key is stored as a string, and the getter converts it back with
-                // Convert.ToInt32. OriginalValue stays 0.
-                _autoImportLogShopDayID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                // The command object is reused so that @@IDENTITY is read on the same connection that
+                // just did the insert.
+                if (_dataRowState == DataRowState.Added)
+                {
+                    // Get Identity
+                    cmd.CommandText = "SELECT @@IDENTITY;";
+                    // The new key is stored as a string, and the getter converts it back with
+                    // Convert.ToInt32. OriginalValue stays 0.
+                    _autoImportLogShopDayID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                }
             }
 
             // After any successful write the row is Unchanged, so a deleted object can be saved

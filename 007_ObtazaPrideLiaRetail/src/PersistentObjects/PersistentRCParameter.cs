@@ -435,43 +435,45 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects {
 			if (_dataRowState == DataRowState.Unchanged)
 				return;
 
-			OleDbCommand cmd = new OleDbCommand();
+			using (OleDbCommand cmd = new OleDbCommand())
+			{
    
-			// Assigned the active connection for this instance of OleDbConnection.
-			cmd.Connection = (System.Data.OleDb.OleDbConnection)_serverConnection.ActiveConnection;
+				// Assigned the active connection for this instance of OleDbConnection.
+				cmd.Connection = (System.Data.OleDb.OleDbConnection)_serverConnection.ActiveConnection;
    
-			// Defining the OleDb Command Property for this instance of the OleDbConnection
-			cmd.CommandType = CommandType.Text;
+				// Defining the OleDb Command Property for this instance of the OleDbConnection
+				cmd.CommandType = CommandType.Text;
 
-			// Assigned the active transaction for this instance of OleDbConnection.
-			cmd.Transaction = (System.Data.OleDb.OleDbTransaction)_serverConnection.ActiveTransaction;
+				// Assigned the active transaction for this instance of OleDbConnection.
+				cmd.Transaction = (System.Data.OleDb.OleDbTransaction)_serverConnection.ActiveTransaction;
 
-			// Validation runs only for inserts and updates. A delete runs without it, so a record
-			// with invalid values can still be removed.
-			if (_dataRowState == DataRowState.Added) {
-				ValidateField();
-				InitInsertCommand(cmd);
-			} else if (_dataRowState == DataRowState.Modified) {
-				ValidateField();
-				InitUpdateCommand(cmd);
-			} else if (_dataRowState == DataRowState.Deleted) {
-				InitDeleteCommand(cmd);
-			}
+				// Validation runs only for inserts and updates. A delete runs without it, so a record
+				// with invalid values can still be removed.
+				if (_dataRowState == DataRowState.Added) {
+					ValidateField();
+					InitInsertCommand(cmd);
+				} else if (_dataRowState == DataRowState.Modified) {
+					ValidateField();
+					InitUpdateCommand(cmd);
+				} else if (_dataRowState == DataRowState.Deleted) {
+					InitDeleteCommand(cmd);
+				}
 
-			// If the state is not Added, Modified or Deleted, no command text is set before this
-			// runs.
-			cmd.ExecuteNonQuery();
-			// If an auto-number be add to mark it as such.
-			if (_dataRowState == DataRowState.Added) {
-				// The insert parameters are cleared because the identity query has no
-				// placeholders. Leftover parameters would be sent with it.
-				cmd.Parameters.Clear();
-				// This runs on the same command, so it keeps the same connection and transaction
-				// as the insert. That is how it returns the identity just generated.
-				cmd.CommandText = "SELECT @@IDENTITY;";
-				// The new key is stored as a string. The ParameterID getter turns it back into an
-				// int through Convert.ToInt32.
-				_parameterID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+				// If the state is not Added, Modified or Deleted, no command text is set before this
+				// runs.
+				cmd.ExecuteNonQuery();
+				// If an auto-number be add to mark it as such.
+				if (_dataRowState == DataRowState.Added) {
+					// The insert parameters are cleared because the identity query has no
+					// placeholders. Leftover parameters would be sent with it.
+					cmd.Parameters.Clear();
+					// This runs on the same command, so it keeps the same connection and transaction
+					// as the insert. That is how it returns the identity just generated.
+					cmd.CommandText = "SELECT @@IDENTITY;";
+					// The new key is stored as a string. The ParameterID getter turns it back into an
+					// int through Convert.ToInt32.
+					_parameterID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+				}
 			}
 
 			// After a successful save the object counts as in step with the database, so a second

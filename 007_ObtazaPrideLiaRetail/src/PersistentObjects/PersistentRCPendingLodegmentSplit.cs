@@ -296,42 +296,44 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
 			// trip.
 			if (_dataRowState == DataRowState.Unchanged) return;
 	
-			OleDbCommand cmd = new OleDbCommand();
-			
-			cmd.Connection=(OleDbConnection)_serverConnection.ActiveConnection;
-			cmd.CommandType = CommandType.Text;
-			// The command joins the connection's active transaction, so the write commits or rolls
-			// back with the rest of the work.
-			cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
-			
-			if( _dataRowState == DataRowState.Added)
+			using (OleDbCommand cmd = new OleDbCommand())
 			{
-				// Validation runs only for inserts and updates. A delete needs nothing but the ID.
-				ValidateField();
-				InitInsertCommand(cmd);
-			}
-	        else if(_dataRowState == DataRowState.Modified)
-	        {
-				ValidateField();
-	            InitUpdateCommand(cmd);
-	        }
-	        else if(_dataRowState == DataRowState.Deleted)
-	        {
-	            InitDeleteCommand(cmd);
-	        }	
+			
+				cmd.Connection=(OleDbConnection)_serverConnection.ActiveConnection;
+				cmd.CommandType = CommandType.Text;
+				// The command joins the connection's active transaction, so the write commits or rolls
+				// back with the rest of the work.
+				cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
+			
+				if( _dataRowState == DataRowState.Added)
+				{
+					// Validation runs only for inserts and updates. A delete needs nothing but the ID.
+					ValidateField();
+					InitInsertCommand(cmd);
+				}
+		        else if(_dataRowState == DataRowState.Modified)
+		        {
+					ValidateField();
+		            InitUpdateCommand(cmd);
+		        }
+		        else if(_dataRowState == DataRowState.Deleted)
+		        {
+		            InitDeleteCommand(cmd);
+		        }	
 	                    
-            cmd.ExecuteNonQuery();;
+                cmd.ExecuteNonQuery();;
 	        
-        	// After an insert, the same command is reused to read the identity the database
-        	// generated. The parameters are cleared because the SELECT takes none.
-        	if(_dataRowState == DataRowState.Added)
-        	{
-	           cmd.Parameters.Clear();
-	           cmd.CommandText = "SELECT @@IDENTITY;";
-	           // The ID is stored as the scalar's string form. The PendingLodgementSplitID getter
-	           // converts it back with Convert.ToInt32.
-	           _pendingLodgementSplitID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
-        	}
+            	// After an insert, the same command is reused to read the identity the database
+            	// generated. The parameters are cleared because the SELECT takes none.
+            	if(_dataRowState == DataRowState.Added)
+            	{
+		           cmd.Parameters.Clear();
+		           cmd.CommandText = "SELECT @@IDENTITY;";
+		           // The ID is stored as the scalar's string form. The PendingLodgementSplitID getter
+		           // converts it back with Convert.ToInt32.
+		           _pendingLodgementSplitID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+            	}
+			}
 
 	        // Reset after every path, so a second Update with no edits does nothing.
 	        _dataRowState = DataRowState.Unchanged;

@@ -466,43 +466,45 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
             if(this._dataRowState == DataRowState.Unchanged)
                 return;
 
-            OleDbCommand cmd = new OleDbCommand();
-            cmd.Connection = (OleDbConnection) this._serverConnection.ActiveConnection;
-            cmd.CommandType = CommandType.Text;
-            cmd.Transaction = (OleDbTransaction) this._serverConnection.ActiveTransaction;
-
-            // Inserts and updates are validated before any SQL is built, so a validation failure
-            // throws AvValidationException and leaves the state unchanged for a retry.
-            if(this._dataRowState == DataRowState.Added)
+            using (OleDbCommand cmd = new OleDbCommand())
             {
-                this.ValidateField();
+                cmd.Connection = (OleDbConnection) this._serverConnection.ActiveConnection;
+                cmd.CommandType = CommandType.Text;
+                cmd.Transaction = (OleDbTransaction) this._serverConnection.ActiveTransaction;
 
-                this.InitInsertCommand(cmd);
+                // Inserts and updates are validated before any SQL is built, so a validation failure
+                // throws AvValidationException and leaves the state unchanged for a retry.
+                if(this._dataRowState == DataRowState.Added)
+                {
+                    this.ValidateField();
+
+                    this.InitInsertCommand(cmd);
                 
-            }
-            else if(this._dataRowState == DataRowState.Modified)
-            {
-                this.ValidateField();
+                }
+                else if(this._dataRowState == DataRowState.Modified)
+                {
+                    this.ValidateField();
 
-                this.InitUpdateCommand(cmd);
-            }
-            else if(this._dataRowState == DataRowState.Deleted)
-            {
-                // Deletes skip validation, because only the ID is needed to remove the row.
-                this.InitDeleteCommand(cmd);
-            }
+                    this.InitUpdateCommand(cmd);
+                }
+                else if(this._dataRowState == DataRowState.Deleted)
+                {
+                    // Deletes skip validation, because only the ID is needed to remove the row.
+                    this.InitDeleteCommand(cmd);
+                }
             
-            // Any other state reaches this call with no command text set.
-            cmd.ExecuteNonQuery();
+                // Any other state reaches this call with no command text set.
+                cmd.ExecuteNonQuery();
 
-            //index field gets allocated imeediately
-            if(this._dataRowState == DataRowState.Added)
-            {
-                // The same command object is reused so the identity query runs on the connection
-                // and transaction that performed the insert. This must come after ExecuteNonQuery
-                // and before the state is reset, or the new ID would not be read.
-                cmd.CommandText = "SELECT @@IDENTITY;";
-                this._pendingTransactionID.CurrentValue = this._serverConnection.ExecuteScalarAsString(cmd);
+                //index field gets allocated imeediately
+                if(this._dataRowState == DataRowState.Added)
+                {
+                    // The same command object is reused so the identity query runs on the connection
+                    // and transaction that performed the insert. This must come after ExecuteNonQuery
+                    // and before the state is reset, or the new ID would not be read.
+                    cmd.CommandText = "SELECT @@IDENTITY;";
+                    this._pendingTransactionID.CurrentValue = this._serverConnection.ExecuteScalarAsString(cmd);
+                }
             }
             // Reset after every successful write, including a delete, so a second Update call does
             // nothing.

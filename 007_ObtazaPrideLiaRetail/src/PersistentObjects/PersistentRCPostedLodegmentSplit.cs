@@ -391,43 +391,45 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
             // writes nothing.
             if (_dataRowState == DataRowState.Unchanged) return;
 
-            OleDbCommand cmd = new OleDbCommand();
-            cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-            cmd.CommandType = CommandType.Text;
-            // The command joins any open transaction so the write commits or rolls back with the
-            // rest of the batch.
-            cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
+            using (OleDbCommand cmd = new OleDbCommand())
+            {
+                cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+                cmd.CommandType = CommandType.Text;
+                // The command joins any open transaction so the write commits or rolls back with the
+                // rest of the batch.
+                cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
 
-            if (_dataRowState == DataRowState.Added)
-            {
-                // Validation runs before the text is built, so a failing row throws and no SQL is
-                // executed.
-                ValidateField();
-                InitInsertCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Modified)
-            {
-                ValidateField();
-                InitUpdateCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Deleted)
-            {
-                // Deletes skip validation because only the id is used.
-                InitDeleteCommand(cmd);
-            }
+                if (_dataRowState == DataRowState.Added)
+                {
+                    // Validation runs before the text is built, so a failing row throws and no SQL is
+                    // executed.
+                    ValidateField();
+                    InitInsertCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Modified)
+                {
+                    ValidateField();
+                    InitUpdateCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Deleted)
+                {
+                    // Deletes skip validation because only the id is used.
+                    InitDeleteCommand(cmd);
+                }
 
-            // Any other row state reaches here with no command text, and execution then fails.
-            cmd.ExecuteNonQuery();
+                // Any other row state reaches here with no command text, and execution then fails.
+                cmd.ExecuteNonQuery();
              
-            if (_dataRowState == DataRowState.Added)
-            {
-                // @@IDENTITY is read on the same command, connection and transaction so it returns
-                // the id created by this insert.
-                cmd.CommandText = "SELECT @@IDENTITY;";
-                // The id is stored as a string; the PostedLodgementSplitID getter converts it back
-                // with Convert.ToInt32.
-                _postedLodgementSplitID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
-            } 
+                if (_dataRowState == DataRowState.Added)
+                {
+                    // @@IDENTITY is read on the same command, connection and transaction so it returns
+                    // the id created by this insert.
+                    cmd.CommandText = "SELECT @@IDENTITY;";
+                    // The id is stored as a string; the PostedLodgementSplitID getter converts it back
+                    // with Convert.ToInt32.
+                    _postedLodgementSplitID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                } 
+            }
             // After a successful write the row is Unchanged, but original values and dirty flags
             // are not reset here.
             _dataRowState = DataRowState.Unchanged;

@@ -535,45 +535,47 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
             if (_dataRowState == DataRowState.Unchanged)
                 return;
 
-            OleDbCommand cmd = new OleDbCommand();
-            cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-            cmd.CommandType = CommandType.Text;
-            // The command joins whatever transaction the server connection holds, so the insert
-            // and the identity query below run in the same scope and roll back together with the
-            // caller's work.
-            cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
+            using (OleDbCommand cmd = new OleDbCommand())
+            {
+                cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+                cmd.CommandType = CommandType.Text;
+                // The command joins whatever transaction the server connection holds, so the insert
+                // and the identity query below run in the same scope and roll back together with the
+                // caller's work.
+                cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
 
-            if (_dataRowState == DataRowState.Added)
-            {
-                ValidateField();
-                InitInsertCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Modified)
-            {
-                ValidateField();
-                InitUpdateCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Deleted)
-            {
-                InitDeleteCommand(cmd);
-            }
+                if (_dataRowState == DataRowState.Added)
+                {
+                    ValidateField();
+                    InitInsertCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Modified)
+                {
+                    ValidateField();
+                    InitUpdateCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Deleted)
+                {
+                    InitDeleteCommand(cmd);
+                }
 
-            // Reached with no command text if the state is none of Added, Modified or Deleted.
-            cmd.ExecuteNonQuery();
+                // Reached with no command text if the state is none of Added, Modified or Deleted.
+                cmd.ExecuteNonQuery();
 
-            // The state is read again here because it only changes after the statement has
-            // succeeded. If the insert throws, the object stays Added and can be retried.
-            if (_dataRowState == DataRowState.Added)
-            {
-                // The parameters from the insert are cleared because the identity query has no
-                // placeholders, and OLE DB binds parameters by position.
-                cmd.Parameters.Clear();
-                // This runs on the same connection straight after the insert so that it returns
-                // the key generated for this row.
-                cmd.CommandText = @"SELECT @@IDENTITY;";
-                // The key comes back as a string. The PostedTransactionID getter converts it with
-                // Convert.ToInt32, so it still reads as an int.
-                _postedTransactionID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                // The state is read again here because it only changes after the statement has
+                // succeeded. If the insert throws, the object stays Added and can be retried.
+                if (_dataRowState == DataRowState.Added)
+                {
+                    // The parameters from the insert are cleared because the identity query has no
+                    // placeholders, and OLE DB binds parameters by position.
+                    cmd.Parameters.Clear();
+                    // This runs on the same connection straight after the insert so that it returns
+                    // the key generated for this row.
+                    cmd.CommandText = @"SELECT @@IDENTITY;";
+                    // The key comes back as a string. The PostedTransactionID getter converts it with
+                    // Convert.ToInt32, so it still reads as an int.
+                    _postedTransactionID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                }
             }
 
             // Only reached when the statement succeeded. A failure leaves the earlier state so the

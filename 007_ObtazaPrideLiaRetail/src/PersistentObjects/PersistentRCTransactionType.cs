@@ -92,37 +92,39 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
 			if (_dataRowState == System.Data.DataRowState.Unchanged)
 				return;
 
-			OleDbCommand cmd = new OleDbCommand();
-			cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-			cmd.CommandType = System.Data.CommandType.Text;
-			cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
-
-			if (_dataRowState == System.Data.DataRowState.Added)
+			using (OleDbCommand cmd = new OleDbCommand())
 			{
-				ValidateField();
-				InitInsertCommand(cmd);
-			}
-			else if (_dataRowState == System.Data.DataRowState.Modified)
-			{
-				ValidateField();
-				InitUpdateCommand(cmd);
-			}
-			else if (_dataRowState == System.Data.DataRowState.Deleted)
-			{
-				InitDeleteCommand(cmd);
-			}
+				cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+				cmd.CommandType = System.Data.CommandType.Text;
+				cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
 
-			cmd.ExecuteNonQuery();
+				if (_dataRowState == System.Data.DataRowState.Added)
+				{
+					ValidateField();
+					InitInsertCommand(cmd);
+				}
+				else if (_dataRowState == System.Data.DataRowState.Modified)
+				{
+					ValidateField();
+					InitUpdateCommand(cmd);
+				}
+				else if (_dataRowState == System.Data.DataRowState.Deleted)
+				{
+					InitDeleteCommand(cmd);
+				}
 
-			// The insert omits TransactionTypeID, so the generated value is read back on the same
-			// connection and transaction.
-			if (_dataRowState == System.Data.DataRowState.Added)
-			{
-				cmd.CommandText = "SELECT @@IDENTITY;";
-				// The identity is stored as a string here; the TransactionTypeID getter converts
-				// it back with Convert.ToInt32.
-				_transactionTypeID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+				cmd.ExecuteNonQuery();
 
+				// The insert omits TransactionTypeID, so the generated value is read back on the same
+				// connection and transaction.
+				if (_dataRowState == System.Data.DataRowState.Added)
+				{
+					cmd.CommandText = "SELECT @@IDENTITY;";
+					// The identity is stored as a string here; the TransactionTypeID getter converts
+					// it back with Convert.ToInt32.
+					_transactionTypeID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+
+				}
 			}
 			// Reset after any successful command so a second Update call does nothing.
 			_dataRowState = DataRowState.Unchanged;

@@ -367,44 +367,46 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
 			// connection is touched.
 			if (this._dataRowState == DataRowState.Unchanged) return;
 
-			OleDbCommand cmd = new OleDbCommand();
-			cmd.Connection = this._serverConnection.ActiveConnection;
-			cmd.CommandType = CommandType.Text;
-			cmd.Transaction = this._serverConnection.ActiveTransaction;
-
-			// Added and Modified rows are validated before any SQL is built. Deleted rows are not
-			// validated, so a row that fails validation can still be deleted.
-			if(this._dataRowState == DataRowState.Added)
+			using (OleDbCommand cmd = new OleDbCommand())
 			{
-				ValidateField();
+				cmd.Connection = this._serverConnection.ActiveConnection;
+				cmd.CommandType = CommandType.Text;
+				cmd.Transaction = this._serverConnection.ActiveTransaction;
 
-				InitInsertCommand(cmd);
+				// Added and Modified rows are validated before any SQL is built. Deleted rows are not
+				// validated, so a row that fails validation can still be deleted.
+				if(this._dataRowState == DataRowState.Added)
+				{
+					ValidateField();
 
-			}
-			else if(this._dataRowState == DataRowState.Modified)
-			{
-				ValidateField();
+					InitInsertCommand(cmd);
+
+				}
+				else if(this._dataRowState == DataRowState.Modified)
+				{
+					ValidateField();
 		
-				InitUpdateCommand(cmd);
-			}
-			else if(this._dataRowState == DataRowState.Deleted)
-			{
-				InitDeleteCommand(cmd);
-			}
+					InitUpdateCommand(cmd);
+				}
+				else if(this._dataRowState == DataRowState.Deleted)
+				{
+					InitDeleteCommand(cmd);
+				}
 
-			// Any state other than Added, Modified or Deleted leaves CommandText empty when this
-			// runs.
-			cmd.ExecuteNonQuery();
+				// Any state other than Added, Modified or Deleted leaves CommandText empty when this
+				// runs.
+				cmd.ExecuteNonQuery();
 
-			// After the insert the state is still Added, so only new rows fetch their key. The key
-			// is read with the same command, so it runs on the same connection and transaction as
-			// the INSERT; that keeps @@IDENTITY pointing at this insert.
-			if(this._dataRowState == DataRowState.Added)
-			{
-				cmd.CommandText = "SELECT @@IDENTITY;";
-				// The key comes back as a string. The TransactionTypeLinkID getter converts it
-				// with Convert.ToInt32, so "42" reads back as 42.
-				_transactionTypeLinkID.CurrentValue = this._serverConnection.ExecuteScalarAsString(cmd);
+				// After the insert the state is still Added, so only new rows fetch their key. The key
+				// is read with the same command, so it runs on the same connection and transaction as
+				// the INSERT; that keeps @@IDENTITY pointing at this insert.
+				if(this._dataRowState == DataRowState.Added)
+				{
+					cmd.CommandText = "SELECT @@IDENTITY;";
+					// The key comes back as a string. The TransactionTypeLinkID getter converts it
+					// with Convert.ToInt32, so "42" reads back as 42.
+					_transactionTypeLinkID.CurrentValue = this._serverConnection.ExecuteScalarAsString(cmd);
+				}
 			}
 
 			// Update leaves the state Unchanged even after a delete, so a second call does

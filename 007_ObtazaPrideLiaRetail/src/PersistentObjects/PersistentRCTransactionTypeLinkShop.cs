@@ -241,35 +241,37 @@ namespace Obtaza.PrideLia.Retail.PersistentObjects
 			if(_dataRowState == DataRowState.Unchanged)
 				return;
 			
-            OleDbCommand cmd = new OleDbCommand();
-            cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
-            cmd.CommandType = CommandType.Text;
-            cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
-            if (_dataRowState == DataRowState.Added)
+            using (OleDbCommand cmd = new OleDbCommand())
             {
-                //Validate the Object
-                ValidateField();
-                InitInsertCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Modified)
-            {
-                //Validate the Object
-                ValidateField();
-                InitUpdateCommand(cmd);
-            }
-            else if (_dataRowState == DataRowState.Deleted)
-            {
-                InitDeleteCommand(cmd);
-            }
-            cmd.ExecuteNonQuery();
-            if (_dataRowState == DataRowState.Added)
-            {
-                // The new key is read back on the same command, connection and transaction as the
-                // insert, since @@IDENTITY is scoped to the connection.
-                cmd.CommandText = "SELECT @@IDENTITY;";
-                // The identity comes back as a string, and the getter's Convert.ToInt32 turns it
-                // into an int on the next read.
-                _transactionTypeLinkShopID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                cmd.Connection = (OleDbConnection)_serverConnection.ActiveConnection;
+                cmd.CommandType = CommandType.Text;
+                cmd.Transaction = (OleDbTransaction)_serverConnection.ActiveTransaction;
+                if (_dataRowState == DataRowState.Added)
+                {
+                    //Validate the Object
+                    ValidateField();
+                    InitInsertCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Modified)
+                {
+                    //Validate the Object
+                    ValidateField();
+                    InitUpdateCommand(cmd);
+                }
+                else if (_dataRowState == DataRowState.Deleted)
+                {
+                    InitDeleteCommand(cmd);
+                }
+                cmd.ExecuteNonQuery();
+                if (_dataRowState == DataRowState.Added)
+                {
+                    // The new key is read back on the same command, connection and transaction as the
+                    // insert, since @@IDENTITY is scoped to the connection.
+                    cmd.CommandText = "SELECT @@IDENTITY;";
+                    // The identity comes back as a string, and the getter's Convert.ToInt32 turns it
+                    // into an int on the next read.
+                    _transactionTypeLinkShopID.CurrentValue = _serverConnection.ExecuteScalarAsString(cmd);
+                }
             }
             // After a delete the state is also set to Unchanged, so calling Update again does
             // nothing.
