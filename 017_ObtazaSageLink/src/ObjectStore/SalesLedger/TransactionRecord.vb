@@ -107,7 +107,7 @@ Namespace ObjectStore.SalesLedger
         Public Property CostCentre() As String
             Get
                 Return _costCentre
-                'NM223: STDP-99 Delete default cost centre value
+                'Delete default cost centre value
             End Get
             Set(ByVal value As String)
                 _costCentre = value

@@ -19,7 +19,7 @@ Namespace ObjectStore.SalesOrderProcesing
             If Not String.IsNullOrEmpty(item.OrderNumber) AndAlso Not GetOrder(item.OrderNumber) Is Nothing Then
                 Throw New Exception(String.Format("OrderNumber '{0}' already exists in this collection", item.OrderNumber))
             End If
-            'CP-112. Only OrderReturnHeaderRecordBase can be added. Abstract OrderHeaderBase class allows to use strongly-typed 
+            'Only OrderReturnHeaderRecordBase can be added. Abstract OrderHeaderBase class allows to use strongly-typed 
             'classes, like ProformaHeaderRecord
             MyBase.Add(item)
             ' Set after the add, so RecordNumber is the 1-based position. The first order gets 1

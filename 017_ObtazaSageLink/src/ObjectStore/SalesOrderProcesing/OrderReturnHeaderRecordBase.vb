@@ -41,7 +41,7 @@ Namespace ObjectStore.SalesOrderProcesing
         End Sub
     End Class
 
-    'CP-112. This is an abstract base class which forces the user to use ProformaHeaderRecord,
+    'This is an abstract base class which forces the user to use ProformaHeaderRecord,
     ' etc... in VB.NET code strongly-typed order classes help to prevent unwanted situations,
     ' like a Proforma Order posted with a payment
     Public MustInherit Class OrderReturnHeaderRecordBase
@@ -303,7 +303,7 @@ Namespace ObjectStore.SalesOrderProcesing
             Set(ByVal value As Boolean)
                 ' Setting True on a Proforma throws. Setting False is always accepted. The other
                 ' payment properties carry no such check and accept any value for any order type.
-                'CP-112. We cannot post Proforma Order with payment, 
+                'We cannot post Proforma Order with payment, 
                 ' it leads to stack overflow (forgot stack trace), 
                 'bring platform down in some cases
                 If value AndAlso OrderType = OrderTypeEnum.Proforma Then
