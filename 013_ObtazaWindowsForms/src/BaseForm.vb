@@ -81,7 +81,6 @@ Partial Public Class BaseForm
                 errMsg = errBuilder.ToString()
 
             ElseIf ex.GetType Is GetType(System.Data.SqlClient.SqlException) Then  ' handle sql exception
-                Dim errDialogMsg As String = ex.Message
                 ' The SQL error is wrapped so that the constraint violation type supplies the
                 ' text shown to the user.
                 Dim sqlEx As New AvConstraintViolationException(ex)

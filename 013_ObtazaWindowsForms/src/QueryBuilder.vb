@@ -389,7 +389,6 @@ Public Class QueryBuilder
     Private Function GetValueItemKey(ByVal field As QueryField, _
                                         ByVal valueCombo As ComboBox) As Object
 
-        Dim qf As QueryField = CType(Me.cboFields.SelectedItem, QueryField)
         Dim valueItem As DataValueItem = CType(valueCombo.SelectedItem, DataValueItem)
         ' String values get quotes wrapped around the item key, without doubling embedded
         ' quotes.
