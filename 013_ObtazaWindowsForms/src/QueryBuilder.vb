@@ -393,11 +393,7 @@ Public Class QueryBuilder
         ' String values get quotes wrapped around the item key, without doubling embedded
         ' quotes.
         If field.DataType Is GetType(System.String) Then
-            If field.SelectedOperator = "LIKE" Then
-                Return String.Format("'{0}'", valueItem.ItemKey)
-            Else
-                Return String.Format("'{0}'", valueItem.ItemKey)
-            End If
+            Return String.Format("'{0}'", valueItem.ItemKey)
         Else
             Return valueItem.ItemKey
         End If
