@@ -239,8 +239,8 @@ Public Class PersistentSysMenuGroupItem
                 ValidateField()
 
                 cmd.CommandText = "sysmenugroupitem_Update"
-                ' Current values are sent for every field, keys included; OriginalValue is never
-                ' passed, so changing a key on a loaded item sends the new numbers.
+                ' The key parameters carry OriginalValue, so the row that was loaded or last saved
+                ' is the one updated.
                 InitUpdateParameters(cmd)
             ElseIf Me._dataRowState = DataRowState.Deleted Then
                 cmd.CommandText = "sysmenugroupitem_DeleteByDbKey"
@@ -252,6 +252,8 @@ Public Class PersistentSysMenuGroupItem
         ' After a successful write the object counts as unchanged, so a second Update is a
         ' no-op until something changes again.
         _dataRowState = DataRowState.Unchanged
+        _sysMenuGroupNo.OriginalValue = _sysMenuGroupNo.CurrentValue
+        _sysMenuGroupItemNo.OriginalValue = _sysMenuGroupItemNo.CurrentValue
     End Sub
 
     ''' <summary>
@@ -378,9 +380,9 @@ Public Class PersistentSysMenuGroupItem
 
     Private Sub InitUpdateParameters(ByVal cmd As SqlCommand)
         cmd.Parameters.Add(FIELD_SYSMENUGROUPNO, SqlDbType.Int)
-        cmd.Parameters(FIELD_SYSMENUGROUPNO).Value = _sysMenuGroupNo.CurrentValue
+        cmd.Parameters(FIELD_SYSMENUGROUPNO).Value = _sysMenuGroupNo.OriginalValue
         cmd.Parameters.Add(FIELD_SYSMENUGROUPITEMNO, SqlDbType.Int)
-        cmd.Parameters(FIELD_SYSMENUGROUPITEMNO).Value = _sysMenuGroupItemNo.CurrentValue
+        cmd.Parameters(FIELD_SYSMENUGROUPITEMNO).Value = _sysMenuGroupItemNo.OriginalValue
         cmd.Parameters.Add(FIELD_MENUNAME, SqlDbType.VarChar, 30)
         cmd.Parameters(FIELD_MENUNAME).Value = _menuName.CurrentValue
         cmd.Parameters.Add(FIELD_MENUTEXT, SqlDbType.VarChar, 50)

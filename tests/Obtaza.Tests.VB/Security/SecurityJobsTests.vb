@@ -88,6 +88,34 @@ Namespace Security
         End Sub
 
         <Fact>
+        Public Sub RenumberedMenuItemUpdatesTheRowItWasLoadedFrom()
+            SecurityDatabase.Connect()
+            Dim first As Integer = New Random().Next(1000, 9000) * 2
+            Dim items As New PersistentSysMenuGroupItemCollection(Of MenuItem)(Obtaza.Security.Application.DataServer)
+            Try
+                For Each number As Integer In {first, first + 1}
+                    Dim item As MenuItem = items.AddNew()
+                    item.SysMenuGroupNo = 2
+                    item.SysMenuGroupItemNo = number
+                    item.MenuName = "mnu" & number
+                    item.MenuText = "Item " & number
+                    item.ToolTipText = "Tip"
+                    item.Update()
+                Next
+                items(0).SysMenuGroupItemNo = first + 1
+                items(0).MenuText = "Renumbered"
+                items(0).Update()
+
+                Dim stored As New PersistentSysMenuGroupItemCollection(Of MenuItem)(Obtaza.Security.Application.DataServer)
+                stored.Load(2, first + 1)
+                Assert.Equal("Item " & (first + 1), stored(0).MenuText)
+            Finally
+                items.Delete(2, first)
+                items.Delete(2, first + 1)
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub LoggedInUserIsLoggedOut()
             Dim login As SysLogin = SecurityDatabase.AddUser().LoginDetails
             login.LoggedIn = True
