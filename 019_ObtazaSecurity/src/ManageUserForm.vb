@@ -273,7 +273,9 @@ Public Class ManageUserForm
             End If
 
             _oUser.ModifiedBy = SecurityManager.LoginName
-            _oUser.DateCreated = DateTime.Now
+            If FormMode = FormDisplayMode.Add Then
+                _oUser.DateCreated = DateTime.Now
+            End If
             _oUser.Update()
 
             If FormMode <> FormDisplayMode.Add Then

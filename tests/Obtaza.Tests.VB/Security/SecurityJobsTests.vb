@@ -45,6 +45,29 @@ Namespace Security
         End Sub
 
         <Fact>
+        Public Sub UserSavedInEditModeKeepsItsCreationDate()
+            Dim user As SysUser = SecurityDatabase.AddUser()
+            user.DisplayName = "Test User"
+            user.DateCreated = New DateTime(2020, 1, 2)
+            user.Update()
+
+            Using form As New ManageUserForm
+                form.InitializeForm(user.SysUserId)
+                Using driver As New WindowsForms.FormDriver(form)
+                    Dim jobTitle As System.Windows.Forms.TextBox = driver.Find(Of System.Windows.Forms.TextBox)("txtJobTitle")
+                    jobTitle.Text = "Clerk"
+                    driver.Leave(jobTitle)
+                    driver.Find(Of Obtaza.Windows.Forms.Button)("btnSave").PerformClick()
+                End Using
+            End Using
+
+            Dim users As New SysUsers
+            users.Load(user.SysUserId)
+            Assert.Equal("Clerk", users(0).JobTitle)
+            Assert.Equal(New DateTime(2020, 1, 2), users(0).DateCreated)
+        End Sub
+
+        <Fact>
         Public Sub RoleIsGivenAndRemoved()
             Dim user As SysUser = SecurityDatabase.AddUser()
             Dim role As SysRole = SecurityDatabase.AddRole()
